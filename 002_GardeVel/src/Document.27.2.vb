@@ -1,0 +1,295 @@
+Imports System.Math
+Imports System.Array
+Imports System.Drawing.Printing
+Imports System.Drawing.Imaging
+
+Partial Public Class Document
+
+    Dim bookmarkLevel As Int32
+    Dim doc As Object
+    Dim openCount As Int32, styleCount As Int32
+
+
+    ''' <summary>
+    ''' Walks every descendant of objBookmark and sets Open on each. A bookmark whose Children read
+    ''' raises an error is treated as a leaf. The shared openCount field is zeroed on every return,
+    ''' including from each recursive call.
+    ''' </summary>
+    Private Function SetBookmarksOpen(ByRef objBookmark As Object, ByRef blnOpen As Boolean) As Int32
+
+        'returns the total number of sub-bookmarks
+        Dim x As Object
+        Dim y As Int16
+
+        ' Errors are cleared instead of raised, so a node without children ends the recursion
+        ' quietly.
+        On Error Resume Next
+        x = objBookmark.Children
+        If Err.Number <> 0 Then
+            Err.Clear()
+        Else
+            For y = 0 To UBound(x)
+                If blnOpen = True Then
+                    x(y).Open = True
+                Else
+                    x(y).Open = False
+                End If
+                openCount = openCount + 1
+                openCount = Me.SetBookmarksOpen(x(y), blnOpen)
+            Next y
+        End If
+
+        'Total internal bookmarks
+        SetBookmarksOpen = openCount
+
+        openCount = 0
+
+    End Function
+
+    Public Function SetBookmarkProperty(ByVal varColor As System.Array, _
+                                        ByVal lngStyle As BookmarkStyleType, _
+                                        ByVal intLevel As Int16) As Int32
+
+        On Error GoTo Err_Handler
+
+        ' Returns -1 without touching the bookmarks when varColor is not an array.
+        If Not IsArray(varColor) Then
+            SetBookmarkProperty = -1
+            Exit Function
+        End If
+
+        ' The parentheses pass BookMarkRoot by value, so the ByRef parameter cannot write back to
+        ' the document property.
+        SetBookmarkProperty = Me.ApplyBookmarkStyle((doc.BookMarkRoot), varColor, lngStyle, intLevel)
+        Exit Function
+
+Err_Handler:
+        SetBookmarkProperty = -2
+        ' Re-raises the original error, with this assembly's name as the source.
+        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, Err.Description)
+
+    End Function
+
+    ''' <summary>
+    ''' bookmarkLevel counts depth from the root. The root's direct children are level 1, so
+    ''' intLevel 2 styles only the grandchildren.
+    ''' </summary>
+    Private Function ApplyBookmarkStyle(ByRef objBookmark As Object, _
+                          ByRef varColor As System.Array, _
+                          ByRef lngStyle As Int32, ByRef intLevel As Int16) As Int32
+
+        'returns the total number of sub-bookmarks
+        Dim x As Object, y As Int16
+        Dim err_FlagNumber As Boolean
+
+        On Error Resume Next
+        x = objBookmark.Children
+        If Err.Number <> 0 Then
+            Err.Clear()
+            err_FlagNumber = True
+        Else
+            ' Incremented on entry and decremented at the end, so the field returns to its
+            ' previous depth after each subtree.
+            If err_FlagNumber = False Then bookmarkLevel = bookmarkLevel + 1
+
+            With Me
+                For y = 0 To UBound(x)
+                    If bookmarkLevel = intLevel Then    'flagSubLevel
+                        x(y).Color = varColor    'Color -> varColor
+                        x(y).Style = lngStyle     'style -> lngStyle
+                        styleCount = styleCount + 1
+                    End If
+                    styleCount = Me.ApplyBookmarkStyle(x(y), varColor, lngStyle, intLevel)
+                Next y
+            End With
+
+            bookmarkLevel = bookmarkLevel - 1
+        End If
+
+        'Total internal bookmarks
+        ApplyBookmarkStyle = styleCount
+
+        styleCount = 0
+
+    End Function
+    ''' <summary>
+    ''' varColor must be two-dimensional with indexes 0 to 3 in the first dimension. Row 0 holds the
+    ''' colour space and rows 1 to 3 hold the components.
+    ''' </summary>
+    Public Sub SetColor(ByVal lngColor As ColorType, ByRef varColor As Array)
+
+        On Error GoTo Err_Handler
+
+        'initialize
+        varColor(1, 0) = 0
+        varColor(2, 0) = 0
+        varColor(3, 0) = 0
+
+        Select Case lngColor
+
+            Case ColorType.pdoTransparent
+                varColor(0, 0) = "T"
+
+            Case ColorType.pdoBlack
+                varColor(0, 0) = "G"
+
+            Case ColorType.pdoWhite
+                varColor(0, 0) = "G"
+                varColor(1, 0) = 1
+
+            Case ColorType.pdoRed
+                varColor(0, 0) = "RGB"
+                varColor(1, 0) = 1
+
+            Case ColorType.pdoGreen
+                varColor(0, 0) = "RGB"
+                varColor(2, 0) = 1
+
+            Case ColorType.pdoBlue
+                varColor(0, 0) = "RGB"
+                varColor(3, 0) = 1
+
+            Case ColorType.pdoCyan
+                varColor(0, 0) = "CMYK"
+                varColor(1, 0) = 1
+
+            Case ColorType.pdoMagenta
+                varColor(0, 0) = "CMYK"
+                varColor(2, 0) = 1
+
+            Case ColorType.pdoYellow
+                varColor(0, 0) = "CMYK"
+                varColor(3, 0) = 1
+
+            Case ColorType.pdoDarkGray
+                varColor(0, 0) = "G"
+                varColor(1, 0) = 0.25
+
+            Case ColorType.pdoGray
+                varColor(0, 0) = "G"
+                varColor(1, 0) = 0.5
+
+            Case ColorType.pdoLightGray
+                varColor(0, 0) = "G"
+                varColor(1, 0) = 0.75
+
+            ' Any unknown colour becomes transparent.
+            Case Else
+                varColor(0, 0) = "T"
+
+        End Select
+
+
+        Exit Sub
+
+Err_Handler:
+        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, Err.Description)
+
+    End Sub
+    Public Sub SetDocumentAction(ByVal lngTrigger As DocumentTriggerType, ByVal strAction As String)
+
+        doc.setAction(GetDocumentTrigger(lngTrigger), strAction)
+
+    End Sub
+
+    Public Sub SetFreeTextAnnotProperties(ByVal strName As String, ByVal lngPage As Int32, _
+                                           ByVal fldt As FreeTextAnnotType)
+
+        Dim frmtAnnot As Object, varProp As Object
+
+        On Error Resume Next
+        ' Converts the 1-based page to the 0-based index GetAnnot takes. Because of On Error
+        ' Resume Next, a missing annotation skips every step silently.
+        frmtAnnot = doc.GetAnnot(lngPage - 1, strName)
+        ' Contents is written and applied in its own setProps pass before the remaining
+        ' properties.
+        varProp = frmtAnnot.getProps
+        varProp.Delay = True
+        varProp.contents = fldt.contents
+        varProp.Delay = False
+        frmtAnnot.setProps(varProp)
+
+        varProp = frmtAnnot.getProps
+        varProp.Delay = True
+        varProp.Name = fldt.Name
+        varProp.Alignment = fldt.Alignment
+        varProp.StrokeColor = fldt.StrokeColor
+        varProp.FillColor = fldt.FillColor
+        varProp.TextFont = fldt.TextFont
+        varProp.TextSize = fldt.TextSize
+        varProp.page = fldt.page
+        varProp.Rect = fldt.Rect
+        varProp.author = fldt.author
+        varProp.Subject = fldt.Subject
+        varProp.Width = fldt.Width
+        varProp.Lock = fldt.Locked
+        varProp.ReadOnly = fldt.Read_Only
+        varProp.Rotate = fldt.Rotate
+        varProp.Delay = False
+        frmtAnnot.setProps(varProp)
+
+    End Sub
+    Public Sub SetPageAction(ByVal lngPage As Int32, ByVal lngTrigger As PageTriggerType, ByVal strAction As String)
+
+        ' Positive pages are converted from 1-based to 0-based. Zero or negative values pass
+        ' unchanged.
+        doc.SetPageAction(IIf(lngPage > 0, lngPage - 1, lngPage), GetPageTrigger(lngTrigger), strAction)
+
+    End Sub
+
+    Public Sub SetPageLabels(ByVal lngStartPage As Int32, _
+                                  ByVal lngPageNumberStyle As PageNumberStyleType, _
+                                  ByVal strPageNumberPrefix As String, _
+                                  ByVal lngFirstPageNumber As Int32)
+
+        On Error GoTo Err_Handler
+
+        Dim strStyle As String, strLabels(2) As Object
+
+        Select Case lngPageNumberStyle
+            Case PageNumberStyleType.pdoDecimalNumber
+                strStyle = "D"
+            Case PageNumberStyleType.pdoRomanNumeralUpperCase
+                strStyle = "R"
+            Case PageNumberStyleType.pdoRomanNumeralLowerCase
+                strStyle = "r"
+            Case PageNumberStyleType.pdoAlphaNumericUpperCase
+                strStyle = "A"
+            Case PageNumberStyleType.pdoAlphaNumericLowerCase
+                strStyle = "a"
+            Case PageNumberStyleType.pdoNoNumber
+                strStyle = ""
+            ' Unknown styles fall back to decimal numbering.
+            Case Else
+                strStyle = "D"
+        End Select
+
+        If strStyle = "" Then
+            ' With no numbering style, only the start index is passed. A start page of 0 or less
+            ' maps to the first page.
+            doc.SetPageLabels(IIf(lngStartPage > 0, lngStartPage - 1, 0))
+            Exit Sub
+        End If
+
+        ' For example, style "r", prefix "" and first number 1 produce i, ii, iii from the start
+        ' page.
+        strLabels(0) = strStyle
+        strLabels(1) = strPageNumberPrefix
+        strLabels(2) = lngFirstPageNumber
+        doc.SetPageLabels(IIf(lngStartPage > 0, lngStartPage - 1, 0), strLabels)
+
+        Exit Sub
+
+Err_Handler:
+        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, Err.Description)
+
+    End Sub
+
+    Public Sub SetPageRotations()
+
+        ' Sets rotation 0 on every page, from index 0 to NumPages - 1.
+        doc.SetPageRotations(0, doc.NumPages - 1, 0)
+
+    End Sub
+
+End Class

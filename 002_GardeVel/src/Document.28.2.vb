@@ -1,0 +1,171 @@
+Imports System.Reflection
+Imports System.Runtime.InteropServices
+
+' PDF document object
+Partial Public Class Document
+
+    '---------------------------END---------PDFmax-FUNCTIONS---------------------------------
+
+    ' The required property of the form field
+    Public Sub SetRequired(ByVal blnRequired As Boolean)
+        ' A field that cannot be read or set is skipped, and the loop goes on with the next
+        ' one.
+        On Error Resume Next
+
+        Dim i As Short, strField As String
+
+        For i = 0 To al.NumFields - 1
+            strField = al.GetNthFieldName(i)
+            al.GetField(strField).Required = blnRequired
+        Next
+    End Sub
+
+    ' Get/set required property of form fields
+    ' objFields is array with filed names or string with field name.
+    Public Sub SetRequired(ByVal blnRequired As Boolean, ByVal objFields As Object, ByVal lngLock As LockType)
+        On Error Resume Next
+
+        Dim i As Boolean
+        Dim strField As String
+        Dim idx As Short
+
+        ' No list, or pdoAll, applies the value to every field whatever objFields holds. A
+        ' value that is neither an array nor a string changes nothing.
+        If objFields Is Nothing Or lngLock = LockType.pdoAll Then
+            For idx = 0 To al.NumFields - 1
+                strField = al.GetNthFieldName(idx)
+                al.GetField(strField).Required = blnRequired
+            Next
+
+        ElseIf IsArray(objFields) Then
+
+            Dim j As Short
+
+            If lngLock = LockType.pdoInclude Then
+
+                For j = LBound(objFields) To UBound(objFields)
+                    al.GetField(objFields(j)).Required = blnRequired
+                Next
+            ElseIf lngLock = LockType.pdoExclude Then
+                'getting exclosive collection
+
+
+                For idx = 0 To al.NumFields - 1
+                    strField = al.GetNthFieldName(idx)
+                    ' Reset for every field. True means the field is named in objFields and is
+                    ' left unchanged.
+                    i = False
+
+                    For j = LBound(objFields) To UBound(objFields)
+                        ' Excluded names match case-insensitively, so "Total" also excludes
+                        ' "TOTAL". Included names are passed to GetField as given.
+                        If StrComp(objFields(j), strField, CompareMethod.Text) = 0 Then
+                            i = True
+                            Exit For
+                        End If
+                    Next
+
+                    If i = False Then
+                        al.GetField(strField).Required = blnRequired
+                    End If
+                Next
+
+            End If
+        ElseIf VarType(objFields) = VariantType.String Then
+
+            If lngLock = LockType.pdoInclude Then
+
+                al.GetField(objFields).Required = blnRequired
+
+            ElseIf lngLock = LockType.pdoExclude Then
+                'getting exclosive collection
+                For idx = 0 To al.NumFields - 1
+                    strField = al.GetNthFieldName(idx)
+
+                    If StrComp(objFields, strField, CompareMethod.Text) <> 0 Then
+                        al.GetField(strField).Required = blnRequired
+                    End If
+                Next
+
+            End If
+        End If
+
+    End Sub
+
+    'Set text annotation properties
+    Public Sub SetTextAnnotProperties(ByVal strName As String, ByVal lngPage As Integer, ByVal fldt As TextAnnotType)
+        On Error Resume Next
+        Dim annot As Object
+        Dim tmpAnnot As Object
+        annot = al.GetPageAnnot(lngPage - 1, strName)
+        tmpAnnot = annot.Props
+        ' A failed annotation lookup or Props read clears al and raises the error again with
+        ' this assembly's name as its source, before any property is written.
+        If Err.Number Then
+            al = Nothing
+            Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description)
+            Exit Sub
+        End If
+
+        ' Delay is set True before each batch of writes and False again before the batch is
+        ' assigned back to annot.Props.
+        tmpAnnot.Delay = True
+        tmpAnnot.contents = fldt.contents
+
+        tmpAnnot.Delay = False
+        ' The contents are stored on their own first. Props is then read again, so the second
+        ' batch starts from the values stored here.
+        annot.Props = tmpAnnot
+
+        tmpAnnot = annot.Props
+        tmpAnnot.Delay = True
+
+        tmpAnnot.Name = fldt.Name
+        tmpAnnot.State = fldt.State
+        tmpAnnot.page = fldt.page
+        tmpAnnot.Point = fldt.Point
+        tmpAnnot.PopupRect = fldt.PopupRect
+        tmpAnnot.author = fldt.author
+        tmpAnnot.Subject = fldt.Subject
+        tmpAnnot.NoteIcon = fldt.NoteIcon
+        tmpAnnot.StrokeColor = fldt.StrokeColor
+        tmpAnnot.PopupOpen = fldt.PopupOpen
+        tmpAnnot.Width = fldt.Width
+        tmpAnnot.Locked = fldt.Locked
+        tmpAnnot.Read_Only = fldt.Read_Only
+
+        tmpAnnot.Delay = False
+
+        annot.Props = tmpAnnot
+    End Sub
+    'Sounds in the Document
+    Public ReadOnly Property Sounds() As System.Array
+        Get
+            Sounds = al.Sounds
+        End Get
+    End Property
+
+    'Add Page From Template collection
+    Public Sub SpawnPageFromTemplate(ByVal strTemplate As String)
+        ' Uses page index 0, with field renaming and page overlay both on.
+        al.SpawnPageFromTemplate(strTemplate, 0, True, True)
+    End Sub
+
+    Public Sub SpawnPageFromTemplate(ByVal strTemplate As String, ByVal lngPage As Integer)
+        ' lngPage is 1-based and becomes a 0-based index, so page 3 becomes 2. Zero and
+        ' negative values pass through unchanged.
+        al.SpawnPageFromTemplate(strTemplate, IIf(lngPage > 0, lngPage - 1, lngPage), True, True)
+    End Sub
+
+
+    Public Sub SpawnPageFromTemplate(ByVal strTemplate As String, ByVal lngPage As Integer, ByVal blnRenameFields As Boolean)
+        al.SpawnPageFromTemplate(strTemplate, IIf(lngPage > 0, lngPage - 1, lngPage), blnRenameFields, True)
+    End Sub
+
+    Public Sub SpawnPageFromTemplate(ByVal strTemplate As String, ByVal lngPage As Integer, ByVal blnRenameFields As Boolean, ByVal blnOverlayPage As Boolean)
+        al.SpawnPageFromTemplate(strTemplate, IIf(lngPage > 0, lngPage - 1, lngPage), blnRenameFields, blnOverlayPage)
+    End Sub
+
+End Class
+
+'End of pdfMax functions
