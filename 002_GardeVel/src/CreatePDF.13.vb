@@ -21,7 +21,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' <summary>
     ''' Error number raised when the workbook path does not exist.
     ''' </summary>
-    Private Const APP_ERROR As Integer = -2147467008
 
 #Region "Excel"
 
@@ -143,108 +142,6 @@ Partial Public NotInheritable Class CreatePDF
 
             ' Quits and releases the Excel process that was left running after a failure, whether
             ' or not the workbook was opened.
-            If xlApp Is Nothing = False Then
-                ' Clean up Excel and close file 
-                xlApp.Quit()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(xlApp)
-                xlApp = Nothing
-            End If
-
-
-        End Try
-
-    End Sub
-
-    ''' <summary>
-    ''' Same flow as the overload above, except the caller's job-options file is passed on to
-    ''' BuildPDF.
-    ''' </summary>
-    Sub CreatePDFfromExcel(ByVal strPDFFile As String, _
-    ByVal strExcelWorkbook As String, _
-    ByVal varExcelWorksheet As Object, _
-    ByVal strRange As String, _
-    ByVal strPassword As String, _
-    ByVal strWriteResPassword As String, _
-    ByVal strDistiller As String, _
-    ByVal blnSpoolJobs As Boolean, _
-    ByVal strJobOptionsFile As String)
-
-        If File.Exists(strExcelWorkbook) = False = True Then
-            Err.Raise(APP_ERROR, Assembly.GetExecutingAssembly.GetName.Name, "File " & strExcelWorkbook & " does not exist.")
-            Exit Sub
-        End If
-
-        Dim xlApp As Object
-        Dim xlWorkbook As Object
-        Dim xlWorksheet As Object
-        Dim strOutputFileName As String
-
-        Try
-
-            xlApp = CreateObject("Excel.Application")
-            xlWorkbook = xlApp.Workbooks.Open(strExcelWorkbook, Password:=strPassword, WriteResPassword:=strWriteResPassword)
-            xlApp.DisplayAlerts = False
-            xlWorksheet = xlWorkbook.Worksheets(varExcelWorksheet)
-
-            xlWorksheet.PageSetup.PrintGridlines = False
-
-            'Distiller
-            If Trim(strDistiller) = "" Then strDistiller = PrinterName()
-
-            strOutputFileName = TempFilePath
-            strOutputFileName = strOutputFileName & UniqueFileName() & ".ps"
-
-            'Kill file if it exists
-            If File.Exists(strOutputFileName) Then Kill(strOutputFileName)
-
-            'Print
-            If LCase(strRange) = "used_range" Then
-                xlWorksheet.UsedRange.PrintOut(Copies:=1, _
-                                Preview:=False, _
-                                PrintToFile:=True, _
-                                Collate:=True, _
-                                PrToFilename:=strOutputFileName, _
-                                ActivePrinter:=strDistiller)
-            Else
-                xlWorksheet.Range(strRange).PrintOut(Copies:=1, _
-                                Preview:=False, _
-                                PrintToFile:=True, _
-                                Collate:=True, _
-                                PrToFilename:=strOutputFileName, _
-                                ActivePrinter:=strDistiller)
-
-            End If
-
-            WaitForFileCreation(strOutputFileName)
-
-            ' Clean up Excel and close file 
-            xlApp.DisplayAlerts = True
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(xlWorksheet)
-            xlWorksheet = Nothing
-            xlWorkbook.Close(False)
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(xlWorkbook)
-            xlWorkbook = Nothing
-            xlApp.Quit()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(xlApp)
-            xlApp = Nothing
-
-            ' The only difference from the first overload: strJobOptionsFile goes in the third
-            ' argument where that overload passes "".
-            BuildPDF(strOutputFileName, strPDFFile, strJobOptionsFile, False, False, blnSpoolJobs)
-
-        Catch ex As Exception
-            Throw New Exception(ex.ToString, ex)
-        Finally
-
-            If xlWorkbook Is Nothing = False Then
-                ' Clean up Excel and close file 
-                xlWorkbook.Close(False)
-                If xlWorksheet Is Nothing = False Then System.Runtime.InteropServices.Marshal.ReleaseComObject(xlWorksheet)
-                xlWorksheet = Nothing
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(xlWorkbook)
-                xlWorkbook = Nothing
-            End If
-
             If xlApp Is Nothing = False Then
                 ' Clean up Excel and close file 
                 xlApp.Quit()

@@ -18,7 +18,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' <summary>
     ''' Error number passed to Err.Raise by every overload when the workbook path does not exist.
     ''' </summary>
-    Private Const APP_ERROR As Integer = -2147467008
 
 #Region " ************ Printing from another document. ************ "
 

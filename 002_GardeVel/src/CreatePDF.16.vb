@@ -19,7 +19,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' <summary>
     ''' Error number raised when the workbook path does not exist.
     ''' </summary>
-    Const APP_ERROR As Integer = -2147467008
 
     ''--Method            :  G_CreatePDFfromExcel
     ''--Type              :  SUB

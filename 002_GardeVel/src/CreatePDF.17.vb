@@ -11,7 +11,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' <summary>
     ''' Error number used by both overloads when the workbook file is missing.
     ''' </summary>
-    Private Const APP_ERROR As Integer = -2147467008
 
     ''' <summary>
     ''' Overload for workbooks that need only a read password; varRanges must have an entry at each

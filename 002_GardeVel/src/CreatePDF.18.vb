@@ -16,7 +16,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' <summary>
     ''' Error number given to Err.Raise when the workbook path does not exist.
     ''' </summary>
-    Private Const APP_ERROR As Integer = -2147467008
 
 #Region "Public Methods"
 

@@ -19,7 +19,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' <summary>
     ''' Error number passed to Err.Raise when the workbook path does not exist.
     ''' </summary>
-    Private Const APP_ERROR As Int32 = &H80004100
 
     ''' <summary>
     ''' varExcelWorksheets and varRanges are parallel arrays. Element i of varRanges is the range

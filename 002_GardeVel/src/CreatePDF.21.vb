@@ -16,7 +16,6 @@ Imports System.Runtime.InteropServices
 Partial Public NotInheritable Class CreatePDF
     Inherits System.Object
 #Region "Declares"
-    Private Const APP_ERROR As Integer = -2147467008
 #End Region
 
 #Region "Excel"

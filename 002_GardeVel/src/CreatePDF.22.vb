@@ -22,7 +22,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' Error number passed to Err.Raise when the source file is missing; Err.Raise throws it as an
     ''' exception to the caller.
     ''' </summary>
-    Private Const APP_ERROR As Integer = -2147467008
 
     ''' <summary>
     ''' varExcelWorksheet is Object so that either a sheet index or a sheet name can be passed to

@@ -14,7 +14,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' Error number given to the Err.Raise calls here that report a missing file or a missing
     ''' helper.
     ''' </summary>
-    Private Const APP_ERROR = -2147467008
 #End Region
 
 #Region " Class Variables"

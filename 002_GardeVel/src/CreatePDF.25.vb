@@ -24,7 +24,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' Error number passed to Err.Raise for each failure this class reports itself: a missing
     ''' source file or a missing helper program.
     ''' </summary>
-    Private Const APP_ERROR As Integer = -2147467008   ' 0x80040000
 
 #End Region
 

@@ -12,7 +12,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' <summary>
     ''' Error number raised when the file is missing or Acrobat cannot open it.
     ''' </summary>
-    Private Const APP_ERROR As Integer = -2147467008
 
     ''' <summary>
     ''' Titles are read from the array's lower to upper bound, so arrays of any base work; a title

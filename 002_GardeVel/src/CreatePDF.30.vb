@@ -21,7 +21,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' Error number for every error this class raises itself; errors from COM calls are re-raised
     ''' with their own number.
     ''' </summary>
-    Private Const APP_ERROR As Int32 = -2147467008
 
     'PDF BOOKMARKS ADDING FUNCTIONS
 

@@ -17,7 +17,6 @@ Partial Public NotInheritable Class CreatePDF
   ''' Error number used when the file does not exist and in the Else branch that raises "Can't open
   ''' file".
   ''' </summary>
-  Private Const APP_ERROR As Integer = -2147467008
   'Create a bookmark in PDF
   'Reqired edition 6 or later
   '2' Optional parameters

@@ -18,7 +18,6 @@ Partial Public NotInheritable Class CreatePDF
 
 #Region "Constants"
 
-    Private Const APP_ERROR As Integer = -2147467008
 
 #End Region
 

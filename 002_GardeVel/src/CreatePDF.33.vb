@@ -5,7 +5,6 @@ Imports System.Runtime.InteropServices
 
 Partial Public NotInheritable Class CreatePDF
 
-    Private Const APP_ERROR As Integer = -2147467008
 
     Public Sub CreateBookmarkInPDF(ByVal strPDFFile As String, ByVal strBookmarkTitle As String, _
                                    ByVal blnCaseSensitive As Boolean, ByVal blnWholeWordsOnly As Boolean, _

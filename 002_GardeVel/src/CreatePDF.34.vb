@@ -21,7 +21,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' Error number passed to Err.Raise for this component's own failures, namely a missing helper
     ''' and a file that can't be opened.
     ''' </summary>
-    Private Const APP_ERROR As Integer = -2147467008
 
 #End Region
 

@@ -14,7 +14,6 @@ Imports System.ComponentModel
 
 Partial Public NotInheritable Class CreatePDF
 
-    Private Const APP_ERROR As Integer = -2147467008 'Custom Error Base
 
 
     '##############################################################################

@@ -16,7 +16,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' Error number for the errors this class raises itself; RestoreState re-raises with whatever
     ''' number actually occurred.
     ''' </summary>
-    Private Const APP_ERROR = -2147467008
 
 	Public Sub CreateLinksInPDF(ByVal strPDFFile As String, ByVal strOpenPassword As String, ByVal strOpenWindowCaption As String, ByVal strPasswordWindowCaption As String)
 		If Not File.Exists(strPDFFile) Then

@@ -23,14 +23,10 @@ Partial Public NotInheritable Class CreatePDF
     ''' Error number passed to Err.Raise both when the drawing is missing and when pdfosend.exe
     ''' cannot be found in either searched folder.
     ''' </summary>
-    Private Const APP_ERROR As Integer = -2147467008
     ''' <summary>
     ''' Message raised when the Acrobat 6+ route needs pdfosend.exe and it is in neither
     ''' m_strWinSysDir nor m_strAppPath.
     ''' </summary>
-    Private Const PDFSEND_MSG As String = "Error! Can't find file PDFOSEND.EXE." & _
-                        " Please copy this file into the same path as PDFMCLS.DLL" & _
-                        " or into your Window's System32 Directory."
 
 #Region "CreatePDFfromMultiAutoCAD"
 

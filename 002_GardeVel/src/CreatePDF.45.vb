@@ -21,7 +21,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' Error number passed to Err.Raise for the class's own failures: a missing drawing file and a
     ''' missing pdfosend.exe.
     ''' </summary>
-    Private Const APP_ERROR As Integer = &H80004000
 
 
 

@@ -17,8 +17,6 @@ Partial Public NotInheritable Class CreatePDF
 
 #Region "declarations"
 
-    Private Const PDFSEND_MSG As String = "Error! Can't find file PDFOSEND.EXE. " & _
-        "Please copy this file into the same path as PDFMCLS.DLL or into your Window's System32 Directory."
 
 #End Region
 

@@ -18,14 +18,13 @@ Partial Public NotInheritable Class CreatePDF
     ''' <summary>
     ''' Error number given to every Err.Raise in this class.
     ''' </summary>
-    Private Const APP_ERROR As Integer = -2147467008
 
     ''' <summary>
     ''' Plots strDWGFile to a PDF at strPDFFile, or to the layout named or indexed by varLayout when
     ''' it is not Nothing, and can close Acrobat afterwards. A blank strPassword opens the drawing
     ''' without one.
     ''' </summary>
-    Public Overloads Sub CreatePDFfromAutoCAD(ByVal strPDFFile As String, ByVal strDWGFile As String, _
+    Public Sub CreatePDFfromAutoCAD(ByVal strPDFFile As String, ByVal strDWGFile As String, _
                                              ByVal varLayout As Object, ByVal strPDFWriter As String, _
                                              ByVal blnCloseAcrobat As Boolean, _
                                              ByVal strSaveWindowCaption As String, ByVal strPassword As String)

@@ -22,7 +22,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' Error number given to each error these methods raise themselves, as opposed to errors passed
     ''' on from Acrobat.
     ''' </summary>
-    Private Const APP_ERROR As Integer = -2147467008
 
     ''' <summary>
     ''' Returns 1 on success, -1 if Excel cannot be reached or started, -2 if varArray is not

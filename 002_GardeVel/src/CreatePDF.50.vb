@@ -16,7 +16,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' <summary>
     ''' Error number raised through Err.Raise when an input file or pdfosend.exe is missing.
     ''' </summary>
-    Const APP_ERROR As Integer = -2147467008
 #Region "Declarations"
 #End Region
 

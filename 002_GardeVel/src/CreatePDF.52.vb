@@ -15,7 +15,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' <summary>
     ''' Error number raised with Err.Raise when the database or pdfosend.exe is missing.
     ''' </summary>
-    Private Const APP_ERROR As Integer = -2147467008
 
     ''' <summary>
     ''' A missing database raises an error before Access starts; any later failure is rethrown as a

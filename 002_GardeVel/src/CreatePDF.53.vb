@@ -23,7 +23,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' System.Exception, while the missing-database raise, which comes before the Try, reaches the
     ''' caller directly.
     ''' </summary>
-    Private Const APP_ERROR As Integer = -2147467008
 #End Region
 
 #Region " Private Fields "

@@ -23,7 +23,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' Error number used by both checks in this class that raise their own errors: the missing
     ''' database and the missing helper.
     ''' </summary>
-    Private Const APP_ERROR As Integer = -2147467008
 
 #End Region
 

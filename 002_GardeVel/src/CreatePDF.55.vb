@@ -17,7 +17,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' <summary>
     ''' Error number raised by this class for a missing database or a missing helper executable.
     ''' </summary>
-    Const APP_ERROR As Integer = -2147467008
 
 #Region "CreatePDFfromAccessReport"
     ''' <summary>

@@ -22,7 +22,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' <summary>
     ''' Error number passed to Err.Raise for the missing-database and missing-helper cases.
     ''' </summary>
-    Private Const APP_ERROR As Integer = -2147467008
 
 #End Region
 

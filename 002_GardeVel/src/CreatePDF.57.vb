@@ -14,13 +14,6 @@ Imports System.Windows.Forms
 
 Partial Public NotInheritable Class CreatePDF
 
-    'Store default printer's name
-    ''' <summary>
-    ''' Used as the PS folder when the Acrobat version is 7 or lower; the file name is appended
-    ''' directly, so the value must end with a path separator, e.g. "C:\Temp\".
-    ''' </summary>
-    Public Property TempFilePath() As String
-
 #Region " MS Access "
 
     ''' <summary>

@@ -18,7 +18,6 @@ Partial Public NotInheritable Class CreatePDF
 	''' Error number given to Err.Raise both for a missing database and for a missing helper
 	''' executable.
 	''' </summary>
-	Private Const APP_ERROR As Integer = -2147467008
 	
 	''' <summary>
 	''' Overload without job options; security is the only merge setting passed on.

@@ -13,7 +13,6 @@ Imports System.Runtime.InteropServices
 
 Partial Public NotInheritable Class CreatePDF
 
-    Private Const APP_ERROR As Integer = -2147467008
 
     ''' <summary>
     ''' Opening with a password goes through the Open dialog; otherwise the file is opened

@@ -22,7 +22,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' Error number used by every Err.Raise in this class, both for a missing database and for a
     ''' missing pdfosend.exe.
     ''' </summary>
-    Private Const APP_ERROR As Integer = -2147467008
 
     ' *****************************************************************************
     ' Procedure : CreatePDFfromMultiAccessReport

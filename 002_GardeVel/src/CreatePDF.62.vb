@@ -20,7 +20,6 @@ Imports System.Management
 Partial Public NotInheritable Class CreatePDF
 
 #Region "Declarations"
-    Private Const PDFSEND_MSG As String = "Error! Can't find file PDFOSEND.EXE. Please copy this file into the same path as PDFMCLS.DLL" & " or into your Window's System32 Directory."
 #End Region
 
 #Region "Methods"

@@ -32,7 +32,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' Error number passed to Err.Raise for the errors this class detects itself, such as a missing
     ''' input file or a missing helper.
     ''' </summary>
-    Private Const APP_ERROR = -2147467008
 
 #End Region
 

@@ -14,11 +14,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' <summary>
     ''' Raised when pdfosend.exe is in neither m_strWinSysDir nor m_strAppPath.
     ''' </summary>
-    Private Const PDFSEND_MSG As String = _
-        "Error! Can't find file PDFOSEND.EXE. " & _
-        "Please copy this file into the same path " & _
-        "as PDFMCLS.DLL or into your Window's " & _
-        "System32 Directory."
 
 #End Region
 

@@ -12,7 +12,6 @@ Partial Public NotInheritable Class CreatePDF
     '// -------------------------------------------------------------------------------------- //
     '// CONSTANTS
     '// -------------------------------------------------------------------------------------- //
-    Const APP_ERROR As Integer = -2147467008
 
     '// -------------------------------------------------------------------------------------- //
     '// VARIABLES
@@ -267,94 +266,6 @@ Partial Public NotInheritable Class CreatePDF
                 Marshal.ReleaseComObject(m_objRPT)
                 m_objRPT = Nothing
             End If
-            If m_objCR IsNot Nothing Then
-                m_objCR.CanClose()
-                Marshal.ReleaseComObject(m_objCR)
-                m_objCR = Nothing
-            End If
-        End Try
-
-    End Sub
-
-    ''' <summary>
-    ''' Same steps as the page-range overload, but the caller also chooses spooling and a job
-    ''' options file, both handed straight to BuildPDF.
-    ''' </summary>
-    Public Sub G_CreatePDFfromCrystalReport(strPDFFile As String, strCrystalReport As String, _
-                                            blnApplySecurity As Boolean, strPrinter As String, strSaveWindowCaption As String, _
-                                            lngStartPage As Integer, lngEndPage As Integer, _
-                                            blnSpoolJobs As Boolean, strJobOptionsFile As String)
-
-        If Not File.Exists(strCrystalReport) Then
-            Err.Raise(APP_ERROR, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, "File " & strCrystalReport & " does not exist.")
-            Exit Sub
-        End If
-
-        Dim m_objCR, m_objRPT As Object
-        Try
-            Dim m_objRet As Long
-            Dim m_strPSFileName As String
-
-            m_objCR = CreateObject("CrystalRuntime.Application")
-
-            m_objRPT = m_objCR.OpenReport(strCrystalReport)
-
-            If Trim(strPrinter) = vbNullString Then
-                strPrinter = PRINT_DRIVER
-            End If
-            m_objRPT.SelectPrinter("", strPrinter, "")
-
-            m_strPSFileName = TempFilePath
-            m_strPSFileName = m_strPSFileName & UniqueFileName() & ".ps"
-
-            If File.Exists(m_strPSFileName) Then
-                Kill(m_strPSFileName)
-            End If
-
-            If Trim(strSaveWindowCaption) = "" Then
-                strSaveWindowCaption = "print to file"
-            End If
-
-            If File.Exists(m_strWinSysDir & "\pdfosend.exe") Then
-                m_objRet = Shell(m_strWinSysDir & "\pdfosend.exe print to file~" & strSaveWindowCaption & "~" & m_strPSFileName & "~", AppWinStyle.Hide)
-            ElseIf File.Exists(m_strAppPath & "\pdfosend.exe") Then
-                m_objRet = Shell(m_strAppPath & "\pdfosend.exe print to file~" & strSaveWindowCaption & "~" & m_strPSFileName & "~", AppWinStyle.Hide)
-            Else
-                Err.Raise(APP_ERROR, , PDFSEND_MSG)
-            End If
-
-            ' Same bound handling as the three-argument page overload: each bound counts only when
-            ' greater than 0.
-            If lngStartPage > 0 And lngEndPage > 0 Then
-                m_objRPT.PrintOut(False, 1, False, lngStartPage, lngEndPage)
-            ElseIf lngStartPage > 0 Then
-                m_objRPT.PrintOut(False, 1, False, lngStartPage)
-            ElseIf lngEndPage > 0 Then
-                m_objRPT.PrintOut(False, 1, False, , lngEndPage)
-            Else
-                m_objRPT.PrintOut(False, 1, False)
-            End If
-
-            WaitForFileCreation(m_strPSFileName)
-
-            If File.Exists(strPDFFile) Then
-                Kill(strPDFFile)
-            End If
-
-            ' Unlike the other overloads, this call forwards strJobOptionsFile and blnSpoolJobs;
-            ' the fifth argument stays False in all four.
-            BuildPDF(m_strPSFileName, strPDFFile, strJobOptionsFile, blnApplySecurity, False, blnSpoolJobs)
-
-        Catch ex As Exception
-            ' Errors from the helper lookup, printing or BuildPDF all leave through this wrapper.
-            Throw New Exception(ex.ToString(), ex)
-        Finally
-            If m_objRPT IsNot Nothing Then
-                Marshal.ReleaseComObject(m_objRPT)
-                m_objRPT = Nothing
-            End If
-            ' Runs even when OpenReport failed, since the application object may exist without a
-            ' report.
             If m_objCR IsNot Nothing Then
                 m_objCR.CanClose()
                 Marshal.ReleaseComObject(m_objCR)

@@ -21,7 +21,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' <summary>
     ''' Error number passed to Err.Raise by every overload when the input document is missing.
     ''' </summary>
-    Private Const APP_ERROR As Integer = -2147467008
 
     ''' <summary>
     ''' Prints the whole document to the printer returned by PrinterName(), passing both passwords

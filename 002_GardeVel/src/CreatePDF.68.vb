@@ -22,7 +22,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' Error number given to Err.Raise when the input text file is missing; every public method
     ''' raises it before any Word instance is created.
     ''' </summary>
-    Private Const APP_ERROR As Integer = -2147467008
 
 
     ''' <summary>

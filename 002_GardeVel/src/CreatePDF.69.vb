@@ -22,9 +22,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' Message raised when pdfosend.exe is found in neither m_strWinSysDir nor m_strAppPath, the
     ''' only two folders the Notepad route looks in.
     ''' </summary>
-    Private Const PDFSEND_MSG As String = _
-        "Error! Can't find file PDFOSEND.EXE. Please copy this file " & _
-        "into the same path as PDFMCLS.DLL or into your Window's System32 Directory."
 
 #End Region
 

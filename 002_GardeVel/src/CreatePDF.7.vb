@@ -19,7 +19,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' <summary>
     ''' Error number raised when pdfosend.exe is found in neither searched directory.
     ''' </summary>
-    Private Const APP_ERROR As Integer = -2147467008
 
 #Region " Methods "
 

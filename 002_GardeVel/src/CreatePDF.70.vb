@@ -23,13 +23,10 @@ Partial Public NotInheritable Class CreatePDF
 	''' Error number passed to every Err.Raise here, both for a missing text file and for a missing
 	''' pdfosend.exe.
 	''' </summary>
-	Private Const APP_ERROR As Integer = -2147467008
 	''' <summary>
 	''' Message raised when pdfosend.exe is in neither m_strWinSysDir nor m_strAppPath; the Notepad
 	''' overloads start that helper before printing.
 	''' </summary>
-	Private Const PDFSEND_MSG As String = "Error! Can't find file PDFOSEND.EXE." & _
-	   " Please copy this file into the same path as PDFMCLS.DLL or into your Window's System32 Directory."
 
     ''' <summary>
     ''' Word route: prints strTextFile to the printer named by PrinterName(), writing the PostScript

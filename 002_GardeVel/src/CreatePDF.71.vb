@@ -12,7 +12,6 @@ Imports System.Runtime.InteropServices
 Partial Public NotInheritable Class CreatePDF
 
     ''' <summary>Error number used to raise errors to the caller</summary>
-    Private Const APP_ERROR As Int32 = -2147467008
 
 #Region " CreatePDFfromPowerPoint() Overloaded Methods "
 

@@ -16,7 +16,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' <summary>
     ''' Error number raised by every overload when the input presentation does not exist.
     ''' </summary>
-    Private Const APP_ERROR As Integer = -2147467008
 
     ''' <summary>
     ''' Simplest form: prints the whole presentation and passes no security, no job-options file and

@@ -13,7 +13,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' Error number given to Err.Raise when the input document is missing, with the executing
     ''' assembly's name as the error source.
     ''' </summary>
-    Private Const APP_ERROR As Integer = -2147467008
 
     ''' <summary>
     ''' Simplest form: passes an empty job-options path and False for every flag of BuildPDF.

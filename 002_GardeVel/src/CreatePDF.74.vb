@@ -17,7 +17,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' Error number passed to Err.Raise when the source document is missing; Err.Raise throws, so
     ''' the caller gets it as an exception before any application is started.
     ''' </summary>
-    Private Const APP_ERROR = -2147467008
 #End Region
 
 

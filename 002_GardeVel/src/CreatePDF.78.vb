@@ -17,7 +17,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' Error number passed unchanged to Err.Raise by SetPageZoom when the input file does not
     ''' exist.
     ''' </summary>
-    Private Const APP_ERROR As Integer = -2147467008
 
     '***********************************************************************************
     '* Procedure Name: SortOrderValidate()

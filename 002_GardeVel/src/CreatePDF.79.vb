@@ -20,7 +20,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' <summary>
     ''' Error number raised to the caller when an input file does not exist.
     ''' </summary>
-    Private Const APP_ERROR As Integer = -2147467008
 
 #End Region
 

@@ -15,7 +15,6 @@ Imports System.Threading
 Imports System.Windows.Forms
 Partial Public NotInheritable Class CreatePDF
 '------------------------------------------------
-    Private Const EXPIRE_MSG As String = "The trial version of PDF Maker Class .NET has expired. Order now from web page http://www.pdfvendor.example" & vbCrLf & "Send emails to support@pdfvendor.example"
 
     Public Delegate Sub DoneCreatingPDFEventHandler(ByVal strPDFFile As String, ByVal blnApplySecurity As Boolean)
     Public Delegate Sub DoneCreatingPSEventHandler(ByVal strPSFile As String)

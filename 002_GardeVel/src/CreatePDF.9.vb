@@ -27,7 +27,6 @@ Partial Public NotInheritable Class CreatePDF
     ''' Error number raised for this component's own failures, such as a missing PDF or a missing
     ''' helper program; the error handlers re-raise every other error with its original number.
     ''' </summary>
-    Private Const APP_ERROR As Int32 = &H80004000
 
     Private m_blnBookmarkFound As Boolean
 

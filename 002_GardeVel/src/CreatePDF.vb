@@ -10,7 +10,6 @@ Imports System.Reflection.Assembly
 
 Partial Public NotInheritable Class CreatePDF
 
-    Private Const APP_ERROR As Integer = &H80004100
     Private Const PDFSEND_MSG As String = "Error! Can't find file PDFOSEND.EXE. Please copy this file into the same path as PDFMCLS.DLL or into your Window's System32 Directory."
     Private Const EXPIRE_MSG As String = "The trial version of PDF Maker Class .NET has expired. Order now from web page http://www.pdf-vendor.example" & vbNewLine & "Send emails to sales@pdf-vendor.example"
     Private Const INCOMPATIBLE_MSG As String = "This function compatible with Acrobat 6.0 and greater."
@@ -18,12 +17,6 @@ Partial Public NotInheritable Class CreatePDF
     Private Const MAX_USES As Short = 100
     Private Const PRINT_DRIVER As String = "Generic PostScript Printer"
     Private Const EXPIRE_MSG2 As String = "Your trial version of PDF Maker Class .NET has expired. Click 'Yes' to purchase the Visual Basic .NET source code for only $199.95 or click 'No' to purchase the DLL for only $99.95."
-
-    ''' <summary>
-    ''' This is the ANSI entry point, and lpszPath is filled in place, so a caller must pass a
-    ''' string already long enough to hold the path; nFolder takes a CSIDL folder identifier.
-    ''' </summary>
-    Private Declare Function SHGetSpecialFolderPath Lib "shell32.dll" Alias "SHGetSpecialFolderPathA" (ByVal hwnd As Integer, ByVal lpszPath As String, ByVal nFolder As Short, ByVal fCreate As Boolean) As Boolean
 
     ''' <summary>
     ''' lParam is marshalled as an ANSI BSTR to match SendMessageA, and the window handle is a

@@ -15,7 +15,7 @@ Partial Public Class Document
     Public Sub AddWatermarkFromText(ByVal strText As String,
                                     ByVal blnIncludePageNo As Boolean,
                                     ByVal lngPageNoSeed As Integer,
-                                    ByVal lngAlignment As Document.AlignType,
+                                    ByVal lngAlignment As AlignType,
                                     ByVal lngFont As FontType,
                                     ByVal intTextSize As Short,
                                     ByVal varColor As Array,

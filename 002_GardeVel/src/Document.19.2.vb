@@ -115,23 +115,4 @@ Partial Public Class Document
         objActiveX.ExportAsXFDF(blnAllFields, blnNoPassword)
     End Sub
 
-    Public Sub ExportAsXFDF(ByVal blnAllFields As Boolean, ByVal blnNoPassword As Boolean, ByVal varFields As System.Array)
-        If Not IsArray(varFields) Then
-            objActiveX.ExportAsXFDF(blnAllFields, blnNoPassword)
-        Else
-            objActiveX.ExportAsXFDF(blnAllFields, blnNoPassword, varFields)
-        End If
-    End Sub
-
-    ''' <summary>
-    ''' This XFDF overload has no flags argument, so the path is the fourth argument.
-    ''' </summary>
-    Public Sub ExportAsXFDF(ByVal blnAllFields As Boolean, ByVal blnNoPassword As Boolean, ByVal varFields As System.Array, ByVal strPath As String)
-        If Not IsArray(varFields) Then
-            objActiveX.ExportAsXFDF(blnAllFields, blnNoPassword, , strPath)
-        Else
-            objActiveX.ExportAsXFDF(blnAllFields, blnNoPassword, varFields, strPath)
-        End If
-    End Sub
-
 End Class

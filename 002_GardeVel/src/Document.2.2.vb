@@ -45,55 +45,6 @@ Partial Public Class Document
         End If
     End Sub
 
-    ''' <summary>
-    ''' Ajoute un filigrane de page avec alignement
-    ''' </summary>
-    ''' <param name="strSourcePDF">Le fichier de filigrane 脿 ajouter</param>
-    ''' <param name="lngSourcePage">Num閞o de la page du fichier 脿 utiliser, de 1 脿 n.</param>
-    ''' <param name="lngStartPage">Premi鑢e page du document 脿 mettre le filigrane, de 1 脿 n.</param>
-    ''' <param name="lngEndPage">Derni鑢e page du document 脿 mettre le filigrane, de 1 脿 n.</param>
-    ''' <param name="blnOnTop">Si vrai, le filigrane sera plac頎 au-dessus de la page, sinon dessous</param>
-    ''' <param name="blnOnScreen">Si vrai, le filigrane sera visible 脿 l'臋ran dans Acrobat Reader</param>
-    ''' <param name="blnOnPrint">Si vrai, le filigrane sera visible 脿 l'imprimant de la page</param>
-    ''' <param name="intHorizAlign">Horizontal : -1 = Gauche, 0 = Centre, 1 = Droite</param>
-    ''' <param name="intVertAlign"> Vertical : -1 = Bas, 0 = Centre, 1 = Haut</param>
-    ''' <param name="intHorizValue">Distance (en pouces) par rapport au bord de la page</param>
-    ''' <param name="intVertValue">Distance (en pouces) par rapport au bord de la page</param>
-    Public Sub AddWatermarkFromFile(ByVal strSourcePDF As String, ByVal lngSourcePage As Int32, ByVal lngStartPage As Int32, ByVal lngEndPage As Int32, ByVal blnOnTop As Boolean, ByVal blnOnScreen As Boolean, ByVal blnOnPrint As Boolean, ByVal intHorizAlign As Int16, ByVal intVertAlign As Int16, ByVal intHorizValue As Int16, ByVal intVertValue As Int16)
-        If lngStartPage = 0 And lngEndPage = 0 Then
-            ' Same page conversion as the first overload, except that the vertical offset is
-            ' passed through instead of 0.
-            al.AddWatermarkFromFile(strSourcePDF, IIf(lngSourcePage > 0, lngSourcePage - 1, 0), 0, al.NumPages - 1, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, False, 1.0, False, 0, 1.0)
-        Else
-            al.AddWatermarkFromFile(strSourcePDF, IIf(lngSourcePage > 0, lngSourcePage - 1, 0), IIf(lngStartPage > 0, lngStartPage - 1, 0), IIf(lngEndPage > 0, lngEndPage - 1, al.NumPages - 1), blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, False, 1.0, False, 0, 1.0)
-        End If
-    End Sub
-
-    ''' <summary>
-    ''' Ajoute un filigrane de page avec alignement
-    ''' </summary>
-    ''' <param name="strSourcePDF">Le fichier de filigrane 脿 ajouter</param>
-    ''' <param name="lngSourcePage">Num閞o de la page du fichier 脿 utiliser, de 1 脿 n.</param>
-    ''' <param name="lngStartPage">Premi鑢e page du document 脿 mettre le filigrane, de 1 脿 n.</param>
-    ''' <param name="lngEndPage">Derni鑢e page du document 脿 mettre le filigrane, de 1 脿 n.</param>
-    ''' <param name="blnOnTop">Si vrai, le filigrane sera plac頎 au-dessus de la page, sinon dessous</param>
-    ''' <param name="blnOnScreen">Si vrai, le filigrane sera visible 脿 l'臋ran dans Acrobat Reader</param>
-    ''' <param name="blnOnPrint">Si vrai, le filigrane sera visible 脿 l'imprimant de la page</param>
-    ''' <param name="intHorizAlign">Horizontal : -1 = Gauche, 0 = Centre, 1 = Droite</param>
-    ''' <param name="intVertAlign"> Vertical : -1 = Bas, 0 = Centre, 1 = Haut</param>
-    ''' <param name="intHorizValue">Distance (en pixels) par rapport au bord de la page</param>
-    ''' <param name="intVertValue">Distance (en pixels) par rapport au bord de la page</param>
-    ''' <param name="blnPercentage">Format des pixels : False = Pixels r閑ls, True = % de la largeur du document </param> 
-    Public Sub AddWatermarkFromFile(ByVal strSourcePDF As String, ByVal lngSourcePage As Int32, ByVal lngStartPage As Int32, ByVal lngEndPage As Int32, ByVal blnOnTop As Boolean, ByVal blnOnScreen As Boolean, ByVal blnOnPrint As Boolean, ByVal intHorizAlign As Int16, ByVal intVertAlign As Int16, ByVal intHorizValue As Int16, ByVal intVertValue As Int16, ByVal blnPercentage As Boolean)
-        If lngStartPage = 0 And lngEndPage = 0 Then
-            ' The percentage flag is the only added argument. The trailing values stay the same as
-            ' in the other overloads.
-            al.AddWatermarkFromFile(strSourcePDF, IIf(lngSourcePage > 0, lngSourcePage - 1, 0), 0, al.NumPages - 1, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, 1.0, False, 0, 1.0)
-        Else
-            al.AddWatermarkFromFile(strSourcePDF, IIf(lngSourcePage > 0, lngSourcePage - 1, 0), IIf(lngStartPage > 0, lngStartPage - 1, 0), IIf(lngEndPage > 0, lngEndPage - 1, al.NumPages - 1), blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, 1.0, False, 0, 1.0)
-        End If
-    End Sub
-
 #End Region
 
 End Class

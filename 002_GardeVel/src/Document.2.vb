@@ -9,7 +9,6 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
 Imports VB = Microsoft.VisualBasic
 Partial Public Class Document
 	
-    Dim d As Boolean
 
     ''' <summary>
     ''' Places the watermark with horizontal and vertical alignment both 1 and both offsets 0.
@@ -46,18 +45,6 @@ Partial Public Class Document
             jso.AddWatermarkFromFile(strSourcePDF, IIf((lngSourcePage > 0), lngSourcePage - 1, 0), 0, jso.NumPages - 1, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, 0, 0, False, 1.0, False, 0, 1.0)
         Else
             jso.AddWatermarkFromFile(strSourcePDF, IIf((lngSourcePage > 0), lngSourcePage - 1, 0), IIf((lngStartPage > 0), lngStartPage - 1, 0), IIf((lngEndPage > 0), lngEndPage - 1, jso.NumPages - 1), blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, 0, 0, False, 1.0, False, 0, 1.0)
-        End If
-    End Sub
-
-    ''' <summary>
-    ''' Adds intHorizValue as the horizontal offset while the vertical offset stays 0; the trailing
-    ''' arguments keep the same fixed values as in the other overloads.
-    ''' </summary>
-    Public Sub AddWatermarkFromFile(ByVal strSourcePDF As String, ByVal lngSourcePage As Integer, ByVal lngStartPage As Integer, ByVal lngEndPage As Integer, ByVal blnOnTop As Boolean, ByVal blnOnScreen As Boolean, ByVal blnOnPrint As Boolean, ByVal intHorizAlign As Short, ByVal intVertAlign As Short, ByVal intHorizValue As Short)
-        If lngStartPage = 0 And lngEndPage = 0 Then
-            jso.AddWatermarkFromFile(strSourcePDF, IIf((lngSourcePage > 0), lngSourcePage - 1, 0), 0, jso.NumPages - 1, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, 0, False, 1.0, False, 0, 1.0)
-        Else
-            jso.AddWatermarkFromFile(strSourcePDF, IIf((lngSourcePage > 0), lngSourcePage - 1, 0), IIf((lngStartPage > 0), lngStartPage - 1, 0), IIf((lngEndPage > 0), lngEndPage - 1, jso.NumPages - 1), blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, 0, False, 1.0, False, 0, 1.0)
         End If
     End Sub
 

@@ -1,16 +1,6 @@
 Partial Public Class Document
 
 #Region "Methods"
-    Public Sub ExportAsXFDF(ByVal blnAllFields As Boolean, ByVal blnNoPassword As Boolean, ByVal varFields As Array, ByVal strPath As String, ByVal blnAnnotations As Boolean)
-        ' If the array is Nothing, IsArray fails, so the fields argument is left out rather than
-        ' passed as Nothing.
-        If Not IsArray(varFields) Then
-            al.ExportAsXFDF(blnAllFields, blnNoPassword, , strPath, blnAnnotations)
-        Else
-            al.ExportAsXFDF(blnAllFields, blnNoPassword, varFields, strPath, blnAnnotations)
-        End If
-    End Sub
-
     Public Sub ExportAsText()
         al.ExportAsText()
     End Sub
@@ -19,44 +9,12 @@ Partial Public Class Document
         al.ExportAsText(blnNoPassword)
     End Sub
 
-    Public Sub ExportAsText(ByVal blnNoPassword As Boolean, ByVal varFields As Array)
-        If Not IsArray(varFields) Then
-            al.ExportAsText(blnNoPassword)
-        Else
-            al.ExportAsText(blnNoPassword, varFields)
-        End If
-    End Sub
-
-    Public Sub ExportAsText(ByVal blnNoPassword As Boolean, ByVal varFields As Array, ByVal strPath As String)
-        If Not IsArray(varFields) Then
-            al.ExportAsText(blnNoPassword, , strPath)
-        Else
-            al.ExportAsText(blnNoPassword, varFields, strPath)
-        End If
-    End Sub
-
     Public Sub ExportDataObject(ByVal strName As String, ByVal strPath As String, ByVal blnAllowAuthorization As Boolean)
         al.ExportDataObject(strName, strPath, blnAllowAuthorization, 0)
     End Sub
 
     Public Sub ExportXFAData(ByVal strPath As String, ByVal blnXDP As Boolean)
         al.ExportXFAData(strPath, blnXDP)
-    End Sub
-
-    Public Sub ExtractPages(ByVal strPath As String)
-        al.ExtractPages(0, al.NumPages - 1, strPath)
-    End Sub
-
-    ''' <summary>
-    ''' The start page is 1-based, and 0 means the first page, so 0 and 1 give the same range.
-    ''' </summary>
-    Public Sub ExtractPages(ByVal strPath As String, ByVal lngStartPage As Integer)
-        If lngStartPage = 0 Then
-            al.ExtractPages(0, al.NumPages - 1, strPath)
-        Else
-            al.ExtractPages(lngStartPage - 1, al.NumPages - 1, strPath)
-        End If
-
     End Sub
 
     ''' <summary>

@@ -20,76 +20,13 @@ Partial Public Class Document
 #End Region
 
 #Region " RemoveAnnotations "
-    Public Function RemoveAnnotations() As Integer
-        On Error GoTo ErrorHandler
-        al.syncAnnotScan()
-        Dim objA As Object = al.getAnnots()
-        ' The function's own return value is the loop counter. When the loop completes, it holds
-        ' UBound + 1, which is the number of annotations destroyed. With 3 annotations, indices 0
-        ' to 2 are destroyed and 3 is returned.
-        For RemoveAnnotations = 0 To UBound(objA)
-            objA(RemoveAnnotations).destroy()
-        Next
-    Exit Function
-ErrorHandler:
-        RemoveAnnotations = -1
-        ' The error is raised again with this assembly's name as the source, so the caller gets
-        ' the original number and description.
-        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description)
-    End Function
-
-    Public Function RemoveAnnotations(ByVal lngPage As Integer) As Integer
-        On Error GoTo ErrorHandler
-        al.syncAnnotScan()
-        Dim objA As Object
-        ' A page of 0 or less falls back to the annotations of all pages.
-        If (lngPage > 0) Then
-            objA = al.getAnnots(lngPage - 1)
-        Else
-            objA = al.getAnnots()
-        End If
-        For RemoveAnnotations = 0 To UBound(objA)
-            objA(RemoveAnnotations).destroy()
-        Next
-    Exit Function
-ErrorHandler:
-        RemoveAnnotations = -1
-        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description)
-    End Function
 #End Region
 
 #Region " RemoveBookmark "
-    Public Function RemoveBookmark() As Integer
-        On Error GoTo ErrorHandler
-        Dim objBookmark As Object = al.BookMarkRoot
-        Return RemoveBookmarkItems(objBookmark, "", False, False, False)
-ErrorHandler:
-        RemoveBookmark = -1
-        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description)
-    End Function
-
     Public Function RemoveBookmark(ByVal strBookmark As String) As Integer
         On Error GoTo ErrorHandler
         Dim objBookmark As Object = al.BookMarkRoot
         Return RemoveBookmarkItems(objBookmark, strBookmark, False, False, False)
-ErrorHandler:
-        RemoveBookmark = -1
-        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description)
-    End Function
-
-    Public Function RemoveBookmark(ByVal strBookmark As String, ByVal blnCaseSensitive As Boolean) As Integer
-        On Error GoTo ErrorHandler
-        Dim objBookmark As Object = al.BookMarkRoot
-        Return RemoveBookmarkItems(objBookmark, strBookmark, blnCaseSensitive, False, False)
-ErrorHandler:
-        RemoveBookmark = -1
-        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description)
-    End Function
-
-    Public Function RemoveBookmark(ByVal strBookmark As String, ByVal blnCaseSensitive As Boolean, ByVal blnWholeWord As Boolean) As Integer
-        On Error GoTo ErrorHandler
-        Dim objBookmark As Object = al.BookMarkRoot
-        Return RemoveBookmarkItems(objBookmark, strBookmark, blnCaseSensitive, blnWholeWord, False)
 ErrorHandler:
         RemoveBookmark = -1
         Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description)
@@ -178,21 +115,10 @@ ErrorHandler:
 #End Region
 
 #Region " RemoveThumbnails "
-    Public Sub RemoveThumbnails()
-        al.RemoveThumbnails()
-    End Sub
     Public Sub RemoveThumbnails(ByVal lngStartPage As Integer)
         ' A start of 0 or less begins at the first page, and the range always runs to the last
         ' page.
         al.RemoveThumbnails(IIf(lngStartPage > 0, lngStartPage - 1, 0), al.NumPages - 1)
-    End Sub
-    Public Sub RemoveThumbnails(ByVal lngStartPage As Integer, ByVal lngEndPage As Integer)
-        ' When both pages are 0, the call without a range is used for the whole document.
-        If lngStartPage = 0 And lngEndPage = 0 Then
-            al.RemoveThumbnails()
-        Else
-            al.RemoveThumbnails(IIf(lngStartPage > 0, lngStartPage - 1, 0), IIf(lngEndPage > 0, lngEndPage - 1, al.NumPages - 1))
-        End If
     End Sub
 #End Region
 
@@ -226,11 +152,6 @@ ErrorHandler:
         al.ReplacePages(0, strSourcePDF)
     End Sub
 
-    Public Sub ReplacePages(ByVal strSourcePDF As String, ByVal lngReplaceStartPage As Integer)
-        ' Converts to 0-based; a value of 0 or less is passed through unchanged.
-        If lngReplaceStartPage > 0 Then lngReplaceStartPage -= 1
-        al.ReplacePages(lngReplaceStartPage, strSourcePDF)
-    End Sub
 #End Region
 
 End Class

@@ -21,27 +21,6 @@ Partial Public Class Document
     'Sets all bookmarks that match the given name to the specified color
     '-------------------------------------------------------------------------
 	
-	Public Function SetBookmarkColor(ByVal varColor As System.Array, ByVal strBookmark As String, ByVal blnCaseSensitive As Boolean, ByVal blnWholeWord As Boolean, ByVal blnSearchAll As Boolean) As Integer
-		
-		On Error GoTo ErrorHandler
-		
-		' A colour that is not an array returns -1 before any bookmark is touched.
-		If Not IsArray(varColor) Then
-			Return -1
-		End If
-
-        Dim cnBMs As Object = cnBookmarks.rootBookmark
-
-        Return SetBookMrkClr(cnBMs, varColor, strBookmark, blnCaseSensitive, blnWholeWord, blnSearchAll)
-		
-ErrorHandler: 
-		' Only reached on an error, because Return ends the normal path. The error is then
-		' re-raised with the assembly name as its source, so the caller gets an exception rather
-		' than -2.
-		SetBookmarkColor = -2
-        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description) ' do not translate
-	End Function
-
 
     ''' <summary>
     ''' Running count shared by the whole recursion. Each call returns it and then zeroes it, and
@@ -117,70 +96,6 @@ ContCont:
 
     Dim globalBMNumberRenm As Integer
 
-    ''' <summary>
-    ''' With the defaults, a blank name and no search-all, only the first root-level bookmark is
-    ''' renamed, since the loop exits before descending.
-    ''' </summary>
-    Public Function SetBookmarkName(ByVal strName As String) As Integer
-
-        On Error GoTo ErrorHandler
-
-        Dim cnBMs As Object = cnBookmarks.rootBookmark
-
-        Return SetBookMrkNm(cnBMs, strName)
-ErrorHandler:
-        SetBookmarkName = -1
-        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description) ' do not translate
-    End Function
-
-    Public Function SetBookmarkName(ByVal strName As String, ByVal strBookmark As String) As Integer
-
-        On Error GoTo ErrorHandler
-
-        Dim cnBMs As Object = cnBookmarks.rootBookmark
-
-        Return SetBookMrkNm(cnBMs, strName, strBookmark)
-ErrorHandler:
-        SetBookmarkName = -1
-        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description) ' do not translate
-    End Function
-
-    Public Function SetBookmarkName(ByVal strName As String, ByVal strBookmark As String, ByVal blnCaseSensitive As Boolean) As Integer
-
-        On Error GoTo ErrorHandler
-
-        Dim cnBMs As Object = cnBookmarks.rootBookmark
-
-        Return SetBookMrkNm(cnBMs, strName, strBookmark, blnCaseSensitive)
-ErrorHandler:
-        SetBookmarkName = -1
-        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description) ' do not translate
-    End Function
-
-    Public Function SetBookmarkName(ByVal strName As String, ByVal strBookmark As String, ByVal blnCaseSensitive As Boolean, ByVal blnWholeWord As Boolean) As Integer
-
-        On Error GoTo ErrorHandler
-
-        Dim cnBMs As Object = cnBookmarks.rootBookmark
-
-        Return SetBookMrkNm(cnBMs, strName, strBookmark, blnCaseSensitive, blnWholeWord)
-ErrorHandler:
-        SetBookmarkName = -1
-        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description) ' do not translate
-    End Function
-
-    Public Function SetBookmarkName(ByVal strName As String, ByVal strBookmark As String, ByVal blnCaseSensitive As Boolean, ByVal blnWholeWord As Boolean, ByVal blnSearchAll As Boolean) As Integer
-
-        On Error GoTo ErrorHandler
-
-        Dim cnBMs As Object = cnBookmarks.rootBookmark
-
-        Return SetBookMrkNm(cnBMs, strName, strBookmark, blnCaseSensitive, blnWholeWord, blnSearchAll)
-ErrorHandler:
-        SetBookmarkName = -1
-        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description) ' do not translate
-    End Function
-
 
     ''' <summary>
     ''' The optional defaults are what the shorter SetBookmarkName overloads rely on.
@@ -238,79 +153,6 @@ ContRen:
 
     End Function
 
-    Public Function SetBookmarkStyle(ByVal lngStyle As BookmarkStyleType) As Integer
-
-        On Error GoTo ErrorHandler
-
-        ' An out-of-range style falls back to Normal instead of failing.
-        If lngStyle < BookmarkStyleType.pdoBookmarkNormal Or lngStyle > BookmarkStyleType.pdoBookmarkBoldItalic Then
-            lngStyle = BookmarkStyleType.pdoBookmarkNormal
-        End If
-
-        Dim cnBMs As Object = cnBookmarks.rootBookmark
-
-        Return SetBookMrkStyle(cnBMs, lngStyle)
-ErrorHandler:
-        SetBookmarkStyle = -1
-        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description) ' do not translate
-    End Function
-
-    Public Function SetBookmarkStyle(ByVal lngStyle As BookmarkStyleType, ByVal strBookmark As String) As Integer
-
-        On Error GoTo ErrorHandler
-
-        If lngStyle < BookmarkStyleType.pdoBookmarkNormal Or lngStyle > BookmarkStyleType.pdoBookmarkBoldItalic Then
-            lngStyle = BookmarkStyleType.pdoBookmarkNormal
-        End If
-        Dim cnBMs As Object = cnBookmarks.rootBookmark
-        Return SetBookMrkStyle(cnBMs, lngStyle, strBookmark)
-ErrorHandler:
-        SetBookmarkStyle = -1
-        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description) ' do not translate
-    End Function
-
-    Public Function SetBookmarkStyle(ByVal lngStyle As BookmarkStyleType, ByVal strBookmark As String, ByVal blnCaseSensitive As Boolean) As Integer
-
-        On Error GoTo ErrorHandler
-
-        If lngStyle < BookmarkStyleType.pdoBookmarkNormal Or lngStyle > BookmarkStyleType.pdoBookmarkBoldItalic Then
-            lngStyle = BookmarkStyleType.pdoBookmarkNormal
-        End If
-        Dim cnBMs As Object = cnBookmarks.rootBookmark
-        Return SetBookMrkStyle(cnBMs, lngStyle, strBookmark, blnCaseSensitive)
-ErrorHandler:
-        SetBookmarkStyle = -1
-        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description) ' do not translate
-    End Function
-
-    Public Function SetBookmarkStyle(ByVal lngStyle As BookmarkStyleType, ByVal strBookmark As String, ByVal blnCaseSensitive As Boolean, ByVal blnWholeWord As Boolean) As Integer
-
-        On Error GoTo ErrorHandler
-
-        If lngStyle < BookmarkStyleType.pdoBookmarkNormal Or lngStyle > BookmarkStyleType.pdoBookmarkBoldItalic Then
-            lngStyle = BookmarkStyleType.pdoBookmarkNormal
-        End If
-        Dim cnBMs As Object = cnBookmarks.rootBookmark
-        Return SetBookMrkStyle(cnBMs, lngStyle, strBookmark, blnCaseSensitive, blnWholeWord)
-ErrorHandler:
-        SetBookmarkStyle = -1
-        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description) ' do not translate
-    End Function
-
-    Public Function SetBookmarkStyle(ByVal lngStyle As BookmarkStyleType, ByVal strBookmark As String, ByVal blnCaseSensitive As Boolean, ByVal blnWholeWord As Boolean, ByVal blnSearchAll As Boolean) As Integer
-
-        On Error GoTo ErrorHandler
-
-        If lngStyle < BookmarkStyleType.pdoBookmarkNormal Or lngStyle > BookmarkStyleType.pdoBookmarkBoldItalic Then
-            lngStyle = BookmarkStyleType.pdoBookmarkNormal
-        End If
-        Dim cnBMs As Object = cnBookmarks.rootBookmark
-        Return SetBookMrkStyle(cnBMs, lngStyle, strBookmark, blnCaseSensitive, blnWholeWord, blnSearchAll)
-ErrorHandler:
-        SetBookmarkStyle = -1
-        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description) ' do not translate
-    End Function
-
     Dim globalBMNumberStyle As Integer
     Private Function SetBookMrkStyle(ByRef cnBMs As Object, ByVal lngStyle As Short, Optional ByRef strBookmark As String = "", Optional ByRef blnCaseSensitive As Boolean = False, Optional ByRef blnWholeWord As Boolean = False, Optional ByRef blnSearchAll As Boolean = False) As Integer
 
@@ -364,15 +206,4 @@ ContSt:
 
     End Function
 
-    Public Function SetBookmarkExpanded(ByVal blnExpand As Boolean) As Integer
-
-        On Error GoTo ErrorHandler
-
-        Dim cnBMs As Object = cnBookmarks.rootBookmark
-
-        Return SetBookmarkExpand(cnBMs, blnExpand)
-ErrorHandler:
-        SetBookmarkExpanded = -1
-        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description) ' do not translate
-    End Function
 End Class

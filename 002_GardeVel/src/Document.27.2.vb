@@ -46,30 +46,6 @@ Partial Public Class Document
 
     End Function
 
-    Public Function SetBookmarkProperty(ByVal varColor As System.Array, _
-                                        ByVal lngStyle As BookmarkStyleType, _
-                                        ByVal intLevel As Int16) As Int32
-
-        On Error GoTo Err_Handler
-
-        ' Returns -1 without touching the bookmarks when varColor is not an array.
-        If Not IsArray(varColor) Then
-            SetBookmarkProperty = -1
-            Exit Function
-        End If
-
-        ' The parentheses pass BookMarkRoot by value, so the ByRef parameter cannot write back to
-        ' the document property.
-        SetBookmarkProperty = Me.ApplyBookmarkStyle((doc.BookMarkRoot), varColor, lngStyle, intLevel)
-        Exit Function
-
-Err_Handler:
-        SetBookmarkProperty = -2
-        ' Re-raises the original error, with this assembly's name as the source.
-        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, Err.Description)
-
-    End Function
-
     ''' <summary>
     ''' bookmarkLevel counts depth from the root. The root's direct children are level 1, so
     ''' intLevel 2 styles only the grandchildren.
@@ -189,99 +165,6 @@ Err_Handler:
     Public Sub SetDocumentAction(ByVal lngTrigger As DocumentTriggerType, ByVal strAction As String)
 
         doc.setAction(GetDocumentTrigger(lngTrigger), strAction)
-
-    End Sub
-
-    Public Sub SetFreeTextAnnotProperties(ByVal strName As String, ByVal lngPage As Int32, _
-                                           ByVal fldt As FreeTextAnnotType)
-
-        Dim frmtAnnot As Object, varProp As Object
-
-        On Error Resume Next
-        ' Converts the 1-based page to the 0-based index GetAnnot takes. Because of On Error
-        ' Resume Next, a missing annotation skips every step silently.
-        frmtAnnot = doc.GetAnnot(lngPage - 1, strName)
-        ' Contents is written and applied in its own setProps pass before the remaining
-        ' properties.
-        varProp = frmtAnnot.getProps
-        varProp.Delay = True
-        varProp.contents = fldt.contents
-        varProp.Delay = False
-        frmtAnnot.setProps(varProp)
-
-        varProp = frmtAnnot.getProps
-        varProp.Delay = True
-        varProp.Name = fldt.Name
-        varProp.Alignment = fldt.Alignment
-        varProp.StrokeColor = fldt.StrokeColor
-        varProp.FillColor = fldt.FillColor
-        varProp.TextFont = fldt.TextFont
-        varProp.TextSize = fldt.TextSize
-        varProp.page = fldt.page
-        varProp.Rect = fldt.Rect
-        varProp.author = fldt.author
-        varProp.Subject = fldt.Subject
-        varProp.Width = fldt.Width
-        varProp.Lock = fldt.Locked
-        varProp.ReadOnly = fldt.Read_Only
-        varProp.Rotate = fldt.Rotate
-        varProp.Delay = False
-        frmtAnnot.setProps(varProp)
-
-    End Sub
-    Public Sub SetPageAction(ByVal lngPage As Int32, ByVal lngTrigger As PageTriggerType, ByVal strAction As String)
-
-        ' Positive pages are converted from 1-based to 0-based. Zero or negative values pass
-        ' unchanged.
-        doc.SetPageAction(IIf(lngPage > 0, lngPage - 1, lngPage), GetPageTrigger(lngTrigger), strAction)
-
-    End Sub
-
-    Public Sub SetPageLabels(ByVal lngStartPage As Int32, _
-                                  ByVal lngPageNumberStyle As PageNumberStyleType, _
-                                  ByVal strPageNumberPrefix As String, _
-                                  ByVal lngFirstPageNumber As Int32)
-
-        On Error GoTo Err_Handler
-
-        Dim strStyle As String, strLabels(2) As Object
-
-        Select Case lngPageNumberStyle
-            Case PageNumberStyleType.pdoDecimalNumber
-                strStyle = "D"
-            Case PageNumberStyleType.pdoRomanNumeralUpperCase
-                strStyle = "R"
-            Case PageNumberStyleType.pdoRomanNumeralLowerCase
-                strStyle = "r"
-            Case PageNumberStyleType.pdoAlphaNumericUpperCase
-                strStyle = "A"
-            Case PageNumberStyleType.pdoAlphaNumericLowerCase
-                strStyle = "a"
-            Case PageNumberStyleType.pdoNoNumber
-                strStyle = ""
-            ' Unknown styles fall back to decimal numbering.
-            Case Else
-                strStyle = "D"
-        End Select
-
-        If strStyle = "" Then
-            ' With no numbering style, only the start index is passed. A start page of 0 or less
-            ' maps to the first page.
-            doc.SetPageLabels(IIf(lngStartPage > 0, lngStartPage - 1, 0))
-            Exit Sub
-        End If
-
-        ' For example, style "r", prefix "" and first number 1 produce i, ii, iii from the start
-        ' page.
-        strLabels(0) = strStyle
-        strLabels(1) = strPageNumberPrefix
-        strLabels(2) = lngFirstPageNumber
-        doc.SetPageLabels(IIf(lngStartPage > 0, lngStartPage - 1, 0), strLabels)
-
-        Exit Sub
-
-Err_Handler:
-        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, Err.Description)
 
     End Sub
 

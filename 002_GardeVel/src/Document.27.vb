@@ -41,27 +41,27 @@ Partial Public Class Document
                       ByVal lngPage As Integer, _
                       ByVal varCoords As System.Array, _
                       ByVal varValues As System.Array, _
-             Optional ByVal lngBorder As FieldBorderType = FieldBorderType.pdoBorder_Solid, _
+             Optional ByVal lngBorder As FieldBorderType = FieldBorderType.pdoFieldBorderSolid, _
              Optional ByVal blnCommitOnSelChange As Boolean = False, _
              Optional ByVal intCalcOrderIndex As Short = 0, _
              Optional ByVal strDefaultValue As String = "", _
              Optional ByVal blnEditable As Boolean = True, _
-             Optional ByVal lngFieldDisplay As FieldDisplayType = FieldDisplayType.pdoDisplay_visible, _
+             Optional ByVal lngFieldDisplay As FieldDisplayType = FieldDisplayType.pdoFieldDisplayVisible, _
              Optional ByVal blnDoNotSpellCheck As Boolean = False, _
              Optional ByVal varFillColor As System.Array = Nothing, _
-             Optional ByVal intLineWidth As FieldLineWidthType = FieldLineWidthType.pdoThin, _
+             Optional ByVal intLineWidth As FieldLineWidthType = FieldLineWidthType.pdoFieldLineWidthThin, _
              Optional ByVal blnReadOnly As Boolean = False, _
              Optional ByVal blnRequired As Boolean = False, _
              Optional ByVal varColor As System.Array = Nothing, _
              Optional ByVal strSubmitName As String = "", _
              Optional ByVal varTextColor As System.Array = Nothing, _
-             Optional ByVal lngFont As FontType = FontType.pdoFont_Helvetica, _
+             Optional ByVal lngFont As FontType = FontType.pdoHelvetica, _
              Optional ByVal intTextSize As Short = 0, _
              Optional ByVal strToolTipText As String = "", _
              Optional ByVal VarValue As Object = Nothing, _
              Optional ByVal lngTrigger As FieldTriggerType = FieldTriggerType.pdoNone, _
              Optional ByVal strAction As String = "", _
-             Optional ByVal lngRotation As RotationType = RotationType.pdoRotate_Normal, _
+             Optional ByVal lngRotation As RotationType = RotationType.pdo__0, _
              Optional ByVal varExportValues As Object = Nothing)
 
         ' Late-bound field returned by addField; every later property set goes through it, so a

@@ -6,20 +6,6 @@ Partial Public Class Document
 
     '---------------------------END---------PDFmax-FUNCTIONS---------------------------------
 
-    ' The required property of the form field
-    Public Sub SetRequired(ByVal blnRequired As Boolean)
-        ' A field that cannot be read or set is skipped, and the loop goes on with the next
-        ' one.
-        On Error Resume Next
-
-        Dim i As Short, strField As String
-
-        For i = 0 To al.NumFields - 1
-            strField = al.GetNthFieldName(i)
-            al.GetField(strField).Required = blnRequired
-        Next
-    End Sub
-
     ' Get/set required property of form fields
     ' objFields is array with filed names or string with field name.
     Public Sub SetRequired(ByVal blnRequired As Boolean, ByVal objFields As Object, ByVal lngLock As LockType)
@@ -92,59 +78,6 @@ Partial Public Class Document
 
     End Sub
 
-    'Set text annotation properties
-    Public Sub SetTextAnnotProperties(ByVal strName As String, ByVal lngPage As Integer, ByVal fldt As TextAnnotType)
-        On Error Resume Next
-        Dim annot As Object
-        Dim tmpAnnot As Object
-        annot = al.GetPageAnnot(lngPage - 1, strName)
-        tmpAnnot = annot.Props
-        ' A failed annotation lookup or Props read clears al and raises the error again with
-        ' this assembly's name as its source, before any property is written.
-        If Err.Number Then
-            al = Nothing
-            Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description)
-            Exit Sub
-        End If
-
-        ' Delay is set True before each batch of writes and False again before the batch is
-        ' assigned back to annot.Props.
-        tmpAnnot.Delay = True
-        tmpAnnot.contents = fldt.contents
-
-        tmpAnnot.Delay = False
-        ' The contents are stored on their own first. Props is then read again, so the second
-        ' batch starts from the values stored here.
-        annot.Props = tmpAnnot
-
-        tmpAnnot = annot.Props
-        tmpAnnot.Delay = True
-
-        tmpAnnot.Name = fldt.Name
-        tmpAnnot.State = fldt.State
-        tmpAnnot.page = fldt.page
-        tmpAnnot.Point = fldt.Point
-        tmpAnnot.PopupRect = fldt.PopupRect
-        tmpAnnot.author = fldt.author
-        tmpAnnot.Subject = fldt.Subject
-        tmpAnnot.NoteIcon = fldt.NoteIcon
-        tmpAnnot.StrokeColor = fldt.StrokeColor
-        tmpAnnot.PopupOpen = fldt.PopupOpen
-        tmpAnnot.Width = fldt.Width
-        tmpAnnot.Locked = fldt.Locked
-        tmpAnnot.Read_Only = fldt.Read_Only
-
-        tmpAnnot.Delay = False
-
-        annot.Props = tmpAnnot
-    End Sub
-    'Sounds in the Document
-    Public ReadOnly Property Sounds() As System.Array
-        Get
-            Sounds = al.Sounds
-        End Get
-    End Property
-
     'Add Page From Template collection
     Public Sub SpawnPageFromTemplate(ByVal strTemplate As String)
         ' Uses page index 0, with field renaming and page overlay both on.
@@ -160,10 +93,6 @@ Partial Public Class Document
 
     Public Sub SpawnPageFromTemplate(ByVal strTemplate As String, ByVal lngPage As Integer, ByVal blnRenameFields As Boolean)
         al.SpawnPageFromTemplate(strTemplate, IIf(lngPage > 0, lngPage - 1, lngPage), blnRenameFields, True)
-    End Sub
-
-    Public Sub SpawnPageFromTemplate(ByVal strTemplate As String, ByVal lngPage As Integer, ByVal blnRenameFields As Boolean, ByVal blnOverlayPage As Boolean)
-        al.SpawnPageFromTemplate(strTemplate, IIf(lngPage > 0, lngPage - 1, lngPage), blnRenameFields, blnOverlayPage)
     End Sub
 
 End Class

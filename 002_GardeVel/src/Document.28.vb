@@ -10,7 +10,6 @@ Partial Public Class Document
     ''' Scripting object of the open document; every call in both creators goes through it, so it
     ''' must be set before either creator is used.
     ''' </summary>
-    Dim jso As Object
 
 
 #If CONFIG <> "Lite" Then

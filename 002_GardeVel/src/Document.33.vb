@@ -38,14 +38,6 @@ Partial Public Class Document
 		End If
 	End Sub
 	
-	Public Sub ExportAsText()
-		jso.ExportAsText()
-	End Sub
-	
-	Public Sub ExportAsText(ByVal blnNoPassword As Boolean)
-		jso.ExportAsText(blnNoPassword)
-	End Sub
-	
 	Public Sub ExportAsText(ByVal blnNoPassword As Boolean, ByVal varFields As System.Array)
 		If Not IsArray(varFields) Then
 			jso.ExportAsText(blnNoPassword)
@@ -60,14 +52,6 @@ Partial Public Class Document
 		Else
 			jso.ExportAsText(blnNoPassword, varFields, strPath)
 		End If
-	End Sub
-	
-	Public Sub ExportDataObject(ByVal strName As String, ByVal strPath As String, ByVal blnAllowAuthorization As Boolean)
-		jso.ExportDataObject(strName, strPath, blnAllowAuthorization, 0)
-	End Sub
-	
-	Public Sub ExportXFAData(ByVal strPath As String, ByVal blnXDP As Boolean)
-		jso.ExportXFAData(strPath, blnXDP)
 	End Sub
 	
 	Public Sub ExtractPages(ByVal strPath As String)
@@ -86,24 +70,4 @@ Partial Public Class Document
 		End If
 	End Sub
 	
-	Public Sub ExtractPages(ByVal strPath As String, ByVal lngStartPage As Integer, ByVal lngEndPage As Integer)
-		' A zero bound is open-ended: start 0 and end 5 give indexes 0 to 4, while start 2 and end
-		' 0 give 1 to NumPages - 1.
-		If lngStartPage = 0 And lngEndPage = 0 Then
-			jso.ExtractPages(0, jso.NumPages - 1, strPath)
-		ElseIf lngStartPage = 0 Then 
-			jso.ExtractPages(0, lngEndPage - 1, strPath)
-		ElseIf lngEndPage = 0 Then 
-			jso.ExtractPages(lngStartPage - 1, jso.NumPages - 1, strPath)
-		Else
-			jso.ExtractPages(lngStartPage - 1, lngEndPage - 1, strPath)
-		End If
-	End Sub
-	
-	Public ReadOnly Property FileSize() As Integer
-		Get
-			' The value comes from a late-bound property and is converted to Integer at run time.
-			FileSize = jso.FileSize
-		End Get
-	End Property
 End Class

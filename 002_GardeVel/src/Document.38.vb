@@ -167,44 +167,6 @@ HandleErr:
                 GetPageTrigger = "Open"
         End Select
     End Function
-    Public Function GetTextAnnotProperties(ByVal strName As String, ByVal lngPage As Integer) As TextAnnotType
-        On Error Resume Next
-
-        Dim val As Object
-        Dim objJSAnnot As Object
-
-        val = jso.GetAnnot(lngPage - 1, strName)
-
-        objJSAnnot = val
-        val = objJSAnnot.getProps
-
-        If Err.Number <> 0 Then
-            jso = Nothing
-            GetTextAnnotProperties = Nothing
-            Err.Raise(Err.Number, Assembly.GetExecutingAssembly().GetName().Name, Err.Description)
-            Exit Function
-        End If
-
-        GetTextAnnotProperties.Name = CStr(val.Name)
-        GetTextAnnotProperties.contents = CStr(val.contents)
-        ' Same lookup and error handling as the free-text reader, but with the text-note fields
-        ' State, Point, PopupRect, NoteIcon and PopupOpen in place of alignment, font and
-        ' rectangle.
-        GetTextAnnotProperties.State = CShort(val.State)
-        GetTextAnnotProperties.page = CShort(val.page)
-        GetTextAnnotProperties.Point = val.Point
-        GetTextAnnotProperties.PopupRect = val.PopupRect
-        GetTextAnnotProperties.author = CStr(val.author)
-        GetTextAnnotProperties.Subject = CStr(val.Subject)
-        GetTextAnnotProperties.NoteIcon = CStr(val.NoteIcon)
-        GetTextAnnotProperties.StrokeColor = val.StrokeColor
-        GetTextAnnotProperties.PopupOpen = CBool(val.PopupOpen)
-        GetTextAnnotProperties.Width = CShort(val.Width)
-        GetTextAnnotProperties.Locked = CBool(val.Lock)
-        GetTextAnnotProperties.Read_Only = CBool(val.ReadOnly)
-
-    End Function
-
     Public Function GetTextCoordinates(ByVal strFindText As String) As System.Array
         On Error GoTo HandleErr
 

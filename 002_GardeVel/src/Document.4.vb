@@ -41,10 +41,10 @@ Partial Public Class Document
     ByVal blnOnTop As [Boolean], _
     ByVal blnOnScreen As Boolean, _
     ByVal blnOnPrint As [Boolean], _
-    ByVal intHorizAlign As [Short], _
-    ByVal intVertAlign As [Short], _
-    ByVal intHorizValue As [Short], _
-    ByVal intVertValue As [Short], _
+    ByVal intHorizAlign As Short, _
+    ByVal intVertAlign As Short, _
+    ByVal intHorizValue As Short, _
+    ByVal intVertValue As Short, _
     ByVal blnPercentage As [Boolean], _
     ByVal sngScale As [Single], _
     ByVal blnFixedPrint As [Boolean])
@@ -96,14 +96,14 @@ Partial Public Class Document
     ByVal blnOnTop As [Boolean], _
     ByVal blnOnScreen As Boolean, _
     ByVal blnOnPrint As [Boolean], _
-    ByVal intHorizAlign As [Short], _
-    ByVal intVertAlign As [Short], _
-    ByVal intHorizValue As [Short], _
-    ByVal intVertValue As [Short], _
+    ByVal intHorizAlign As Short, _
+    ByVal intVertAlign As Short, _
+    ByVal intHorizValue As Short, _
+    ByVal intVertValue As Short, _
     ByVal blnPercentage As [Boolean], _
     ByVal sngScale As [Single], _
     ByVal blnFixedPrint As [Boolean], _
-    ByVal intRotation As [Short])
+    ByVal intRotation As Short)
         ' Page range selection is the same as in the first overload, and only the rotation now
         ' comes from the caller.
         If lngStartPage = 0 And lngEndPage = 0 Then
@@ -145,14 +145,14 @@ Partial Public Class Document
     ByVal blnOnTop As [Boolean], _
     ByVal blnOnScreen As Boolean, _
     ByVal blnOnPrint As [Boolean], _
-    ByVal intHorizAlign As [Short], _
-    ByVal intVertAlign As [Short], _
-    ByVal intHorizValue As [Short], _
-    ByVal intVertValue As [Short], _
+    ByVal intHorizAlign As Short, _
+    ByVal intVertAlign As Short, _
+    ByVal intHorizValue As Short, _
+    ByVal intVertValue As Short, _
     ByVal blnPercentage As [Boolean], _
     ByVal sngScale As [Single], _
     ByVal blnFixedPrint As [Boolean], _
-    ByVal intRotation As [Short], _
+    ByVal intRotation As Short, _
     ByVal sngOpacity As Single)
         ' This overload forwards every option. The other two act like calls to it with
         ' rotation 0 and opacity 1.0, but each calls the scripting object directly rather than

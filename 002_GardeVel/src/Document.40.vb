@@ -208,18 +208,6 @@ ErrHandler:
         End Get
     End Property
     
-    Public Sub PrintDocument(ByVal blnShowWindow As Boolean, ByVal lngStartPage As Integer, ByVal lngEndPage As Integer, ByVal blnSilent As Boolean, ByVal blnShrinkToFit As Boolean, ByVal blnPrintAsImage As Boolean, ByVal blnReverse As Boolean, ByVal blnAnnotations As Boolean)
-        ' A start page of 0 or less is passed unchanged, while an end page of 0 or less becomes
-        ' the last index; e.g. pages 2 to 4 become 1 and 3.
-        jso.Print(blnShowWindow, IIf(lngStartPage > 0, lngStartPage - 1, lngStartPage), IIf(lngEndPage > 0, lngEndPage - 1, jso.NumPages - 1), blnSilent, blnShrinkToFit, blnPrintAsImage, blnReverse, blnAnnotations)
-    End Sub
-
-    Public ReadOnly Property Producer() As String
-        Get
-            Producer = jso.Producer
-        End Get
-    End Property
-    
     Public Function RemoveAnnotations() As Integer
 
         Dim lngDeletedAnnots As Integer

@@ -26,14 +26,6 @@ VError:
         ' assembly's name as its source.
         Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description)
     End Function
-    Public Function RemoveBookmark(ByVal strBookmark As String) As Integer
-        'removes all bookmarks where strBookmark is contained in their title
-        On Error GoTo VError
-        Return RemoveBookmarks(jso.BookMarkRoot, strBookmark)
-VError:
-        RemoveBookmark = -1
-        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description)
-    End Function
     Public Function RemoveBookmark(ByVal strBookmark As String, ByVal blnCaseSensitive As Boolean) As Integer
         'removes all bookmarks where strBookmark is contained in their title based on case sensitivity
         On Error GoTo VError
@@ -50,14 +42,6 @@ VError:
         ' A whole-word match requires the entire title to equal strBookmark; without blnSearchAll,
         ' scanning a level stops at its first match.
         Return RemoveBookmarks(jso.BookMarkRoot, strBookmark, blnCaseSensitive, blnWholeWord)
-VError:
-        RemoveBookmark = -1
-        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description)
-    End Function
-    Public Function RemoveBookmark(ByVal strBookmark As String, ByVal blnCaseSensitive As Boolean, ByVal blnWholeWord As Boolean, ByVal blnSearchAll As Boolean) As Integer
-        'removes all bookmarks exactly matching strBookmark, honoring case sensitive parameter and search all parameter
-        On Error GoTo VError
-        Return RemoveBookmarks(jso.BookMarkRoot, strBookmark, blnCaseSensitive, blnWholeWord, blnSearchAll)
 VError:
         RemoveBookmark = -1
         Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description)
@@ -118,36 +102,9 @@ VError:
         RemoveBookmarks = e
         e = 0
     End Function
-    ''' <summary>
-    ''' There is no error handling here, so a failure in the application reaches the caller
-    ''' unchanged.
-    ''' </summary>
-    Public Sub RemoveDataObject(ByVal strName As String)
-        jso.RemoveDataObject(strName)
-    End Sub
-    Public Sub RemoveField(ByVal strName As String)
-        jso.RemoveField(strName)
-    End Sub
-    Public Sub RemoveIcon(ByVal strName As String)
-        jso.RemoveIcon(strName)
-    End Sub
-    Public Sub RemoveScript(ByVal strName As String)
-        jso.RemoveScript(strName)
-    End Sub
-    Public Sub RemoveTemplate(ByVal strName As String)
-        jso.RemoveTemplate(strName)
-    End Sub
     Public Sub RemoveThumbnails()
         'removes all thumbnails
         jso.RemoveThumbnails()
-    End Sub
-    ''' <summary>
-    ''' A start of 0 or less means the first page, and the range always runs to the last page; start
-    ''' 3 of 10 pages becomes indexes 2 to 9.
-    ''' </summary>
-    Public Sub RemoveThumbnails(ByVal lngStartPage As Integer)
-        'removes all thumbnails from lngStartPage to the end of the document
-        jso.RemoveThumbnails(IIf(lngStartPage > 0, lngStartPage - 1, 0), jso.NumPages - 1)
     End Sub
     Public Sub RemoveThumbnails(ByVal lngStartPage As Integer, ByVal lngEndPage As Integer)
         'removes all thumbnails from lngStartPage to lngEndPage
@@ -158,32 +115,6 @@ VError:
             ' (0,3).
             jso.RemoveThumbnails(IIf(lngStartPage > 0, lngStartPage - 1, 0), IIf(lngEndPage > 0, lngEndPage - 1, jso.NumPages - 1))
         End If
-    End Sub
-    ''' <summary>
-    ''' Returns whatever the application returns, converted to Integer.
-    ''' </summary>
-    Public Function RemoveWebLinks() As Integer
-        'removes all web type weblinks in the pdf
-        Return jso.RemoveWebLinks
-    End Function
-    Public Function RemoveWebLinks(ByVal lngStartPage As Integer) As Integer
-        'removes all web type weblinks in the pdf from lngStartPage to the end of the document
-        RemoveWebLinks = jso.RemoveWebLinks(IIf(lngStartPage > 0, lngStartPage - 1, 0), jso.NumPages - 1)
-    End Function
-    Public Function RemoveWebLinks(ByVal lngStartPage As Integer, ByVal lngEndPage As Integer) As Integer
-        'removes all web type weblinks in the pdf from lngStartPage to lngEndPage
-        If lngStartPage = 0 And lngEndPage = 0 Then
-            RemoveWebLinks = jso.RemoveWebLinks
-        Else
-            RemoveWebLinks = jso.RemoveWebLinks(IIf(lngStartPage > 0, lngStartPage - 1, 0), IIf(lngEndPage > 0, lngEndPage - 1, jso.NumPages - 1))
-        End If
-    End Function
-    ''' <summary>
-    ''' Replacement starts at 0-based page 0.
-    ''' </summary>
-    Public Sub ReplacePages(ByVal strSourcePDF As String)
-        'replaces pages starting at the first page with the contents of strSourcePDF
-        jso.ReplacePages(0, strSourcePDF)
     End Sub
     Public Sub ReplacePages(ByVal strSourcePDF As String, ByVal lngReplaceStartPage As Integer)
         'replaces the page in the calling pdf specified.  by lngReplaceStartPage with the contents of strSourcePDF
@@ -221,9 +152,6 @@ VError:
             ' Example: ("x.pdf", 5, 2, 4) becomes ReplacePages(4, "x.pdf", 1, 3).
             jso.ReplacePages(lngReplaceStartPage, strSourcePDF, lngStartPage - 1, lngEndPage - 1)
         End If
-    End Sub
-    Public Sub ResetFormFields()
-        jso.resetForm()
     End Sub
     Public Sub ResetFormFields(ByVal varFields As System.Array)
         ' IsArray is False when Nothing is passed, so Nothing resets every field.

@@ -16,28 +16,6 @@ Partial Public Class Document
 #Region " Variables "
 #End Region
 
-    ''' <summary>
-    ''' A native PDF save passes only the path. Any other type is first converted by GetFileType
-    ''' into the second argument given to jso.SaveAs.
-    ''' </summary>
-    Public Sub SaveAs(ByVal strPath As String, _
-                      ByVal lngFileType As PDFFileType)
-        If lngFileType = PDFFileType.pdoPDF Then
-            jso.SaveAs(strPath)
-        Else
-            jso.SaveAs(strPath, GetFileType(lngFileType))
-        End If
-    End Sub
-
-    ''' <summary>
-    ''' Read from jso on each access; nothing is cached here.
-    ''' </summary>
-    Public ReadOnly Property SecurityHandler() As String
-        Get
-            Return jso.SecurityHandler
-        End Get
-    End Property
-
 #Region " Bookmark Action "
 
     ''' <summary>

@@ -17,86 +17,6 @@ Partial Public Class Document
 
 #Region "Public Methods"
 
-	''' <summary>
-	''' Fills the caller's array in place, which must have indices 0 to 3: element 0 holds the
-	''' colour space name and elements 1 to 3 hold the components. For example, pdoCyan yields
-	''' "CMYK",1,0,0, and any unlisted value yields transparent.
-	''' </summary>
-	Public Sub SetColor(ByVal lngColor As ColorType, ByRef varColor As Array)
-		On Error GoTo Err_Handler
-
-		' 1st it is the color rep as follows
-		' 1 - transparent,
-		' 2 - Gray
-		' 3 - Red
-		' 4 - Green
-		' 5 - Blue
-		' 6 - Cyan
-		' 7 - Magenta
-		' 8 - Yellow
-		' 9 - Black 
-
-		varColor(1) = 0
-		varColor(2) = 0
-		varColor(3) = 0
-		' The components have already been zeroed, so each case sets only the one component that
-		' is nonzero.
-		Select Case lngColor
-			Case ColorType.pdoTransparent
-				varColor(0) = "T"
-			' In the gray space 0 is black and 1 is white, so black and white differ only in
-			' element 1.
-			Case ColorType.pdoBlack ' Gray
-				varColor(0) = "G"
-			Case ColorType.pdoWhite ' Gray
-				varColor(0) = "G"
-				varColor(1) = 1
-			Case ColorType.pdoRed ' Red
-				varColor(0) = "RGB"
-				varColor(1) = 1
-			Case ColorType.pdoGreen ' Green
-				varColor(0) = "RGB"
-				varColor(2) = 1
-			Case ColorType.pdoBlue ' Blue
-				varColor(0) = "RGB"
-				varColor(3) = 1
-			Case ColorType.pdoCyan ' Cyan
-				varColor(0) = "CMYK"
-				varColor(1) = 1
-			Case ColorType.pdoMagenta ' Magenta
-				varColor(0) = "CMYK"
-				varColor(2) = 1
-			Case ColorType.pdoYellow ' Yellow
-				varColor(0) = "CMYK"
-				varColor(3) = 1
-			' The three grays step from 0.25 (darkest) to 0.75 (lightest).
-			Case ColorType.pdoDarkGray ' Gray
-				varColor(0) = "G"
-				varColor(1) = 0.25
-			Case ColorType.pdoGray ' Gray
-				varColor(0) = "G"
-				varColor(1) = 0.5
-			Case ColorType.pdoLightGray ' Gray
-				varColor(0) = "G"
-				varColor(1) = 0.75
-			Case Else
-				varColor(0) = "T"
-		End Select
-
-		Exit Sub
-
-Err_Handler:
-		' Re-raises the same error number and text, but with this assembly's name as the source.
-		Err.Raise(Err.Number, Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description)
-
-	End Sub
-
-	Public Sub SetDocumentAction(ByVal lngTrigger As DocumentTriggerType, ByVal strAction As String)
-		' The enum is turned into Acrobat's trigger name by GetDocumentTrigger; strAction is the
-		' script text.
-		jso.setAction(GetDocumentTrigger(lngTrigger), strAction)
-	End Sub
-
 	Public Sub SetFreeTextAnnotProperties(ByVal strName As String, ByVal lngPage As Integer, ByVal fldt As FreeTextAnnotType)
 		' Description: Set the properties for the FreeTextAnnot field based on the FreeTextAnnotType object values
 		' Comments: Cannot set the "Editable" Property in the setProps method for Adobe due to a bug in Acrobat Reader
@@ -192,11 +112,6 @@ Err_Handler:
 Err_Handler:
 		Err.Raise(Err.Number, Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description)
 
-	End Sub
-
-	Public Sub SetPageRotations()
-		' Resets every page, from index 0 to the last, to zero rotation.
-		jso.SetPageRotations(0, jso.NumPages - 1, 0)
 	End Sub
 
 	Public Sub SetPageRotations(ByVal lngStartPage As Integer)

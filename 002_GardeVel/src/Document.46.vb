@@ -81,23 +81,6 @@ Partial Public Class Document
 #End Region
 
 #Region "SpawnPageFromTemplate Method"
-    ''' <summary>
-    ''' Uses index 0, the first page, and turns on both field renaming and overlay.
-    ''' </summary>
-    Public Sub SpawnPageFromTemplate(ByVal strTemplate As String)
-        jso.SpawnPageFromTemplate(strTemplate, 0, True, True)
-    End Sub
-
-    Public Sub SpawnPageFromTemplate(ByVal strTemplate As String, ByVal lngPage As Integer)
-        ' Page numbers above zero become 0-based, so 3 becomes 2; zero and negative values pass
-        ' through unchanged, so both 0 and 1 reach the object as 0.
-        jso.SpawnPageFromTemplate(strTemplate, IIf(lngPage > 0, lngPage - 1, lngPage), True, True)
-    End Sub
-
-    Public Sub SpawnPageFromTemplate(ByVal strTemplate As String, ByVal lngPage As Integer, ByVal blnRenameFields As Boolean)
-        jso.SpawnPageFromTemplate(strTemplate, IIf(lngPage > 0, lngPage - 1, lngPage), blnRenameFields, True)
-    End Sub
-
     Public Sub SpawnPageFromTemplate(ByVal strTemplate As String, ByVal lngPage As Integer, ByVal blnRenameFields As Boolean, ByVal blnOverlayPage As Boolean)
         ' All four choices come from the caller, with the same page conversion as the shorter
         ' overloads.

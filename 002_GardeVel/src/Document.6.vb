@@ -6,56 +6,6 @@
 Partial Public Class Document
 
     ''' <summary>
-    ''' Fixed size 24 and black; numbering starts at lngPageNoSeed, or at 1 when the seed is 0, e.g.
-    ''' seed 5 over three pages appends 5, 6, 7.
-    ''' </summary>
-    Public Sub AddWatermarkFromText(ByVal strText As String, ByVal blnIncludePageNo As Boolean, ByVal lngPageNoSeed As Integer, ByVal lngAlignment As AlignType, ByVal lngFont As FontType)
-        Dim i As Integer, m As Integer
-
-        If blnIncludePageNo Then
-            If lngPageNoSeed <> 0 Then
-                m = lngPageNoSeed
-            End If
-            ' Pages are zero-based, so each call passes i as both start and end page to stamp
-            ' exactly one page.
-            For i = 0 To jso.NumPages - 1
-                If m <> 0 Then
-                    jso.AddWatermarkFromText(strText & CStr(m), lngAlignment, GetFont(lngFont), 24, jso.Color.black, i, i, True, True, True, 1, 1, 0, 0, False, 1.0#, False, 0, 1.0#)
-                    m = m + 1
-                Else
-                    ' Reached only when no seed was given, so the number is the one-based page
-                    ' position.
-                    jso.AddWatermarkFromText(strText & CStr(i + 1), lngAlignment, GetFont(lngFont), 24, jso.Color.black, i, i, True, True, True, 1, 1, 0, 0, False, 1.0#, False, 0, 1.0#)
-                End If
-            Next i
-        Else
-            ' One call covers every page from 0 to NumPages - 1 with the same text.
-            jso.AddWatermarkFromText(strText, lngAlignment, GetFont(lngFont), 24, jso.Color.black, 0, jso.NumPages - 1, True, True, True, 1, 1, 0, 0, False, 1.0#, False, 0, 1.0#)
-        End If
-    End Sub
-    ''' <summary>
-    ''' Same numbering rules as above, with the text size supplied instead of 24.
-    ''' </summary>
-    Public Sub AddWatermarkFromText(ByVal strText As String, ByVal blnIncludePageNo As Boolean, ByVal lngPageNoSeed As Integer, ByVal lngAlignment As AlignType, ByVal lngFont As FontType, ByVal intTextSize As Short)
-        Dim i As Integer, m As Integer
-
-        If blnIncludePageNo Then
-            If lngPageNoSeed <> 0 Then
-                m = lngPageNoSeed
-            End If
-            For i = 0 To jso.NumPages - 1
-                If m <> 0 Then
-                    jso.AddWatermarkFromText(strText & CStr(m), lngAlignment, GetFont(lngFont), intTextSize, jso.Color.black, i, i, True, True, True, 1, 1, 0, 0, False, 1.0#, False, 0, 1.0#)
-                    m = m + 1
-                Else
-                    jso.AddWatermarkFromText(strText & CStr(i + 1), lngAlignment, GetFont(lngFont), intTextSize, jso.Color.black, i, i, True, True, True, 1, 1, 0, 0, False, 1.0#, False, 0, 1.0#)
-                End If
-            Next i
-        Else
-            jso.AddWatermarkFromText(strText, lngAlignment, GetFont(lngFont), intTextSize, jso.Color.black, 0, jso.NumPages - 1, True, True, True, 1, 1, 0, 0, False, 1.0#, False, 0, 1.0#)
-        End If
-    End Sub
-    ''' <summary>
     ''' A varColor of Nothing fails IsArray and falls back to black.
     ''' </summary>
     Public Sub AddWatermarkFromText(ByVal strText As String, ByVal blnIncludePageNo As Boolean, ByVal lngPageNoSeed As Integer, ByVal lngAlignment As AlignType, ByVal lngFont As FontType, ByVal intTextSize As Short, ByVal varColor As Array)

@@ -26,7 +26,6 @@ Partial Public Class Document
     ''' <summary>
     ''' Result of GetJSObject; every Acrobat and document call below goes through it.
     ''' </summary>
-    Private jso As Object
     Private m_strPDF As String
     ''' <summary>
     ''' Set only by the stream constructor; names the temporary copy that Acrobat opens.
