@@ -30,19 +30,19 @@ Partial Public NotInheritable Class CreatePDF
         ' This raise is outside the Try, so it happens before any printer change and nothing needs
         ' restoring.
         If Not File.Exists(strDatabase) Then
-            Err.Raise(-2147467008, Reflection.Assembly.GetExecutingAssembly.GetName.Name, BduSX.AAkp6AcYK.ACQKe1I("RgBpAGwAZQAgAA==") & strDatabase & BduSX.AAkp6AcYK.ACQKe1I("IABkAG8AZQBzACAAbgBvAHQAIABlAHgAaQBzAHQALgA="))
+            Err.Raise(-2147467008, Reflection.Assembly.GetExecutingAssembly.GetName.Name, BduSX.TextCodec.DecodeBase64Unicode("RgBpAGwAZQAgAA==") & strDatabase & BduSX.TextCodec.DecodeBase64Unicode("IABkAG8AZQBzACAAbgBvAHQAIABlAHgAaQBzAHQALgA="))
             Exit Sub
         End If
 
         Try
-            objAccApp = CreateObject(BduSX.AAkp6AcYK.ACQKe1I("QQBjAGMAZQBzAHMALgBBAHAAcABsAGkAYwBhAHQAaQBvAG4A"), "")
+            objAccApp = CreateObject(BduSX.TextCodec.DecodeBase64Unicode("QQBjAGMAZQBzAHMALgBBAHAAcABsAGkAYwBhAHQAaQBvAG4A"), "")
 
             ' Val returns 0 for a non-numeric version string, which selects the older-version
             ' branch.
             If Val(AcrobatVersion()) > 5 Then
                 strPDFWriter = PrinterName()
             Else
-                If Trim(strPDFWriter) = "" Then strPDFWriter = BduSX.AAkp6AcYK.ACQKe1I("QQBjAHIAbwBiAGEAdAAgAFAARABGAFcAcgBpAHQAZQByAA==")
+                If Trim(strPDFWriter) = "" Then strPDFWriter = BduSX.TextCodec.DecodeBase64Unicode("QQBjAHIAbwBiAGEAdAAgAFAARABGAFcAcgBpAHQAZQByAA==")
             End If
 
             ' The printer must be switched before any report is opened. Finally restores it under
@@ -63,11 +63,11 @@ Partial Public NotInheritable Class CreatePDF
 
                 System.Windows.Forms.Application.DoEvents()
                 varTempPDF = Me.TempFilePath
-                varTempPDF = varTempPDF & AHFHDqLbOlymw() & BduSX.AAkp6AcYK.ACQKe1I("LgBwAGQAZgA=")
+                varTempPDF = varTempPDF & AHFHDqLbOlymw() & BduSX.TextCodec.DecodeBase64Unicode("LgBwAGQAZgA=")
 
                 If Val(AcrobatVersion()) < 6 Then
-                    reg = Registry.CurrentUser.OpenSubKey(BduSX.AAkp6AcYK.ACQKe1I("UwBvAGYAdAB3AGEAcgBlAFwAXABBAGQAbwBiAGUAXABcAEEAYwByAG8AYgBhAHQAIABQAEQARgBXAHIAaQB0AGUAcgA="), True)
-                    reg.SetValue(BduSX.AAkp6AcYK.ACQKe1I("UABEAEYARgBpAGwAZQBuAGEAbQBlAA=="), strPDFFile) 'passing the File Name
+                    reg = Registry.CurrentUser.OpenSubKey(BduSX.TextCodec.DecodeBase64Unicode("UwBvAGYAdAB3AGEAcgBlAFwAXABBAGQAbwBiAGUAXABcAEEAYwByAG8AYgBhAHQAIABQAEQARgBXAHIAaQB0AGUAcgA="), True)
+                    reg.SetValue(BduSX.TextCodec.DecodeBase64Unicode("UABEAEYARgBpAGwAZQBuAGEAbQBlAA=="), strPDFFile) 'passing the File Name
                     reg.Close()
                     reg = Nothing
                 End If
@@ -77,15 +77,15 @@ Partial Public NotInheritable Class CreatePDF
 
                 If Val(AcrobatVersion()) > 5 Then
 
-                    If Trim(strSaveWindowCaption) = "" Then strSaveWindowCaption = BduSX.AAkp6AcYK.ACQKe1I("cwBhAHYAZQAgAHAAZABmACAAZgBpAGwAZQAgAGEAcwA=")
-                    If File.Exists(Me.u & BduSX.AAkp6AcYK.ACQKe1I("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
+                    If Trim(strSaveWindowCaption) = "" Then strSaveWindowCaption = BduSX.TextCodec.DecodeBase64Unicode("cwBhAHYAZQAgAHAAZABmACAAZgBpAGwAZQAgAGEAcwA=")
+                    If File.Exists(Me.u & BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
                         ' Shell does not wait here, so the helper keeps running while the report
                         ' below is printed.
-                        typNum = Shell(Me.u & BduSX.AAkp6AcYK.ACQKe1I("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHMAYQB2AGUAIABwAGQAZgAgAGYAaQBsAGUAIABhAHMAfgA=") & strSaveWindowCaption & BduSX.AAkp6AcYK.ACQKe1I("fgA=") & varTempPDF & BduSX.AAkp6AcYK.ACQKe1I("fgA="), 0, False)
-                    ElseIf File.Exists(Me.t & BduSX.AAkp6AcYK.ACQKe1I("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
-                        typNum = Shell(Me.t & BduSX.AAkp6AcYK.ACQKe1I("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHMAYQB2AGUAIABwAGQAZgAgAGYAaQBsAGUAIABhAHMAfgA=") & strSaveWindowCaption & BduSX.AAkp6AcYK.ACQKe1I("fgA=") & varTempPDF & BduSX.AAkp6AcYK.ACQKe1I("fgA="), 0, False)
+                        typNum = Shell(Me.u & BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHMAYQB2AGUAIABwAGQAZgAgAGYAaQBsAGUAIABhAHMAfgA=") & strSaveWindowCaption & BduSX.TextCodec.DecodeBase64Unicode("fgA=") & varTempPDF & BduSX.TextCodec.DecodeBase64Unicode("fgA="), 0, False)
+                    ElseIf File.Exists(Me.t & BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
+                        typNum = Shell(Me.t & BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHMAYQB2AGUAIABwAGQAZgAgAGYAaQBsAGUAIABhAHMAfgA=") & strSaveWindowCaption & BduSX.TextCodec.DecodeBase64Unicode("fgA=") & varTempPDF & BduSX.TextCodec.DecodeBase64Unicode("fgA="), 0, False)
                     Else
-                        Err.Raise(-2147467008, Nothing, BduSX.AAkp6AcYK.ACQKe1I("RQByAHIAbwByACEAIABDAGEAbgAnAHQAIABmAGkAbgBkACAAZgBpAGwAZQAgAFAARABGAE8AUwBFAE4ARAAuAEUAWABFAC4AIABQAGwAZQBhAHMAZQAgAGMAbwBwAHkAIAB0AGgAaQBzACAAZgBpAGwAZQAgAGkAbgB0AG8AIAB0AGgAZQAgAHMAYQBtAGUAIABwAGEAdABoACAAYQBzACAAUABEAEYATQBDAEwAUwAuAEQATABMACAAbwByACAAaQBuAHQAbwAgAHkAbwB1AHIAIABXAGkAbgBkAG8AdwAnAHMAIABTAHkAcwB0AGUAbQAzADIAIABEAGkAcgBlAGMAdABvAHIAeQAuAA=="), Nothing, Nothing)
+                        Err.Raise(-2147467008, Nothing, BduSX.TextCodec.DecodeBase64Unicode("RQByAHIAbwByACEAIABDAGEAbgAnAHQAIABmAGkAbgBkACAAZgBpAGwAZQAgAFAARABGAE8AUwBFAE4ARAAuAEUAWABFAC4AIABQAGwAZQBhAHMAZQAgAGMAbwBwAHkAIAB0AGgAaQBzACAAZgBpAGwAZQAgAGkAbgB0AG8AIAB0AGgAZQAgAHMAYQBtAGUAIABwAGEAdABoACAAYQBzACAAUABEAEYATQBDAEwAUwAuAEQATABMACAAbwByACAAaQBuAHQAbwAgAHkAbwB1AHIAIABXAGkAbgBkAG8AdwAnAHMAIABTAHkAcwB0AGUAbQAzADIAIABEAGkAcgBlAGMAdABvAHIAeQAuAA=="), Nothing, Nothing)
                     End If
 
                 End If

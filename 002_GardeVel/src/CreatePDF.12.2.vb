@@ -52,7 +52,7 @@ Partial Public NotInheritable Class CreatePDF
             strPostScriptFile = TempFilePath
             ' The temporary file gets a new name on each call, so separate runs write to separate
             ' capture files.
-            strPostScriptFile = strPostScriptFile & NewTempFileName() & BduSX.AAkp6AcYK.ACQKe1I("LgBwAHMA")
+            strPostScriptFile = strPostScriptFile & NewTempFileName() & BduSX.TextCodec.DecodeBase64Unicode("LgBwAHMA")
             If File.Exists(strPostScriptFile) = True Then
                 'delete the file
                 Kill(strPostScriptFile)
@@ -60,26 +60,26 @@ Partial Public NotInheritable Class CreatePDF
 
             ''''''''''''''''''''''''''''''''''''''''''''''''''''''
             ''PRINT TO PS FILE
-            If (Trim(strSaveWindowCaption) = "") Then strSaveWindowCaption = BduSX.AAkp6AcYK.ACQKe1I("cAByAGkAbgB0ACAAdABvACAAZgBpAGwAZQA=")
+            If (Trim(strSaveWindowCaption) = "") Then strSaveWindowCaption = BduSX.TextCodec.DecodeBase64Unicode("cAByAGkAbgB0ACAAdABvACAAZgBpAGwAZQA=")
             ' The folder in u is checked before t, so if both hold the helper, the copy under u is
             ' used.
-            If File.Exists(u & BduSX.AAkp6AcYK.ACQKe1I("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
+            If File.Exists(m_strWinSysDir & BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
                 'shell gs, redirect print to the file, and pre-supply the name
                 'of the print file so the Save File window is not shown
-                lngProcessID = Shell(u & BduSX.AAkp6AcYK.ACQKe1I("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHAAcgBpAG4AdAAgAHQAbwAgAGYAaQBsAGUAfgA=") & _
-                strSaveWindowCaption & BduSX.AAkp6AcYK.ACQKe1I("fgA=") & strPostScriptFile & BduSX.AAkp6AcYK.ACQKe1I("fgA="), _
+                lngProcessID = Shell(m_strWinSysDir & BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHAAcgBpAG4AdAAgAHQAbwAgAGYAaQBsAGUAfgA=") & _
+                strSaveWindowCaption & BduSX.TextCodec.DecodeBase64Unicode("fgA=") & strPostScriptFile & BduSX.TextCodec.DecodeBase64Unicode("fgA="), _
                 vbHide)
             ElseIf _
-                File.Exists(t & BduSX.AAkp6AcYK.ACQKe1I("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
+                File.Exists(m_strAppPath & BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
                 'shell gs, redirect print to the file, and pre-supply the name
                 'of the print file so the Save File window is not shown
-                lngProcessID = Shell(t & BduSX.AAkp6AcYK.ACQKe1I("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHAAcgBpAG4AdAAgAHQAbwAgAGYAaQBsAGUAfgA=") & _
-                strSaveWindowCaption & BduSX.AAkp6AcYK.ACQKe1I("fgA=") & strPostScriptFile & BduSX.AAkp6AcYK.ACQKe1I("fgA="), _
+                lngProcessID = Shell(m_strAppPath & BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHAAcgBpAG4AdAAgAHQAbwAgAGYAaQBsAGUAfgA=") & _
+                strSaveWindowCaption & BduSX.TextCodec.DecodeBase64Unicode("fgA=") & strPostScriptFile & BduSX.TextCodec.DecodeBase64Unicode("fgA="), _
                 vbHide)
             Else
                 ' If neither folder has the helper, this raises before PrintOut, so no print job
                 ' is sent.
-                Err.Raise(-2147467008, , BduSX.AAkp6AcYK.ACQKe1I("RQByAHIAbwByACEAIABDAGEAbgAnAHQAIABmAGkAbgBkACAAZgBpAGwAZQAgAFAARABGAE8AUwBFAE4ARAAuAEUAWABFAC4AIABQAGwAZQBhAHMAZQAgAGMAbwBwAHkAIAB0AGgAaQBzACAAZgBpAGwAZQAgAGkAbgB0AG8AIAB0AGgAZQAgAHMAYQBtAGUAIABwAGEAdABoACAAYQBzACAAUABEAEYATQBDAEwAUwAuAEQATABMACAAbwByACAAaQBuAHQAbwAgAHkAbwB1AHIAIABXAGkAbgBkAG8AdwAnAHMAIABTAHkAcwB0AGUAbQAzADIAIABEAGkAcgBlAGMAdABvAHIAeQAuAA=="))
+                Err.Raise(-2147467008, , BduSX.TextCodec.DecodeBase64Unicode("RQByAHIAbwByACEAIABDAGEAbgAnAHQAIABmAGkAbgBkACAAZgBpAGwAZQAgAFAARABGAE8AUwBFAE4ARAAuAEUAWABFAC4AIABQAGwAZQBhAHMAZQAgAGMAbwBwAHkAIAB0AGgAaQBzACAAZgBpAGwAZQAgAGkAbgB0AG8AIAB0AGgAZQAgAHMAYQBtAGUAIABwAGEAdABoACAAYQBzACAAUABEAEYATQBDAEwAUwAuAEQATABMACAAbwByACAAaQBuAHQAbwAgAHkAbwB1AHIAIABXAGkAbgBkAG8AdwAnAHMAIABTAHkAcwB0AGUAbQAzADIAIABEAGkAcgBlAGMAdABvAHIAeQAuAA=="))
             End If
             ' Zero or less leaves that end of the range open. For example, start 3 and end 0
             ' prints from page 3 to the last page, and start 0 and end 5 prints pages 1 to 5.
@@ -117,7 +117,7 @@ Partial Public NotInheritable Class CreatePDF
             End If
             If Not objCrystalApp Is Nothing Then
                 'Shut down the OLE server (EXE). (VERY important!)
-                CallByName(objCrystalApp, BduSX.AAkp6AcYK.ACQKe1I("QwBhAG4AQwBsAG8AcwBlAA=="), CallType.Method)
+                CallByName(objCrystalApp, BduSX.TextCodec.DecodeBase64Unicode("QwBhAG4AQwBsAG8AcwBlAA=="), CallType.Method)
                 System.Runtime.InteropServices.Marshal.ReleaseComObject(objCrystalApp)
                 objCrystalApp = Nothing
             End If
@@ -158,18 +158,18 @@ Partial Public NotInheritable Class CreatePDF
                 Kill(strPSFile)
             End If
 
-            If File.Exists(u & BduSX.AAkp6AcYK.ACQKe1I("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
+            If File.Exists(m_strWinSysDir & BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
                 'shell gs, redirect print to the file
                 'pre-supply the name of the ps file to bypass the Save File window
-                lngProcessID = Shell(u & BduSX.AAkp6AcYK.ACQKe1I("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHAAcgBpAG4AdAAgAHQAbwAgAGYAaQBsAGUAfgBwAHIAaQBuAHQAIAB0AG8AIABmAGkAbABlAH4A") & _
-                strPSFile & BduSX.AAkp6AcYK.ACQKe1I("fgA="), vbHide)
-            ElseIf File.Exists(t & BduSX.AAkp6AcYK.ACQKe1I("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
+                lngProcessID = Shell(m_strWinSysDir & BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHAAcgBpAG4AdAAgAHQAbwAgAGYAaQBsAGUAfgBwAHIAaQBuAHQAIAB0AG8AIABmAGkAbABlAH4A") & _
+                strPSFile & BduSX.TextCodec.DecodeBase64Unicode("fgA="), vbHide)
+            ElseIf File.Exists(m_strAppPath & BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
                 'shell gs, redirect print to the file
                 'pre-supply the name of the ps file to bypass the Save File window
-                lngProcessID = Shell(t & BduSX.AAkp6AcYK.ACQKe1I("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHAAcgBpAG4AdAAgAHQAbwAgAGYAaQBsAGUAfgBwAHIAaQBuAHQAIAB0AG8AIABmAGkAbABlAH4A") & _
-                strPSFile & BduSX.AAkp6AcYK.ACQKe1I("fgA="), vbHide)
+                lngProcessID = Shell(m_strAppPath & BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHAAcgBpAG4AdAAgAHQAbwAgAGYAaQBsAGUAfgBwAHIAaQBuAHQAIAB0AG8AIABmAGkAbABlAH4A") & _
+                strPSFile & BduSX.TextCodec.DecodeBase64Unicode("fgA="), vbHide)
             Else
-                Err.Raise(-2147467008, , BduSX.AAkp6AcYK.ACQKe1I("RQByAHIAbwByACEAIABDAGEAbgAnAHQAIABmAGkAbgBkACAAZgBpAGwAZQAgAFAARABGAE8AUwBFAE4ARAAuAEUAWABFAC4AIABQAGwAZQBhAHMAZQAgAGMAbwBwAHkAIAB0AGgAaQBzACAAZgBpAGwAZQAgAGkAbgB0AG8AIAB0AGgAZQAgAHMAYQBtAGUAIABwAGEAdABoACAAYQBzACAAUABEAEYATQBDAEwAUwAuAEQATABMACAAbwByACAAaQBuAHQAbwAgAHkAbwB1AHIAIABXAGkAbgBkAG8AdwAnAHMAIABTAHkAcwB0AGUAbQAzADIAIABEAGkAcgBlAGMAdABvAHIAeQAuAA=="))
+                Err.Raise(-2147467008, , BduSX.TextCodec.DecodeBase64Unicode("RQByAHIAbwByACEAIABDAGEAbgAnAHQAIABmAGkAbgBkACAAZgBpAGwAZQAgAFAARABGAE8AUwBFAE4ARAAuAEUAWABFAC4AIABQAGwAZQBhAHMAZQAgAGMAbwBwAHkAIAB0AGgAaQBzACAAZgBpAGwAZQAgAGkAbgB0AG8AIAB0AGgAZQAgAHMAYQBtAGUAIABwAGEAdABoACAAYQBzACAAUABEAEYATQBDAEwAUwAuAEQATABMACAAbwByACAAaQBuAHQAbwAgAHkAbwB1AHIAIABXAGkAbgBkAG8AdwAnAHMAIABTAHkAcwB0AGUAbQAzADIAIABEAGkAcgBlAGMAdABvAHIAeQAuAA=="))
             End If
             objReport.PrintOut(False, 1, False)
             ' The helper was given strPSFile on its command line, so this waits on the same path
@@ -187,7 +187,7 @@ Partial Public NotInheritable Class CreatePDF
             If Not objCrystalApp Is Nothing Then
                 'Shut down the OLE server (EXE). (VERY important!)
 
-                CallByName(objCrystalApp, BduSX.AAkp6AcYK.ACQKe1I("QwBhAG4AQwBsAG8AcwBlAA=="), CallType.Method)
+                CallByName(objCrystalApp, BduSX.TextCodec.DecodeBase64Unicode("QwBhAG4AQwBsAG8AcwBlAA=="), CallType.Method)
                 System.Runtime.InteropServices.Marshal.ReleaseComObject(objCrystalApp)
                 objCrystalApp = Nothing
             End If
@@ -227,18 +227,18 @@ ByVal strCrystalReport As String, ByVal lngStartPage As Integer)
                 Kill(strPSFile)
             End If
 
-            If File.Exists(u & BduSX.AAkp6AcYK.ACQKe1I("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
+            If File.Exists(m_strWinSysDir & BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
                 'shell gs, redirect print to the file
                 'pre-supply the name of the ps file to bypass the Save File window
-                lngProcessID = Shell(u & BduSX.AAkp6AcYK.ACQKe1I("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHAAcgBpAG4AdAAgAHQAbwAgAGYAaQBsAGUAfgBwAHIAaQBuAHQAIAB0AG8AIABmAGkAbABlAH4A") & _
-                strPSFile & BduSX.AAkp6AcYK.ACQKe1I("fgA="), vbHide)
-            ElseIf File.Exists(t & BduSX.AAkp6AcYK.ACQKe1I("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
+                lngProcessID = Shell(m_strWinSysDir & BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHAAcgBpAG4AdAAgAHQAbwAgAGYAaQBsAGUAfgBwAHIAaQBuAHQAIAB0AG8AIABmAGkAbABlAH4A") & _
+                strPSFile & BduSX.TextCodec.DecodeBase64Unicode("fgA="), vbHide)
+            ElseIf File.Exists(m_strAppPath & BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
                 'shell gs, redirect print to the file
                 'pre-supply the name of the ps file to bypass the Save File window
-                lngProcessID = Shell(t & BduSX.AAkp6AcYK.ACQKe1I("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHAAcgBpAG4AdAAgAHQAbwAgAGYAaQBsAGUAfgBwAHIAaQBuAHQAIAB0AG8AIABmAGkAbABlAH4A") & _
-                strPSFile & BduSX.AAkp6AcYK.ACQKe1I("fgA="), vbHide)
+                lngProcessID = Shell(m_strAppPath & BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHAAcgBpAG4AdAAgAHQAbwAgAGYAaQBsAGUAfgBwAHIAaQBuAHQAIAB0AG8AIABmAGkAbABlAH4A") & _
+                strPSFile & BduSX.TextCodec.DecodeBase64Unicode("fgA="), vbHide)
             Else
-                Err.Raise(-2147467008, , BduSX.AAkp6AcYK.ACQKe1I("RQByAHIAbwByACEAIABDAGEAbgAnAHQAIABmAGkAbgBkACAAZgBpAGwAZQAgAFAARABGAE8AUwBFAE4ARAAuAEUAWABFAC4AIABQAGwAZQBhAHMAZQAgAGMAbwBwAHkAIAB0AGgAaQBzACAAZgBpAGwAZQAgAGkAbgB0AG8AIAB0AGgAZQAgAHMAYQBtAGUAIABwAGEAdABoACAAYQBzACAAUABEAEYATQBDAEwAUwAuAEQATABMACAAbwByACAAaQBuAHQAbwAgAHkAbwB1AHIAIABXAGkAbgBkAG8AdwAnAHMAIABTAHkAcwB0AGUAbQAzADIAIABEAGkAcgBlAGMAdABvAHIAeQAuAA=="))
+                Err.Raise(-2147467008, , BduSX.TextCodec.DecodeBase64Unicode("RQByAHIAbwByACEAIABDAGEAbgAnAHQAIABmAGkAbgBkACAAZgBpAGwAZQAgAFAARABGAE8AUwBFAE4ARAAuAEUAWABFAC4AIABQAGwAZQBhAHMAZQAgAGMAbwBwAHkAIAB0AGgAaQBzACAAZgBpAGwAZQAgAGkAbgB0AG8AIAB0AGgAZQAgAHMAYQBtAGUAIABwAGEAdABoACAAYQBzACAAUABEAEYATQBDAEwAUwAuAEQATABMACAAbwByACAAaQBuAHQAbwAgAHkAbwB1AHIAIABXAGkAbgBkAG8AdwAnAHMAIABTAHkAcwB0AGUAbQAzADIAIABEAGkAcgBlAGMAdABvAHIAeQAuAA=="))
             End If
             ' There is no end page, so a positive start prints from that page to the last page.
             If (lngStartPage > 0) Then
@@ -259,7 +259,7 @@ ByVal strCrystalReport As String, ByVal lngStartPage As Integer)
             If Not objCrystalApp Is Nothing Then
                 'Shut down the OLE server (EXE). (VERY important!)
 
-                CallByName(objCrystalApp, BduSX.AAkp6AcYK.ACQKe1I("QwBhAG4AQwBsAG8AcwBlAA=="), CallType.Method)
+                CallByName(objCrystalApp, BduSX.TextCodec.DecodeBase64Unicode("QwBhAG4AQwBsAG8AcwBlAA=="), CallType.Method)
                 System.Runtime.InteropServices.Marshal.ReleaseComObject(objCrystalApp)
                 objCrystalApp = Nothing
             End If

@@ -42,7 +42,7 @@ Partial Public NotInheritable Class CreatePDF
         ' When all keys are equal, the direction is never read.
         If Not result = 0 Then
             ' Matching this direction value flips the sign for the deciding key only.
-            If CStr(sortKeys(keyIndex + 1)) = StringDecoder.Decode("ZABlAGMA") Then
+            If CStr(sortKeys(keyIndex + 1)) = BduSX.TextCodec.DecodeBase64Unicode("ZABlAGMA") Then
                 result = -result
             End If
         End If
@@ -75,8 +75,8 @@ Partial Public NotInheritable Class CreatePDF
             direction = CStr(sortKeys(keyIndex + 1))
             ' And binds tighter than Or, so this reads as: an error, or neither accepted direction
             ' value.
-            If Not Err.Number = 0 Or Not direction = StringDecoder.Decode("YQBzAGMA") And _
-              Not direction = StringDecoder.Decode("ZABlAGMA") Then ValidateSortKeys = 3 : Err.Clear() : Exit Function
+            If Not Err.Number = 0 Or Not direction = BduSX.TextCodec.DecodeBase64Unicode("YQBzAGMA") And _
+              Not direction = BduSX.TextCodec.DecodeBase64Unicode("ZABlAGMA") Then ValidateSortKeys = 3 : Err.Clear() : Exit Function
         Next
 
         ValidateSortKeys = 0

@@ -38,12 +38,12 @@ Partial Public NotInheritable Class CreatePDF
         ' Checked before Excel is started, so a missing workbook never leaves an Excel process
         ' behind.
         If Not File.Exists(strExcelWorkbook) Then
-            Err.Raise(-2147467008, Assembly.GetExecutingAssembly.GetName.Name, BduSX.AAkp6AcYK.ACQKe1I("RgBpAGwAZQAgAA==") + strExcelWorkbook + BduSX.AAkp6AcYK.ACQKe1I("IABkAG8AZQBzACAAbgBvAHQAIABlAHgAaQBzAHQALgA="))
+            Err.Raise(-2147467008, Assembly.GetExecutingAssembly.GetName.Name, BduSX.TextCodec.DecodeBase64Unicode("RgBpAGwAZQAgAA==") + strExcelWorkbook + BduSX.TextCodec.DecodeBase64Unicode("IABkAG8AZQBzACAAbgBvAHQAIABlAHgAaQBzAHQALgA="))
             Exit Sub
         End If
 
         Try
-            Excel = CreateObject(BduSX.AAkp6AcYK.ACQKe1I("RQB4AGMAZQBsAC4AQQBwAHAAbABpAGMAYQB0AGkAbwBuAA=="), "")
+            Excel = CreateObject(BduSX.TextCodec.DecodeBase64Unicode("RQB4AGMAZQBsAC4AQQBwAHAAbABpAGMAYQB0AGkAbwBuAA=="), "")
             WB = Excel.Workbooks.Open(strExcelWorkbook, Password:=strPassword)
 
             ' Suppresses Excel prompts so unattended printing cannot block on a dialog.
@@ -65,7 +65,7 @@ Partial Public NotInheritable Class CreatePDF
                 SB.PageSetup.PrintGridlines = False
                 SB.PageSetup.FirstPageNumber = iPrintSerial(i)
                 strPSFile = TempFilePath
-                strPSFile = strPSFile & RandomString() & BduSX.AAkp6AcYK.ACQKe1I("LgBwAHMA")
+                strPSFile = strPSFile & RandomString() & BduSX.TextCodec.DecodeBase64Unicode("LgBwAHMA")
                 If File.Exists(strPSFile) Then Kill(strPSFile)
                 ' Grown by index so each file's index matches its worksheet index; the cleanup
                 ' loop relies on this.
@@ -75,7 +75,7 @@ Partial Public NotInheritable Class CreatePDF
                 ' varExcelWorksheets. The case-insensitive keyword selects the used range; any
                 ' other value is passed to Range as an address.
                 Select Case LCase(varRanges(i))
-                    Case BduSX.AAkp6AcYK.ACQKe1I("dQBzAGUAZABfAHIAYQBuAGcAZQA=")
+                    Case BduSX.TextCodec.DecodeBase64Unicode("dQBzAGUAZABfAHIAYQBuAGcAZQA=")
                         SB.UsedRange.PrintOut(Copies:=1, Preview:=False, PrintToFile:=True, Collate:=True, PrToFilename:=strPSFile, ActivePrinter:=strCurrentPrinterName)
                     Case Else
                         SB.Range(varRanges(i)).PrintOut(Copies:=1, Preview:=False, PrintToFile:=True, Collate:=True, PrToFilename:=strPSFile, ActivePrinter:=strCurrentPrinterName)

@@ -20,7 +20,7 @@ Partial Public NotInheritable Class CreatePDF
     Public Sub G_CreatePDFfromMultiExcel(ByVal strPDFFile As String, ByVal strExcelWorkbook As String, ByVal varExcelWorksheets As System.Array, ByVal varRanges As System.Array, ByVal blnApplySecurity As Boolean, ByVal strPrinter As String, ByVal strPassword As String, ByVal strWriteResPassword As String)
 
         If Not File.Exists(strExcelWorkbook) Then
-            Err.Raise(vbObjectError, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, BduSX.AAkp6AcYK.ACQKe1I("RgBpAGwAZQAgAA==") & strExcelWorkbook & BduSX.AAkp6AcYK.ACQKe1I("IABkAG8AZQBzACAAbgBvAHQAIABlAHgAaQBzAHQALgA="))
+            Err.Raise(vbObjectError, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, BduSX.TextCodec.DecodeBase64Unicode("RgBpAGwAZQAgAA==") & strExcelWorkbook & BduSX.TextCodec.DecodeBase64Unicode("IABkAG8AZQBzACAAbgBvAHQAIABlAHgAaQBzAHQALgA="))
             Exit Sub
         End If
 
@@ -34,7 +34,7 @@ Partial Public NotInheritable Class CreatePDF
         Dim i As Short
 
         Try
-            xlApp = CreateObject(BduSX.AAkp6AcYK.ACQKe1I("RQB4AGMAZQBsAC4AQQBwAHAAbABpAGMAYQB0AGkAbwBuAA=="), "")
+            xlApp = CreateObject(BduSX.TextCodec.DecodeBase64Unicode("RQB4AGMAZQBsAC4AQQBwAHAAbABpAGMAYQB0AGkAbwBuAA=="), "")
             xlBook = xlApp.Workbooks.Open(strExcelWorkbook, Password:=strPassword, WriteResPassword:=strWriteResPassword)
 
             'turn off alerts
@@ -49,7 +49,7 @@ Partial Public NotInheritable Class CreatePDF
 
             ' A blank or whitespace-only printer name falls back to a fixed default printer.
             If Trim(strPrinter) = "" Then
-                strPrinter = BduSX.AAkp6AcYK.ACQKe1I("RwBlAG4AZQByAGkAYwAgAFAAbwBzAHQAUwBjAHIAaQBwAHQAIABQAHIAaQBuAHQAZQByAA==")
+                strPrinter = BduSX.TextCodec.DecodeBase64Unicode("RwBlAG4AZQByAGkAYwAgAFAAbwBzAHQAUwBjAHIAaQBwAHQAIABQAHIAaQBuAHQAZQByAA==")
             End If
 
             'loop through worksheets, updating ranges and generating temp PDF files
@@ -68,7 +68,7 @@ Partial Public NotInheritable Class CreatePDF
                 strTempPDFFile = TempFilePath
                 ' Any file already at the new temp path is deleted so the print job writes fresh
                 ' output.
-                strTempPDFFile = strTempPDFFile & EneZp() & BduSX.AAkp6AcYK.ACQKe1I("LgBwAHMA")
+                strTempPDFFile = strTempPDFFile & EneZp() & BduSX.TextCodec.DecodeBase64Unicode("LgBwAHMA")
                 If File.Exists(strTempPDFFile) Then Kill(strTempPDFFile)
                 ' Preserve keeps earlier paths, giving one file per sheet index for the merge and
                 ' cleanup loops.
@@ -77,7 +77,7 @@ Partial Public NotInheritable Class CreatePDF
 
                 ' A case-insensitive match with a fixed keyword prints the used range. Any other
                 ' text is taken as a range address.
-                If LCase(varRanges(i)) = BduSX.AAkp6AcYK.ACQKe1I("dQBzAGUAZABfAHIAYQBuAGcAZQA=") Then
+                If LCase(varRanges(i)) = BduSX.TextCodec.DecodeBase64Unicode("dQBzAGUAZABfAHIAYQBuAGcAZQA=") Then
                     xlSheets.UsedRange.PrintOut _
                         (Copies:=1, _
                         Preview:=False, _

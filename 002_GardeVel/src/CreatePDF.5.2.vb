@@ -15,60 +15,60 @@ Partial Public NotInheritable Class CreatePDF
   Public Sub CreatePDFFromFile(ByVal strSourceFile As String, ByVal strPDFFile As String)
     Dim acroApp As Object = Nothing, avDoc As Object = Nothing, pdfMaker As Object = Nothing, pdDoc As Object = Nothing
     If Not File.Exists(strSourceFile) Then
-      Err.Raise(-2147467008, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, StringDecoder.Decode("RgBpAGwAZQAgAA==") & strSourceFile & StringDecoder.Decode("IABkAG8AZQBzACAAbgBvAHQAIABlAHgAaQBzAHQALgA="))
+      Err.Raise(-2147467008, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, BduSX.TextCodec.DecodeBase64Unicode("RgBpAGwAZQAgAA==") & strSourceFile & BduSX.TextCodec.DecodeBase64Unicode("IABkAG8AZQBzACAAbgBvAHQAIABlAHgAaQBzAHQALgA="))
       Exit Sub
     End If
     Dim result As Integer
     Dim docTitle As String
     Try
-      pdfMaker = CreateObject(StringDecoder.Decode("QQBkAG8AYgBlAFAARABGAE0AYQBrAGUAcgBYAC4AVwBvAHIAZAA="), "")
+      pdfMaker = CreateObject(BduSX.TextCodec.DecodeBase64Unicode("QQBkAG8AYgBlAFAARABGAE0AYQBrAGUAcgBYAC4AVwBvAHIAZAA="), "")
       ' Lowercased file name after the last separator, kept up to and including its first dot. For
       ' example, "Report.v2.doc" gives "report." before the suffix is added. A name with no dot
       ' keeps nothing, so the title is only the suffix.
-      docTitle = LCase(Mid(strSourceFile, InStrRev(strSourceFile, StringDecoder.Decode("XAA=")) + 1))
+      docTitle = LCase(Mid(strSourceFile, InStrRev(strSourceFile, BduSX.TextCodec.DecodeBase64Unicode("XAA=")) + 1))
       ' Below major version 8 the title is wrapped differently, and the window caption puts the
       ' product name before the title, not after it.
       If Val(AcrobatVersion()) < 8 Then
-        docTitle = StringDecoder.Decode("WwA=") & Left(docTitle, InStr(1, docTitle, StringDecoder.Decode("LgA="))) & StringDecoder.Decode("cABkAGYAXQA=")
+        docTitle = BduSX.TextCodec.DecodeBase64Unicode("WwA=") & Left(docTitle, InStr(1, docTitle, BduSX.TextCodec.DecodeBase64Unicode("LgA="))) & BduSX.TextCodec.DecodeBase64Unicode("cABkAGYAXQA=")
       Else
-        docTitle = Left(docTitle, InStr(1, docTitle, StringDecoder.Decode("LgA="))) & StringDecoder.Decode("cABkAGYA")
+        docTitle = Left(docTitle, InStr(1, docTitle, BduSX.TextCodec.DecodeBase64Unicode("LgA="))) & BduSX.TextCodec.DecodeBase64Unicode("cABkAGYA")
       End If
       ' The old output is removed first so an earlier file at this path cannot pass for the new
       ' result.
       If File.Exists(strPDFFile) Then
         Kill(strPDFFile)
       End If
-      result = CInt(CallByName(pdfMaker, StringDecoder.Decode("TABhAHUAbgBjAGgARABvAGMAdQBtAGUAbgB0AA=="), CallType.Method, strSourceFile, 0))
+      result = CInt(CallByName(pdfMaker, BduSX.TextCodec.DecodeBase64Unicode("TABhAHUAbgBjAGgARABvAGMAdQBtAGUAbgB0AA=="), CallType.Method, strSourceFile, 0))
       pdfMaker = Nothing
       Do
         ' Keeps the host's message queue pumped during the poll. The loop exits only when one of
         ' the captions matches a window.
         Application.DoEvents()
         If Val(AcrobatVersion()) < 8 Then
-          result = FindWindow(vbNullString, StringDecoder.Decode("YQBkAG8AYgBlACAAYQBjAHIAbwBiAGEAdAAgAC0AIAA=") & docTitle)
+          result = FindWindow(vbNullString, BduSX.TextCodec.DecodeBase64Unicode("YQBkAG8AYgBlACAAYQBjAHIAbwBiAGEAdAAgAC0AIAA=") & docTitle)
           If result > 0 Then Exit Do
-          result = FindWindow(vbNullString, StringDecoder.Decode("YQBkAG8AYgBlACAAYQBjAHIAbwBiAGEAdAAgAHAAcgBvAGYAZQBzAHMAaQBvAG4AYQBsACAALQAgAA==") & docTitle)
+          result = FindWindow(vbNullString, BduSX.TextCodec.DecodeBase64Unicode("YQBkAG8AYgBlACAAYQBjAHIAbwBiAGEAdAAgAHAAcgBvAGYAZQBzAHMAaQBvAG4AYQBsACAALQAgAA==") & docTitle)
           If result > 0 Then Exit Do
         Else
-          result = FindWindow(vbNullString, docTitle & StringDecoder.Decode("IAAtACAAYQBkAG8AYgBlACAAYQBjAHIAbwBiAGEAdAA="))
+          result = FindWindow(vbNullString, docTitle & BduSX.TextCodec.DecodeBase64Unicode("IAAtACAAYQBkAG8AYgBlACAAYQBjAHIAbwBiAGEAdAA="))
           If result > 0 Then Exit Do
-          result = FindWindow(vbNullString, docTitle & StringDecoder.Decode("IAAtACAAYQBkAG8AYgBlACAAYQBjAHIAbwBiAGEAdAAgAHAAcgBvAGYAZQBzAHMAaQBvAG4AYQBsAA=="))
+          result = FindWindow(vbNullString, docTitle & BduSX.TextCodec.DecodeBase64Unicode("IAAtACAAYQBkAG8AYgBlACAAYQBjAHIAbwBiAGEAdAAgAHAAcgBvAGYAZQBzAHMAaQBvAG4AYQBsAA=="))
           If result > 0 Then Exit Do
         End If
       Loop
       ' Fixed two-second pause after the window appears, before attaching to the active document.
       Thread.Sleep(2000)
-      acroApp = CreateObject(StringDecoder.Decode("QQBjAHIAbwBFAHgAYwBoAC4AQQBwAHAA"), "")
-      avDoc = CreateObject(StringDecoder.Decode("QQBjAHIAbwBFAHgAYwBoAC4AQQBWAEQAbwBjAA=="), "")
-      avDoc = CallByName(acroApp, StringDecoder.Decode("RwBlAHQAQQBjAHQAaQB2AGUARABvAGMA"), CallType.Method)
+      acroApp = CreateObject(BduSX.TextCodec.DecodeBase64Unicode("QQBjAHIAbwBFAHgAYwBoAC4AQQBwAHAA"), "")
+      avDoc = CreateObject(BduSX.TextCodec.DecodeBase64Unicode("QQBjAHIAbwBFAHgAYwBoAC4AQQBWAEQAbwBjAA=="), "")
+      avDoc = CallByName(acroApp, BduSX.TextCodec.DecodeBase64Unicode("RwBlAHQAQQBjAHQAaQB2AGUARABvAGMA"), CallType.Method)
       ' If the active document is not valid, nothing is saved, AfterPDFSaved is not called and no
       ' error is raised.
-      If CBool(CallByName(avDoc, StringDecoder.Decode("SQBzAFYAYQBsAGkAZAA="), CallType.Method)) Then
-        pdDoc = CallByName(avDoc, StringDecoder.Decode("RwBlAHQAUABEAEQAbwBjAA=="), CallType.Method)
-        If CallByName(pdDoc, StringDecoder.Decode("UwBhAHYAZQA="), CallType.Method, 37, strPDFFile) = True Then
+      If CBool(CallByName(avDoc, BduSX.TextCodec.DecodeBase64Unicode("SQBzAFYAYQBsAGkAZAA="), CallType.Method)) Then
+        pdDoc = CallByName(avDoc, BduSX.TextCodec.DecodeBase64Unicode("RwBlAHQAUABEAEQAbwBjAA=="), CallType.Method)
+        If CallByName(pdDoc, BduSX.TextCodec.DecodeBase64Unicode("UwBhAHYAZQA="), CallType.Method, 37, strPDFFile) = True Then
           AfterPDFSaved(strPDFFile)
         End If
-        CallByName(pdDoc, StringDecoder.Decode("QwBsAG8AcwBlAA=="), CallType.Method)
+        CallByName(pdDoc, BduSX.TextCodec.DecodeBase64Unicode("QwBsAG8AcwBlAA=="), CallType.Method)
       End If
     Catch ex As Exception
       ' Wraps any failure with its full text, including the stack trace. Cleanup in Finally still
@@ -79,15 +79,15 @@ Partial Public NotInheritable Class CreatePDF
         pdfMaker = Nothing
       End If
       If avDoc IsNot Nothing Then
-        CallByName(avDoc, StringDecoder.Decode("QwBsAG8AcwBlAA=="), CallType.Method, True)
+        CallByName(avDoc, BduSX.TextCodec.DecodeBase64Unicode("QwBsAG8AcwBlAA=="), CallType.Method, True)
         avDoc = Nothing
       End If
       If pdDoc IsNot Nothing Then
-        CallByName(pdDoc, StringDecoder.Decode("QwBsAG8AcwBlAA=="), CallType.Method)
+        CallByName(pdDoc, BduSX.TextCodec.DecodeBase64Unicode("QwBsAG8AcwBlAA=="), CallType.Method)
         pdDoc = Nothing
       End If
       If acroApp IsNot Nothing Then
-        CallByName(acroApp, StringDecoder.Decode("RQB4AGkAdAA="), CallType.Method)
+        CallByName(acroApp, BduSX.TextCodec.DecodeBase64Unicode("RQB4AGkAdAA="), CallType.Method)
         Marshal.ReleaseComObject(acroApp)
         acroApp = Nothing
       End If
@@ -99,35 +99,35 @@ Partial Public NotInheritable Class CreatePDF
   Public Sub CreatePDFFromFile(ByVal strSourceFile As String, ByVal strPDFFile As String, ByVal intSecsToWaitForPDF As Short)
     Dim acroApp As Object = Nothing, avDoc As Object = Nothing, pdfMaker As Object = Nothing, pdDoc As Object = Nothing
     If Not File.Exists(strSourceFile) Then
-      Err.Raise(-2147467008, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, StringDecoder.Decode("RgBpAGwAZQAgAA==") & strSourceFile & StringDecoder.Decode("IABkAG8AZQBzACAAbgBvAHQAIABlAHgAaQBzAHQALgA="))
+      Err.Raise(-2147467008, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, BduSX.TextCodec.DecodeBase64Unicode("RgBpAGwAZQAgAA==") & strSourceFile & BduSX.TextCodec.DecodeBase64Unicode("IABkAG8AZQBzACAAbgBvAHQAIABlAHgAaQBzAHQALgA="))
       Exit Sub
     End If
     Dim result As Integer
     Dim docTitle As String
     Try
-      pdfMaker = CreateObject(StringDecoder.Decode("QQBkAG8AYgBlAFAARABGAE0AYQBrAGUAcgBYAC4AVwBvAHIAZAA="), "")
-      docTitle = LCase(Mid(strSourceFile, InStrRev(strSourceFile, StringDecoder.Decode("XAA=")) + 1))
+      pdfMaker = CreateObject(BduSX.TextCodec.DecodeBase64Unicode("QQBkAG8AYgBlAFAARABGAE0AYQBrAGUAcgBYAC4AVwBvAHIAZAA="), "")
+      docTitle = LCase(Mid(strSourceFile, InStrRev(strSourceFile, BduSX.TextCodec.DecodeBase64Unicode("XAA=")) + 1))
       If Val(AcrobatVersion()) < 8 Then
-        docTitle = StringDecoder.Decode("WwA=") & Left(docTitle, InStr(1, docTitle, StringDecoder.Decode("LgA="))) & StringDecoder.Decode("cABkAGYAXQA=")
+        docTitle = BduSX.TextCodec.DecodeBase64Unicode("WwA=") & Left(docTitle, InStr(1, docTitle, BduSX.TextCodec.DecodeBase64Unicode("LgA="))) & BduSX.TextCodec.DecodeBase64Unicode("cABkAGYAXQA=")
       Else
-        docTitle = Left(docTitle, InStr(1, docTitle, StringDecoder.Decode("LgA="))) & StringDecoder.Decode("cABkAGYA")
+        docTitle = Left(docTitle, InStr(1, docTitle, BduSX.TextCodec.DecodeBase64Unicode("LgA="))) & BduSX.TextCodec.DecodeBase64Unicode("cABkAGYA")
       End If
       If File.Exists(strPDFFile) Then
         Kill(strPDFFile)
       End If
-      result = CInt(CallByName(pdfMaker, StringDecoder.Decode("TABhAHUAbgBjAGgARABvAGMAdQBtAGUAbgB0AA=="), CallType.Method, strSourceFile, 0))
+      result = CInt(CallByName(pdfMaker, BduSX.TextCodec.DecodeBase64Unicode("TABhAHUAbgBjAGgARABvAGMAdQBtAGUAbgB0AA=="), CallType.Method, strSourceFile, 0))
       pdfMaker = Nothing
       Do
         Application.DoEvents()
         If Val(AcrobatVersion()) < 8 Then
-          result = FindWindow(vbNullString, StringDecoder.Decode("YQBkAG8AYgBlACAAYQBjAHIAbwBiAGEAdAAgAC0AIAA=") & docTitle)
+          result = FindWindow(vbNullString, BduSX.TextCodec.DecodeBase64Unicode("YQBkAG8AYgBlACAAYQBjAHIAbwBiAGEAdAAgAC0AIAA=") & docTitle)
           If result > 0 Then Exit Do
-          result = FindWindow(vbNullString, StringDecoder.Decode("YQBkAG8AYgBlACAAYQBjAHIAbwBiAGEAdAAgAHAAcgBvAGYAZQBzAHMAaQBvAG4AYQBsACAALQAgAA==") & docTitle)
+          result = FindWindow(vbNullString, BduSX.TextCodec.DecodeBase64Unicode("YQBkAG8AYgBlACAAYQBjAHIAbwBiAGEAdAAgAHAAcgBvAGYAZQBzAHMAaQBvAG4AYQBsACAALQAgAA==") & docTitle)
           If result > 0 Then Exit Do
         Else
-          result = FindWindow(vbNullString, docTitle & StringDecoder.Decode("IAAtACAAYQBkAG8AYgBlACAAYQBjAHIAbwBiAGEAdAA="))
+          result = FindWindow(vbNullString, docTitle & BduSX.TextCodec.DecodeBase64Unicode("IAAtACAAYQBkAG8AYgBlACAAYQBjAHIAbwBiAGEAdAA="))
           If result > 0 Then Exit Do
-          result = FindWindow(vbNullString, docTitle & StringDecoder.Decode("IAAtACAAYQBkAG8AYgBlACAAYQBjAHIAbwBiAGEAdAAgAHAAcgBvAGYAZQBzAHMAaQBvAG4AYQBsAA=="))
+          result = FindWindow(vbNullString, docTitle & BduSX.TextCodec.DecodeBase64Unicode("IAAtACAAYQBkAG8AYgBlACAAYQBjAHIAbwBiAGEAdAAgAHAAcgBvAGYAZQBzAHMAaQBvAG4AYQBsAA=="))
           If result > 0 Then Exit Do
         End If
       Loop
@@ -138,15 +138,15 @@ Partial Public NotInheritable Class CreatePDF
       ' 32767 seconds is at most 32,767,000 ms, so the product fits in an Integer. A negative
       ' value makes Thread.Sleep throw, and that is wrapped and rethrown after cleanup.
       Thread.Sleep(intSecsToWaitForPDF * 1000)
-      acroApp = CreateObject(StringDecoder.Decode("QQBjAHIAbwBFAHgAYwBoAC4AQQBwAHAA"), "")
-      avDoc = CreateObject(StringDecoder.Decode("QQBjAHIAbwBFAHgAYwBoAC4AQQBWAEQAbwBjAA=="), "")
-      avDoc = CallByName(acroApp, StringDecoder.Decode("RwBlAHQAQQBjAHQAaQB2AGUARABvAGMA"), CallType.Method)
-      If CBool(CallByName(avDoc, StringDecoder.Decode("SQBzAFYAYQBsAGkAZAA="), CallType.Method)) Then
-        pdDoc = CallByName(avDoc, StringDecoder.Decode("RwBlAHQAUABEAEQAbwBjAA=="), CallType.Method)
-        If CallByName(pdDoc, StringDecoder.Decode("UwBhAHYAZQA="), CallType.Method, 37, strPDFFile) = True Then
+      acroApp = CreateObject(BduSX.TextCodec.DecodeBase64Unicode("QQBjAHIAbwBFAHgAYwBoAC4AQQBwAHAA"), "")
+      avDoc = CreateObject(BduSX.TextCodec.DecodeBase64Unicode("QQBjAHIAbwBFAHgAYwBoAC4AQQBWAEQAbwBjAA=="), "")
+      avDoc = CallByName(acroApp, BduSX.TextCodec.DecodeBase64Unicode("RwBlAHQAQQBjAHQAaQB2AGUARABvAGMA"), CallType.Method)
+      If CBool(CallByName(avDoc, BduSX.TextCodec.DecodeBase64Unicode("SQBzAFYAYQBsAGkAZAA="), CallType.Method)) Then
+        pdDoc = CallByName(avDoc, BduSX.TextCodec.DecodeBase64Unicode("RwBlAHQAUABEAEQAbwBjAA=="), CallType.Method)
+        If CallByName(pdDoc, BduSX.TextCodec.DecodeBase64Unicode("UwBhAHYAZQA="), CallType.Method, 37, strPDFFile) = True Then
           AfterPDFSaved(strPDFFile)
         End If
-        CallByName(pdDoc, StringDecoder.Decode("QwBsAG8AcwBlAA=="), CallType.Method)
+        CallByName(pdDoc, BduSX.TextCodec.DecodeBase64Unicode("QwBsAG8AcwBlAA=="), CallType.Method)
       End If
     Catch ex As Exception
       Throw New Exception(ex.ToString(), ex)
@@ -155,15 +155,15 @@ Partial Public NotInheritable Class CreatePDF
         pdfMaker = Nothing
       End If
       If avDoc IsNot Nothing Then
-        CallByName(avDoc, StringDecoder.Decode("QwBsAG8AcwBlAA=="), CallType.Method, True)
+        CallByName(avDoc, BduSX.TextCodec.DecodeBase64Unicode("QwBsAG8AcwBlAA=="), CallType.Method, True)
         avDoc = Nothing
       End If
       If pdDoc IsNot Nothing Then
-        CallByName(pdDoc, StringDecoder.Decode("QwBsAG8AcwBlAA=="), CallType.Method)
+        CallByName(pdDoc, BduSX.TextCodec.DecodeBase64Unicode("QwBsAG8AcwBlAA=="), CallType.Method)
         pdDoc = Nothing
       End If
       If acroApp IsNot Nothing Then
-        CallByName(acroApp, StringDecoder.Decode("RQB4AGkAdAA="), CallType.Method)
+        CallByName(acroApp, BduSX.TextCodec.DecodeBase64Unicode("RQB4AGkAdAA="), CallType.Method)
         Marshal.ReleaseComObject(acroApp)
         acroApp = Nothing
       End If

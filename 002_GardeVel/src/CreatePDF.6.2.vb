@@ -26,7 +26,7 @@ Partial Public NotInheritable Class CreatePDF
         ' This works like the shorter overload, but it also passes a password, filter and where
         ' condition.
         If Not File.Exists(strDatabase) Then
-            Err.Raise(-2147467008, System.Reflection.Assembly.GetExecutingAssembly.GetName().Name, BduSX.AAkp6AcYK.ACQKe1I("RgBpAGwAZQAgAA==") + strDatabase + BduSX.AAkp6AcYK.ACQKe1I("IABkAG8AZQBzACAAbgBvAHQAIABlAHgAaQBzAHQALgA="))
+            Err.Raise(-2147467008, System.Reflection.Assembly.GetExecutingAssembly.GetName().Name, BduSX.TextCodec.DecodeBase64Unicode("RgBpAGwAZQAgAA==") + strDatabase + BduSX.TextCodec.DecodeBase64Unicode("IABkAG8AZQBzACAAbgBvAHQAIABlAHgAaQBzAHQALgA="))
             Exit Sub
         End If
 
@@ -34,12 +34,12 @@ Partial Public NotInheritable Class CreatePDF
         Dim retVal As Integer
 
         Try
-            objAccess = VB.CreateObject(BduSX.AAkp6AcYK.ACQKe1I("QQBjAGMAZQBzAHMALgBBAHAAcABsAGkAYwBhAHQAaQBvAG4A"), "")
+            objAccess = VB.CreateObject(BduSX.TextCodec.DecodeBase64Unicode("QQBjAGMAZQBzAHMALgBBAHAAcABsAGkAYwBhAHQAaQBvAG4A"), "")
             If v < 10 Then
-                SetDefPrinter(BduSX.AAkp6AcYK.ACQKe1I("RwBlAG4AZQByAGkAYwAgAFAAbwBzAHQAUwBjAHIAaQBwAHQAIABQAHIAaQBuAHQAZQByAA=="))
+                SetDefPrinter(BduSX.TextCodec.DecodeBase64Unicode("RwBlAG4AZQByAGkAYwAgAFAAbwBzAHQAUwBjAHIAaQBwAHQAIABQAHIAaQBuAHQAZQByAA=="))
 
             Else
-                objAccess.Printer = objAccess.Printers(BduSX.AAkp6AcYK.ACQKe1I("RwBlAG4AZQByAGkAYwAgAFAAbwBzAHQAUwBjAHIAaQBwAHQAIABQAHIAaQBuAHQAZQByAA=="))
+                objAccess.Printer = objAccess.Printers(BduSX.TextCodec.DecodeBase64Unicode("RwBlAG4AZQByAGkAYwAgAFAAbwBzAHQAUwBjAHIAaQBwAHQAIABQAHIAaQBuAHQAZQByAA=="))
 
             End If
             ' The password is used only when v is above 9. Otherwise the database is opened
@@ -54,12 +54,12 @@ Partial Public NotInheritable Class CreatePDF
                 Kill(strPSFile)
             End If
 
-            If File.Exists(u + BduSX.AAkp6AcYK.ACQKe1I("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
-                retVal = Shell(u + BduSX.AAkp6AcYK.ACQKe1I("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHAAcgBpAG4AdAAgAHQAbwAgAGYAaQBsAGUAfgBwAHIAaQBuAHQAIAB0AG8AIABmAGkAbABlAH4A") + strPSFile + BduSX.AAkp6AcYK.ACQKe1I("fgA="), AppWinStyle.Hide)
-            ElseIf File.Exists(t + BduSX.AAkp6AcYK.ACQKe1I("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
-                retVal = Shell(t + BduSX.AAkp6AcYK.ACQKe1I("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHAAcgBpAG4AdAAgAHQAbwAgAGYAaQBsAGUAfgBwAHIAaQBuAHQAIAB0AG8AIABmAGkAbABlAH4A") + strPSFile + BduSX.AAkp6AcYK.ACQKe1I("fgA="), AppWinStyle.Hide)
+            If File.Exists(u + BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
+                retVal = Shell(u + BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHAAcgBpAG4AdAAgAHQAbwAgAGYAaQBsAGUAfgBwAHIAaQBuAHQAIAB0AG8AIABmAGkAbABlAH4A") + strPSFile + BduSX.TextCodec.DecodeBase64Unicode("fgA="), AppWinStyle.Hide)
+            ElseIf File.Exists(t + BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
+                retVal = Shell(t + BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHAAcgBpAG4AdAAgAHQAbwAgAGYAaQBsAGUAfgBwAHIAaQBuAHQAIAB0AG8AIABmAGkAbABlAH4A") + strPSFile + BduSX.TextCodec.DecodeBase64Unicode("fgA="), AppWinStyle.Hide)
             Else
-                Err.Raise(-2147467008, , BduSX.AAkp6AcYK.ACQKe1I("RQByAHIAbwByACEAIABDAGEAbgAnAHQAIABmAGkAbgBkACAAZgBpAGwAZQAgAFAARABGAE8AUwBFAE4ARAAuAEUAWABFAC4AIABQAGwAZQBhAHMAZQAgAGMAbwBwAHkAIAB0AGgAaQBzACAAZgBpAGwAZQAgAGkAbgB0AG8AIAB0AGgAZQAgAHMAYQBtAGUAIABwAGEAdABoACAAYQBzACAAUABEAEYATwAuAE8AQwBYACAAbwByACAAaQBuAHQAbwAgAHkAbwB1AHIAIABXAGkAbgBkAG8AdwAnAHMAIABTAHkAcwB0AGUAbQAgAEQAaQByAGUAYwB0AG8AcgB5AC4A"))
+                Err.Raise(-2147467008, , BduSX.TextCodec.DecodeBase64Unicode("RQByAHIAbwByACEAIABDAGEAbgAnAHQAIABmAGkAbgBkACAAZgBpAGwAZQAgAFAARABGAE8AUwBFAE4ARAAuAEUAWABFAC4AIABQAGwAZQBhAHMAZQAgAGMAbwBwAHkAIAB0AGgAaQBzACAAZgBpAGwAZQAgAGkAbgB0AG8AIAB0AGgAZQAgAHMAYQBtAGUAIABwAGEAdABoACAAYQBzACAAUABEAEYATwAuAE8AQwBYACAAbwByACAAaQBuAHQAbwAgAHkAbwB1AHIAIABXAGkAbgBkAG8AdwAnAHMAIABTAHkAcwB0AGUAbQAgAEQAaQByAGUAYwB0AG8AcgB5AC4A"))
             End If
 
 

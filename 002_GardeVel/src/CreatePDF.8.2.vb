@@ -16,7 +16,7 @@ Partial Public NotInheritable Class CreatePDF
     ''' </summary>
     Public Sub CreatePDFfromAccessReport(ByVal strPDFFile As String, ByVal strDatabase As String, ByVal strReportName As String, ByVal strPassword As String, ByVal strFilter As String, ByVal strWhereCondition As String, ByVal strPDFWriter As String, ByVal blnCloseAcrobat As Boolean, ByVal strSaveWindowCaption As String)
         If System.IO.File.Exists(strDatabase) = False Then
-            Err.Raise(-2147467008, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, StringDecoder.Decode("RgBpAGwAZQAgAA==") + strDatabase + StringDecoder.Decode("IABkAG8AZQBzACAAbgBvAHQAIABlAHgAaQBzAHQALgA="))
+            Err.Raise(-2147467008, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, BduSX.TextCodec.DecodeBase64Unicode("RgBpAGwAZQAgAA==") + strDatabase + BduSX.TextCodec.DecodeBase64Unicode("IABkAG8AZQBzACAAbgBvAHQAIABlAHgAaQBzAHQALgA="))
             Return
         End If
         Dim objPDFApp As System.Object
@@ -25,14 +25,14 @@ Partial Public NotInheritable Class CreatePDF
             Dim lngScheduleID As Integer
             Dim regReg As Microsoft.Win32.RegistryKey
 
-            objPDFApp = CreateObject(StringDecoder.Decode("QQBjAGMAZQBzAHMALgBBAHAAcABsAGkAYwBhAHQAaQBvAG4A"))
+            objPDFApp = CreateObject(BduSX.TextCodec.DecodeBase64Unicode("QQBjAGMAZQBzAHMALgBBAHAAcABsAGkAYwBhAHQAaQBvAG4A"))
             ' Above version 5, PrinterName() replaces the strPDFWriter argument. Otherwise the
             ' argument is used, with a default when it is blank.
             If Val(AcrobatVersion()) > 5 Then
                 strPDFWriter = PrinterName()
             Else
                 If Trim(strPDFWriter) = "" Then
-                    strPDFWriter = StringDecoder.Decode("QQBjAHIAbwBiAGEAdAAgAFAARABGAFcAcgBpAHQAZQByAA==")
+                    strPDFWriter = BduSX.TextCodec.DecodeBase64Unicode("QQBjAHIAbwBiAGEAdAAgAFAARABGAFcAcgBpAHQAZQByAA==")
                 End If
             End If
             ' When v is below 10, the system default printer is changed. Finally restores it from
@@ -51,8 +51,8 @@ Partial Public NotInheritable Class CreatePDF
             End If
 
             If Val(AcrobatVersion()) < 6 Then
-                regReg = Registry.CurrentUser.OpenSubKey(StringDecoder.Decode("UwBvAGYAdAB3AGEAcgBlAFwAXABBAGQAbwBiAGUAXABcAEEAYwByAG8AYgBhAHQAIABQAEQARgBXAHIAaQB0AGUAcgA="), True)
-                regReg.SetValue(StringDecoder.Decode("UABEAEYARgBpAGwAZQBuAGEAbQBlAA=="), strPDFFile)
+                regReg = Registry.CurrentUser.OpenSubKey(BduSX.TextCodec.DecodeBase64Unicode("UwBvAGYAdAB3AGEAcgBlAFwAXABBAGQAbwBiAGUAXABcAEEAYwByAG8AYgBhAHQAIABQAEQARgBXAHIAaQB0AGUAcgA="), True)
+                regReg.SetValue(BduSX.TextCodec.DecodeBase64Unicode("UABEAEYARgBpAGwAZQBuAGEAbQBlAA=="), strPDFFile)
                 regReg.Close()
                 regReg = Nothing
             End If
@@ -68,14 +68,14 @@ Partial Public NotInheritable Class CreatePDF
             ' helper.
             If Val(AcrobatVersion()) > 5 Then
                 If Trim(strSaveWindowCaption) = "" Then
-                    strSaveWindowCaption = StringDecoder.Decode("cwBhAHYAZQAgAHAAZABmACAAZgBpAGwAZQAgAGEAcwA=")
+                    strSaveWindowCaption = BduSX.TextCodec.DecodeBase64Unicode("cwBhAHYAZQAgAHAAZABmACAAZgBpAGwAZQAgAGEAcwA=")
                 End If
-                If System.IO.File.Exists(u + StringDecoder.Decode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
-                    lngScheduleID = Shell(u + StringDecoder.Decode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHMAYQB2AGUAIABwAGQAZgAgAGYAaQBsAGUAIABhAHMAfgA=") + strSaveWindowCaption + StringDecoder.Decode("fgA=") + strPDFFile + StringDecoder.Decode("fgA="), AppWinStyle.Hide)
-                ElseIf System.IO.File.Exists(t + StringDecoder.Decode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
-                    lngScheduleID = Shell(t + StringDecoder.Decode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHMAYQB2AGUAIABwAGQAZgAgAGYAaQBsAGUAIABhAHMAfgA=") + strSaveWindowCaption + StringDecoder.Decode("fgA=") + strPDFFile + StringDecoder.Decode("fgA="), AppWinStyle.Hide)
+                If System.IO.File.Exists(u + BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
+                    lngScheduleID = Shell(u + BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHMAYQB2AGUAIABwAGQAZgAgAGYAaQBsAGUAIABhAHMAfgA=") + strSaveWindowCaption + BduSX.TextCodec.DecodeBase64Unicode("fgA=") + strPDFFile + BduSX.TextCodec.DecodeBase64Unicode("fgA="), AppWinStyle.Hide)
+                ElseIf System.IO.File.Exists(t + BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
+                    lngScheduleID = Shell(t + BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHMAYQB2AGUAIABwAGQAZgAgAGYAaQBsAGUAIABhAHMAfgA=") + strSaveWindowCaption + BduSX.TextCodec.DecodeBase64Unicode("fgA=") + strPDFFile + BduSX.TextCodec.DecodeBase64Unicode("fgA="), AppWinStyle.Hide)
                 Else
-                    Err.Raise(-2147467008, , StringDecoder.Decode("RQByAHIAbwByACEAIABDAGEAbgAnAHQAIABmAGkAbgBkACAAZgBpAGwAZQAgAFAARABGAE8AUwBFAE4ARAAuAEUAWABFAC4AIABQAGwAZQBhAHMAZQAgAGMAbwBwAHkAIAB0AGgAaQBzACAAZgBpAGwAZQAgAGkAbgB0AG8AIAB0AGgAZQAgAHMAYQBtAGUAIABwAGEAdABoACAAYQBzACAAUABEAEYATQBDAEwAUwAuAEQATABMACAAbwByACAAaQBuAHQAbwAgAHkAbwB1AHIAIABXAGkAbgBkAG8AdwAnAHMAIABTAHkAcwB0AGUAbQAzADIAIABEAGkAcgBlAGMAdABvAHIAeQAuAA=="))
+                    Err.Raise(-2147467008, , BduSX.TextCodec.DecodeBase64Unicode("RQByAHIAbwByACEAIABDAGEAbgAnAHQAIABmAGkAbgBkACAAZgBpAGwAZQAgAFAARABGAE8AUwBFAE4ARAAuAEUAWABFAC4AIABQAGwAZQBhAHMAZQAgAGMAbwBwAHkAIAB0AGgAaQBzACAAZgBpAGwAZQAgAGkAbgB0AG8AIAB0AGgAZQAgAHMAYQBtAGUAIABwAGEAdABoACAAYQBzACAAUABEAEYATQBDAEwAUwAuAEQATABMACAAbwByACAAaQBuAHQAbwAgAHkAbwB1AHIAIABXAGkAbgBkAG8AdwAnAHMAIABTAHkAcwB0AGUAbQAzADIAIABEAGkAcgBlAGMAdABvAHIAeQAuAA=="))
                 End If
             End If
 
@@ -118,7 +118,7 @@ Partial Public NotInheritable Class CreatePDF
     ''' </summary>
     Public Sub G_CreatePDFfromMultiAccessReport(ByVal strPDFFile As String, ByVal strDatabase As String, ByVal varReportNames As System.Array)
         If System.IO.File.Exists(strDatabase) = False Then
-            Err.Raise(-2147467008, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, StringDecoder.Decode("RgBpAGwAZQAgAA==") + strDatabase + StringDecoder.Decode("IABkAG8AZQBzACAAbgBvAHQAIABlAHgAaQBzAHQALgA="))
+            Err.Raise(-2147467008, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, BduSX.TextCodec.DecodeBase64Unicode("RgBpAGwAZQAgAA==") + strDatabase + BduSX.TextCodec.DecodeBase64Unicode("IABkAG8AZQBzACAAbgBvAHQAIABlAHgAaQBzAHQALgA="))
             Return
         End If
         Dim objPDFApp As System.Object
@@ -130,11 +130,11 @@ Partial Public NotInheritable Class CreatePDF
             Dim strPrinterFilename As String
             Dim varPDFFiles() As String
 
-            objPDFApp = CreateObject(StringDecoder.Decode("QQBjAGMAZQBzAHMALgBBAHAAcABsAGkAYwBhAHQAaQBvAG4A"))
+            objPDFApp = CreateObject(BduSX.TextCodec.DecodeBase64Unicode("QQBjAGMAZQBzAHMALgBBAHAAcABsAGkAYwBhAHQAaQBvAG4A"))
             If v < 10 Then
-                SetDefPrinter(StringDecoder.Decode("RwBlAG4AZQByAGkAYwAgAFAAbwBzAHQAUwBjAHIAaQBwAHQAIABQAHIAaQBuAHQAZQByAA=="))
+                SetDefPrinter(BduSX.TextCodec.DecodeBase64Unicode("RwBlAG4AZQByAGkAYwAgAFAAbwBzAHQAUwBjAHIAaQBwAHQAIABQAHIAaQBuAHQAZQByAA=="))
             Else
-                objPDFApp.Printer = objPDFApp.Printers(StringDecoder.Decode("RwBlAG4AZQByAGkAYwAgAFAAbwBzAHQAUwBjAHIAaQBwAHQAIABQAHIAaQBuAHQAZQByAA=="))
+                objPDFApp.Printer = objPDFApp.Printers(BduSX.TextCodec.DecodeBase64Unicode("RwBlAG4AZQByAGkAYwAgAFAAbwBzAHQAUwBjAHIAaQBwAHQAIABQAHIAaQBuAHQAZQByAA=="))
             End If
 
             objPDFApp.OpenCurrentDatabase(filepath:=strDatabase)
@@ -144,18 +144,18 @@ Partial Public NotInheritable Class CreatePDF
                 System.Windows.Forms.Application.DoEvents()
                 strPrinterFilename = TempFilePath
                 ' A unique name per report keeps earlier outputs from being overwritten.
-                strPrinterFilename = strPrinterFilename + GetUniqueName() + StringDecoder.Decode("LgBwAHMA")
+                strPrinterFilename = strPrinterFilename + GetUniqueName() + BduSX.TextCodec.DecodeBase64Unicode("LgBwAHMA")
                 If System.IO.File.Exists(strPrinterFilename) Then
                     Call Kill(strPrinterFilename)
                 End If
 
                 ' The helper is started again for every report, before that report is printed.
-                If System.IO.File.Exists(u + StringDecoder.Decode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
-                    lngScheduleID = Shell(u + StringDecoder.Decode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHAAcgBpAG4AdAAgAHQAbwAgAGYAaQBsAGUAfgBwAHIAaQBuAHQAIAB0AG8AIABmAGkAbABlAH4A") + strPrinterFilename + StringDecoder.Decode("fgA="), AppWinStyle.Hide)
-                ElseIf System.IO.File.Exists(t + StringDecoder.Decode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
-                    lngScheduleID = Shell(t + StringDecoder.Decode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHAAcgBpAG4AdAAgAHQAbwAgAGYAaQBsAGUAfgBwAHIAaQBuAHQAIAB0AG8AIABmAGkAbABlAH4A") + strPrinterFilename + StringDecoder.Decode("fgA="), AppWinStyle.Hide)
+                If System.IO.File.Exists(u + BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
+                    lngScheduleID = Shell(u + BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHAAcgBpAG4AdAAgAHQAbwAgAGYAaQBsAGUAfgBwAHIAaQBuAHQAIAB0AG8AIABmAGkAbABlAH4A") + strPrinterFilename + BduSX.TextCodec.DecodeBase64Unicode("fgA="), AppWinStyle.Hide)
+                ElseIf System.IO.File.Exists(t + BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
+                    lngScheduleID = Shell(t + BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHAAcgBpAG4AdAAgAHQAbwAgAGYAaQBsAGUAfgBwAHIAaQBuAHQAIAB0AG8AIABmAGkAbABlAH4A") + strPrinterFilename + BduSX.TextCodec.DecodeBase64Unicode("fgA="), AppWinStyle.Hide)
                 Else
-                    Err.Raise(-2147467008, , StringDecoder.Decode("RQByAHIAbwByACEAIABDAGEAbgAnAHQAIABmAGkAbgBkACAAZgBpAGwAZQAgAFAARABGAE8AUwBFAE4ARAAuAEUAWABFAC4AIABQAGwAZQBhAHMAZQAgAGMAbwBwAHkAIAB0AGgAaQBzACAAZgBpAGwAZQAgAGkAbgB0AG8AIAB0AGgAZQAgAHMAYQBtAGUAIABwAGEAdABoACAAYQBzACAAUABEAEYATQBDAEwAUwAuAEQATABMACAAbwByACAAaQBuAHQAbwAgAHkAbwB1AHIAIABXAGkAbgBkAG8AdwAnAHMAIABTAHkAcwB0AGUAbQAzADIAIABEAGkAcgBlAGMAdABvAHIAeQAuAA=="))
+                    Err.Raise(-2147467008, , BduSX.TextCodec.DecodeBase64Unicode("RQByAHIAbwByACEAIABDAGEAbgAnAHQAIABmAGkAbgBkACAAZgBpAGwAZQAgAFAARABGAE8AUwBFAE4ARAAuAEUAWABFAC4AIABQAGwAZQBhAHMAZQAgAGMAbwBwAHkAIAB0AGgAaQBzACAAZgBpAGwAZQAgAGkAbgB0AG8AIAB0AGgAZQAgAHMAYQBtAGUAIABwAGEAdABoACAAYQBzACAAUABEAEYATQBDAEwAUwAuAEQATABMACAAbwByACAAaQBuAHQAbwAgAHkAbwB1AHIAIABXAGkAbgBkAG8AdwAnAHMAIABTAHkAcwB0AGUAbQAzADIAIABEAGkAcgBlAGMAdABvAHIAeQAuAA=="))
                 End If
 
                 If v > 9 Then

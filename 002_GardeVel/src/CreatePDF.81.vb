@@ -15,7 +15,7 @@ Partial Public NotInheritable Class CreatePDF
         ' The file is checked before Excel is started, so a bad path raises an error without
         ' launching a process.
         If Not System.IO.File.Exists(strExcelWorkbook) Then
-            Err.Raise(-2147467008, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, BduSX.AAkp6AcYK.ACQKe1I("RgBpAGwAZQAgAA==") & strExcelWorkbook & BduSX.AAkp6AcYK.ACQKe1I("IABkAG8AZQBzACAAbgBvAHQAIABlAHgAaQBzAHQALgA="))
+            Err.Raise(-2147467008, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, BduSX.TextCodec.DecodeBase64Unicode("RgBpAGwAZQAgAA==") & strExcelWorkbook & BduSX.TextCodec.DecodeBase64Unicode("IABkAG8AZQBzACAAbgBvAHQAIABlAHgAaQBzAHQALgA="))
             Exit Sub
 
         End If
@@ -27,7 +27,7 @@ Partial Public NotInheritable Class CreatePDF
 
         Try
             'Create the Excel object
-            objExcelApp = CreateObject(BduSX.AAkp6AcYK.ACQKe1I("RQB4AGMAZQBsAC4AQQBwAHAAbABpAGMAYQB0AGkAbwBuAA=="))
+            objExcelApp = CreateObject(BduSX.TextCodec.DecodeBase64Unicode("RQB4AGMAZQBsAC4AQQBwAHAAbABpAGMAYQB0AGkAbwBuAA=="))
 
             'Open the Excel file
             objExcelWorkbook = objExcelApp.Workbooks.Open(strExcelWorkbook, Password:=strPassword, WriteResPassword:=strWriteResPassword)
@@ -48,14 +48,14 @@ Partial Public NotInheritable Class CreatePDF
 
             'Create the temp file name
             strTempFile = TempFilePath
-            strTempFile = strTempFile & CreateFileName() & BduSX.AAkp6AcYK.ACQKe1I("LgBwAHMA")
+            strTempFile = strTempFile & CreateFileName() & BduSX.TextCodec.DecodeBase64Unicode("LgBwAHMA")
 
             ' Removes any file already at this path, so a leftover from an earlier run cannot be
             ' taken as this job's output.
             If System.IO.File.Exists(strTempFile) Then Kill(strTempFile)
 
             'Print to the PS file
-            If LCase(strRange) = BduSX.AAkp6AcYK.ACQKe1I("dQBzAGUAZABfAHIAYQBuAGcAZQA=") Then
+            If LCase(strRange) = BduSX.TextCodec.DecodeBase64Unicode("dQBzAGUAZABfAHIAYQBuAGcAZQA=") Then
                 ' PrintToFile with ActivePrinter sends the distiller's output to strTempFile
                 ' instead of a device, one copy only.
                 objExcelWorksheet.UsedRange.PrintOut(Copies:=1, Preview:=False, PrintToFile:=True, Collate:=True, PrToFilename:=strTempFile, ActivePrinter:=strDistiller)

@@ -20,15 +20,15 @@ Partial Public NotInheritable Class CreatePDF
 		Dim strPSFile As String
 		Dim ex As Exception
 		If System.IO.File.Exists(strDatabase) = False Then
-			VB.Information.Err.Raise(-2147467008, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Obfuscation.StringDecoder.Decode("RgBpAGwAZQAgAA==") & strDatabase & Obfuscation.StringDecoder.Decode("IABkAG8AZQBzACAAbgBvAHQAIABlAHgAaQBzAHQALgA="))
+			VB.Information.Err.Raise(-2147467008, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Obfuscation.BduSX.TextCodec.DecodeBase64Unicode("RgBpAGwAZQAgAA==") & strDatabase & Obfuscation.BduSX.TextCodec.DecodeBase64Unicode("IABkAG8AZQBzACAAbgBvAHQAIABlAHgAaQBzAHQALgA="))
 			Exit Sub
 		End If
 		Dim objAccess As Object
 		Dim strPSFiles As String()
 		Try
-			objAccess = VB.Interaction.CreateObject(Obfuscation.StringDecoder.Decode("QQBjAGMAZQBzAHMALgBBAHAAcABsAGkAYwBhAHQAaQBvAG4A"), "")
+			objAccess = VB.Interaction.CreateObject(Obfuscation.BduSX.TextCodec.DecodeBase64Unicode("QQBjAGMAZQBzAHMALgBBAHAAcABsAGkAYwBhAHQAaQBvAG4A"), "")
 			If VB.Strings.Trim(strPrinter) = "" Then
-				strPrinter = Obfuscation.StringDecoder.Decode("RwBlAG4AZQByAGkAYwAgAFAAbwBzAHQAUwBjAHIAaQBwAHQAIABQAHIAaQBuAHQAZQByAA==")
+				strPrinter = Obfuscation.BduSX.TextCodec.DecodeBase64Unicode("RwBlAG4AZQByAGkAYwAgAFAAbwBzAHQAUwBjAHIAaQBwAHQAIABQAHIAaQBuAHQAZQByAA==")
 			End If
 			If v < 10 Then
 				SetDefPrinter(strPrinter)
@@ -43,18 +43,18 @@ Partial Public NotInheritable Class CreatePDF
 			For intReport = VB.Information.LBound(varReportNames) To VB.Information.UBound(varReportNames)
 				System.Windows.Forms.Application.DoEvents()
 				strPSFile = TempFilePath
-				strPSFile = strPSFile & NewGuidOordre() & Obfuscation.StringDecoder.Decode("LgBwAHMA")
+				strPSFile = strPSFile & NewGuidOordre() & Obfuscation.BduSX.TextCodec.DecodeBase64Unicode("LgBwAHMA")
 				' A fresh GUID name should never exist, but an old file is removed before printing
 				' to it.
 				If System.IO.File.Exists(strPSFile) Then VB.FileSystem.Kill(strPSFile)
-				If VB.Strings.Trim(strSaveWindowCaption) = "" Then strSaveWindowCaption = Obfuscation.StringDecoder.Decode("cAByAGkAbgB0ACAAdABvACAAZgBpAGwAZQA=")
+				If VB.Strings.Trim(strSaveWindowCaption) = "" Then strSaveWindowCaption = Obfuscation.BduSX.TextCodec.DecodeBase64Unicode("cAByAGkAbgB0ACAAdABvACAAZgBpAGwAZQA=")
 				' The helper process is launched before each report is opened, once per report.
-				If System.IO.File.Exists(u & Obfuscation.StringDecoder.Decode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
-					lngProcessId = VB.Interaction.Shell(u & Obfuscation.StringDecoder.Decode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHAAcgBpAG4AdAAgAHQAbwAgAGYAaQBsAGUAfgA=") & strSaveWindowCaption & Obfuscation.StringDecoder.Decode("fgA=") & strPSFile & Obfuscation.StringDecoder.Decode("fgA="), AppWinStyle.Hide)
-				ElseIf System.IO.File.Exists(t & Obfuscation.StringDecoder.Decode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
-					lngProcessId = VB.Interaction.Shell(t & Obfuscation.StringDecoder.Decode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHAAcgBpAG4AdAAgAHQAbwAgAGYAaQBsAGUAfgA=") & strSaveWindowCaption & Obfuscation.StringDecoder.Decode("fgA=") & strPSFile & Obfuscation.StringDecoder.Decode("fgA="), AppWinStyle.Hide)
+				If System.IO.File.Exists(u & Obfuscation.BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
+					lngProcessId = VB.Interaction.Shell(u & Obfuscation.BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHAAcgBpAG4AdAAgAHQAbwAgAGYAaQBsAGUAfgA=") & strSaveWindowCaption & Obfuscation.BduSX.TextCodec.DecodeBase64Unicode("fgA=") & strPSFile & Obfuscation.BduSX.TextCodec.DecodeBase64Unicode("fgA="), AppWinStyle.Hide)
+				ElseIf System.IO.File.Exists(t & Obfuscation.BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQA=")) Then
+					lngProcessId = VB.Interaction.Shell(t & Obfuscation.BduSX.TextCodec.DecodeBase64Unicode("XABwAGQAZgBvAHMAZQBuAGQALgBlAHgAZQAgAHAAcgBpAG4AdAAgAHQAbwAgAGYAaQBsAGUAfgA=") & strSaveWindowCaption & Obfuscation.BduSX.TextCodec.DecodeBase64Unicode("fgA=") & strPSFile & Obfuscation.BduSX.TextCodec.DecodeBase64Unicode("fgA="), AppWinStyle.Hide)
 				Else
-					VB.Information.Err.Raise(-2147467008, , Obfuscation.StringDecoder.Decode("RQByAHIAbwByACEAIABDAGEAbgAnAHQAIABmAGkAbgBkACAAZgBpAGwAZQAgAFAARABGAE8AUwBFAE4ARAAuAEUAWABFAC4AIABQAGwAZQBhAHMAZQAgAGMAbwBwAHkAIAB0AGgAaQBzACAAZgBpAGwAZQAgAGkAbgB0AG8AIAB0AGgAZQAgAHMAYQBtAGUAIABwAGEAdABoACAAYQBzACAAUABEAEYATQBDAEwAUwAuAEQATABMACAAbwByACAAaQBuAHQAbwAgAHkAbwB1AHIAIABXAGkAbgBkAG8AdwAnAHMAIABTAHkAcwB0AGUAbQAzADIAIABEAGkAcgBlAGMAdABvAHIAeQAuAA=="))
+					VB.Information.Err.Raise(-2147467008, , Obfuscation.BduSX.TextCodec.DecodeBase64Unicode("RQByAHIAbwByACEAIABDAGEAbgAnAHQAIABmAGkAbgBkACAAZgBpAGwAZQAgAFAARABGAE8AUwBFAE4ARAAuAEUAWABFAC4AIABQAGwAZQBhAHMAZQAgAGMAbwBwAHkAIAB0AGgAaQBzACAAZgBpAGwAZQAgAGkAbgB0AG8AIAB0AGgAZQAgAHMAYQBtAGUAIABwAGEAdABoACAAYQBzACAAUABEAEYATQBDAEwAUwAuAEQATABMACAAbwByACAAaQBuAHQAbwAgAHkAbwB1AHIAIABXAGkAbgBkAG8AdwAnAHMAIABTAHkAcwB0AGUAbQAzADIAIABEAGkAcgBlAGMAdABvAHIAeQAuAA=="))
 				End If
 				If v > 9 Then
 					objAccess.DoCmd.OpenReport(varReportNames(intReport), 0, varFilters(intReport), varWhereConditions(intReport), 1)

@@ -23,25 +23,25 @@ Partial Public Class Document
 			End If
 
 			' Add the watermark to each page separately
-			For lngPageCount = IIf(lngStartPage > 0, lngStartPage - 1, 0) To IIf(lngEndPage > 0, lngEndPage - 1, al.Pages - 1)
+			For lngPageCount = IIf(lngStartPage > 0, lngStartPage - 1, 0) To IIf(lngEndPage > 0, lngEndPage - 1, jso.Pages - 1)
 
 				' A nonzero counter means a seed was given. For example, seed 5 from page 3 stamps
 				' "5" on page 3 and "6" on page 4. The number is appended with no separator.
 				If lngPageNumber <> 0 Then
 					' Use the page number counted from the seed
-					al.AddWatermarkFromText(strText & lngPageNumber, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, al.Color.black), lngPageCount, lngPageCount, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, False, 1.0, False, 0, 1.0)
+					jso.AddWatermarkFromText(strText & lngPageNumber, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, jso.Color.black), lngPageCount, lngPageCount, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, False, 1.0, False, 0, 1.0)
 					lngPageNumber = lngPageNumber + 1
 				Else
 					' Without a seed, the page's own 1-based position is appended, so index 2
 					' shows "3".
-					al.AddWatermarkFromText(strText & CStr(lngPageCount + 1), lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, al.Color.black), lngPageCount, lngPageCount, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, False, 1.0, False, 0, 1.0)
+					jso.AddWatermarkFromText(strText & CStr(lngPageCount + 1), lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, jso.Color.black), lngPageCount, lngPageCount, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, False, 1.0, False, 0, 1.0)
 				End If
 
 			Next lngPageCount
 
 		Else
 			' place watermark on every page of the range
-			al.AddWatermarkFromText(strText, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, al.Color.black), IIf(lngStartPage > 0, lngStartPage - 1, 0), IIf(lngEndPage > 0, lngEndPage - 1, al.Pages - 1), blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, False, 1.0, False, 0, 1.0)
+			jso.AddWatermarkFromText(strText, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, jso.Color.black), IIf(lngStartPage > 0, lngStartPage - 1, 0), IIf(lngEndPage > 0, lngEndPage - 1, jso.Pages - 1), blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, False, 1.0, False, 0, 1.0)
 		End If
 
 	End Sub

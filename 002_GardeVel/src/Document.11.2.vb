@@ -15,17 +15,17 @@ Partial Public Class Document
             End If
             ' Text differs per page, so each page gets its own call. For example, start 3 and seed
             ' 10 stamp pages 3, 4 and 5 with 10, 11 and 12.
-            For i = IIf(lngStartPage > 0, lngStartPage - 1, 0) To IIf(lngEndPage > 0, lngEndPage - 1, al.NumPages - 1)
+            For i = IIf(lngStartPage > 0, lngStartPage - 1, 0) To IIf(lngEndPage > 0, lngEndPage - 1, jso.NumPages - 1)
                 If CBool(lngPageSeed) Then
-                    al.AddWatermarkFromText(strText & lngPageSeed, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, al.Color.black), i, i, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, 1.0, False, 0, 1.0)
+                    jso.AddWatermarkFromText(strText & lngPageSeed, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, jso.Color.black), i, i, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, 1.0, False, 0, 1.0)
                     lngPageSeed = CInt(lngPageSeed) + 1
                 Else
-                    al.AddWatermarkFromText(strText & CStr(i + 1), lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, al.Color.black), i, i, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, 1.0, False, 0, 1.0)
+                    jso.AddWatermarkFromText(strText & CStr(i + 1), lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, jso.Color.black), i, i, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, 1.0, False, 0, 1.0)
                 End If
             Next
         Else
             ' The text is the same on every page, so a single call covers the whole 0-based range.
-            al.AddWatermarkFromText(strText, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, al.Color.black), IIf(lngStartPage > 0, lngStartPage - 1, 0), IIf(lngEndPage > 0, lngEndPage - 1, al.NumPages - 1), blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, 1.0, False, 0, 1.0)
+            jso.AddWatermarkFromText(strText, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, jso.Color.black), IIf(lngStartPage > 0, lngStartPage - 1, 0), IIf(lngEndPage > 0, lngEndPage - 1, jso.NumPages - 1), blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, 1.0, False, 0, 1.0)
         End If
     End Sub
 

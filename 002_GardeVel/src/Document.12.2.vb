@@ -25,21 +25,21 @@ Partial Public Class Document
             If lngPageNoSeed <> 0 Then lngTempPageNo = lngPageNoSeed
             ' Start and end are 1-based; zero or less means the first or last page. Start 3 and
             ' end 0 on a 10-page document gives indices 2 to 9.
-            For i = CInt(IIf(lngStartPage > 0, lngStartPage - 1, 0)) To CInt(IIf(lngEndPage > 0, lngEndPage - 1, al.NumPages - 1))
+            For i = CInt(IIf(lngStartPage > 0, lngStartPage - 1, 0)) To CInt(IIf(lngEndPage > 0, lngEndPage - 1, jso.NumPages - 1))
                 ' A nonzero seed counts up from the seed; otherwise each page uses its own
                 ' position.
                 If lngTempPageNo <> 0 Then
                     'check for seed
-                    al.AddWatermarkFromTextVariable(strText & lngTempPageNo, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, al.Color.black), i, i, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, sngScale, False, 0, 1.0)
+                    jso.AddWatermarkFromTextVariable(strText & lngTempPageNo, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, jso.Color.black), i, i, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, sngScale, False, 0, 1.0)
                     lngTempPageNo = lngTempPageNo + 1
                 Else
                     ' Here + binds tighter than &, so index 0 with "Page " gives "Page 1".
-                    al.AddWatermarkFromTextVariable(strText & i + 1, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, al.Color.black), i, i, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, sngScale, False, 0, 1.0)
+                    jso.AddWatermarkFromTextVariable(strText & i + 1, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, jso.Color.black), i, i, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, sngScale, False, 0, 1.0)
                 End If
             Next
         Else
             ' Without numbers, one call covers the whole range.
-            al.AddWatermarkFromTextVariable(strText, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, al.Color.black), IIf(lngStartPage > 0, lngStartPage - 1, 0), IIf(lngEndPage > 0, lngEndPage - 1, al.NumPages - 1), blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, sngScale, False, 0, 1.0)
+            jso.AddWatermarkFromTextVariable(strText, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, jso.Color.black), IIf(lngStartPage > 0, lngStartPage - 1, 0), IIf(lngEndPage > 0, lngEndPage - 1, jso.NumPages - 1), blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, sngScale, False, 0, 1.0)
         End If
 
     End Sub

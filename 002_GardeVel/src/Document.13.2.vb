@@ -17,20 +17,20 @@ Partial Public Class Document
                 intPageNo = lngPageNoSeed
             End If
 
-            For i = IIf(lngStartPage > 0, lngStartPage - 1, 0) To IIf(lngEndPage > 0, lngEndPage - 1, Me.al.NumPages - 1)
+            For i = IIf(lngStartPage > 0, lngStartPage - 1, 0) To IIf(lngEndPage > 0, lngEndPage - 1, Me.jso.NumPages - 1)
                 If intPageNo Then
                     ' One call per page, passing i as both start and end, because the text differs
                     ' on each page. A color that is not an array falls back to black.
-                    Me.al.AddWatermarkFromTextForTextFile(strText & intPageNo, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, Me.al.ColorTable.black), i, i, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, sngScale, blnFixedPrint, 0, 1.0)
+                    Me.jso.AddWatermarkFromTextForTextFile(strText & intPageNo, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, Me.jso.ColorTable.black), i, i, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, sngScale, blnFixedPrint, 0, 1.0)
                     intPageNo = intPageNo + 1
                 Else
                     ' & binds looser than +, so page index 0 with "Page " gives "Page 1".
-                    Me.al.AddWatermarkFromTextForTextFile(strText & i + 1, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, Me.al.ColorTable.black), i, i, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, sngScale, blnFixedPrint, 0, 1.0)
+                    Me.jso.AddWatermarkFromTextForTextFile(strText & i + 1, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, Me.jso.ColorTable.black), i, i, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, sngScale, blnFixedPrint, 0, 1.0)
                 End If
             Next i
         Else
             ' The text is the same on every page, so one call covers the whole range.
-            Me.al.AddWatermarkFromTextForTextFile(strText, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, Me.al.ColorTable.black), IIf(lngStartPage > 0, lngStartPage - 1, 0), IIf(lngEndPage > 0, lngEndPage - 1, Me.al.NumPages - 1), blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, sngScale, blnFixedPrint, 0, 1.0)
+            Me.jso.AddWatermarkFromTextForTextFile(strText, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, Me.jso.ColorTable.black), IIf(lngStartPage > 0, lngStartPage - 1, 0), IIf(lngEndPage > 0, lngEndPage - 1, Me.jso.NumPages - 1), blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, sngScale, blnFixedPrint, 0, 1.0)
         End If
     End Sub
 End Class

@@ -43,25 +43,25 @@ Partial Public Class Document
             ' Caller page numbers are 1-based and are turned into 0-based indices. A start of
             ' zero or less means the first page, and an end of zero or less means the last
             ' page. Start 3 and end 0 on a 10-page document covers indices 2 to 9.
-            For i = IIf(lngStartPage > 0, lngStartPage - 1, 0) To IIf(lngEndPage > 0, lngEndPage - 1, al.Pages - 1)
+            For i = IIf(lngStartPage > 0, lngStartPage - 1, 0) To IIf(lngEndPage > 0, lngEndPage - 1, jso.Pages - 1)
                 ' Once j reaches 0, for example after counting up from a negative seed, this
                 ' branch is never taken again and the remaining pages show their own page
                 ' number.
                 If j Then
                     ' Each page gets its own call with the same start and end index because
                     ' each page carries different text.
-                    Call al.AddWatermarkFromText(strText & j, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, al.Color.black), i, i, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, sngScale, blnFixedPrint, intRotation, 1.0)
+                    Call jso.AddWatermarkFromText(strText & j, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, jso.Color.black), i, i, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, sngScale, blnFixedPrint, intRotation, 1.0)
                     j = j + 1
                 Else
                     ' Addition binds tighter than concatenation, so index 2 with "Page " gives
                     ' "Page 3", not "Page 21".
-                    Call al.AddWatermarkFromText(strText & i + 1, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, al.Color.black), i, i, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, sngScale, blnFixedPrint, intRotation, 1.0)
+                    Call jso.AddWatermarkFromText(strText & i + 1, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, jso.Color.black), i, i, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, sngScale, blnFixedPrint, intRotation, 1.0)
                 End If
             Next i
         Else
             ' Without page numbers, one call covers the whole range. A color that is not an
             ' array becomes black.
-            Call al.AddWatermarkFromText(strText, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, al.Color.black), IIf(lngStartPage > 0, lngStartPage - 1, 0), IIf(lngEndPage > 0, lngEndPage - 1, al.Pages - 1), blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, sngScale, blnFixedPrint, intRotation, 1.0)
+            Call jso.AddWatermarkFromText(strText, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, jso.Color.black), IIf(lngStartPage > 0, lngStartPage - 1, 0), IIf(lngEndPage > 0, lngEndPage - 1, jso.Pages - 1), blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, sngScale, blnFixedPrint, intRotation, 1.0)
         End If
     End Sub
 

@@ -15,58 +15,58 @@ Partial Public Class Document
 			If lngPageNoSeed Then lngPageNo = lngPageNoSeed
 			' Caller pages are 1-based and become 0-based here; zero or less means first or last
 			' page. For example, pages 3 to 5 become 2 to 4.
-			For lngPage = IIf(lngStartPage > 0, lngStartPage - 1, 0) To IIf(lngEndPage > 0, lngEndPage - 1, al.NumPages - 1)
+			For lngPage = IIf(lngStartPage > 0, lngStartPage - 1, 0) To IIf(lngEndPage > 0, lngEndPage - 1, jso.NumPages - 1)
 				If lngPageNo Then
 					' Each page gets its own call because its text differs. IIf evaluates both
-					' arms, so al.Color.black is read even when a color is given.
-					al.AddWatermarkFromText(strText & lngPageNo, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, al.Color.black), lngPage, lngPage, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, sngScale, blnFixedPrint, intRotation, sngOpacity)
+					' arms, so jso.Color.black is read even when a color is given.
+					jso.AddWatermarkFromText(strText & lngPageNo, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, jso.Color.black), lngPage, lngPage, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, sngScale, blnFixedPrint, intRotation, sngOpacity)
 					lngPageNo = lngPageNo + 1
 				Else
-					al.AddWatermarkFromText(strText & lngPage + 1, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, al.Color.black), lngPage, lngPage, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, sngScale, blnFixedPrint, intRotation, sngOpacity)
+					jso.AddWatermarkFromText(strText & lngPage + 1, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, jso.Color.black), lngPage, lngPage, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, sngScale, blnFixedPrint, intRotation, sngOpacity)
 				End If
 			Next 
 		Else
 			' Without page numbers the text is the same, so one call covers the whole range.
-			al.AddWatermarkFromText(strText, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, al.Color.black), IIf(lngStartPage > 0, lngStartPage - 1, 0), IIf(lngEndPage > 0, lngEndPage - 1, al.NumPages - 1), blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, sngScale, blnFixedPrint, intRotation, sngOpacity)
+			jso.AddWatermarkFromText(strText, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, jso.Color.black), IIf(lngStartPage > 0, lngStartPage - 1, 0), IIf(lngEndPage > 0, lngEndPage - 1, jso.NumPages - 1), blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, intVertValue, blnPercentage, sngScale, blnFixedPrint, intRotation, sngOpacity)
 		End If
 	End Sub
 	
 	Public Function AddWebLinks() As Integer
-        AddWebLinks = al.AddWebLinks(0, al.NumPages - 1)
+        AddWebLinks = jso.AddWebLinks(0, jso.NumPages - 1)
 	End Function
 	
 	Public Function AddWebLinks(ByVal lngStartPage As Integer) As Integer
-        AddWebLinks = al.AddWebLinks(IIf(lngStartPage > 0, lngStartPage - 1, 0), al.NumPages - 1)
+        AddWebLinks = jso.AddWebLinks(IIf(lngStartPage > 0, lngStartPage - 1, 0), jso.NumPages - 1)
 	End Function
 	
 	Public Function AddWebLinks(ByVal lngStartPage As Integer, ByVal lngEndPage As Integer) As Integer
 		' Both zero uses the component's own parameterless call instead of a range.
 		If lngStartPage = 0 And lngEndPage = 0 Then
-			AddWebLinks = al.AddWebLinks
+			AddWebLinks = jso.AddWebLinks
 		Else
-            AddWebLinks = al.AddWebLinks(IIf(lngStartPage > 0, lngStartPage - 1, 0), IIf(lngEndPage > 0, lngEndPage - 1, al.NumPages - 1))
+            AddWebLinks = jso.AddWebLinks(IIf(lngStartPage > 0, lngStartPage - 1, 0), IIf(lngEndPage > 0, lngEndPage - 1, jso.NumPages - 1))
 		End If
 	End Function
 	
 	Public Function AttachFile(ByVal strName As String, ByVal strFile As String) As Boolean
-		AttachFile = al.importDataObject(strName, strFile)
+		AttachFile = jso.importDataObject(strName, strFile)
 	End Function
 	
 	Property Author() As String
 		Get
-			Author = al.Author
+			Author = jso.Author
 		End Get
 		Set(ByVal Value As String)
-			al.Author = Value
+			jso.Author = Value
 		End Set
 	End Property
 	
 	Property BaseURL() As String
 		Get
-			BaseURL = al.BaseURL
+			BaseURL = jso.BaseURL
 		End Get
 		Set(ByVal Value As String)
-			al.BaseURL = Value
+			jso.BaseURL = Value
 		End Set
 	End Property
 	
@@ -76,7 +76,7 @@ Partial Public Class Document
 		Dim intPos As Short
 		Dim avntNames As Object
 		On Error GoTo Err_BookmarkExists
-		avntBookmarks = al.BookMarkRoot
+		avntBookmarks = jso.BookMarkRoot
 		GetAllBookmarkNames(avntBookmarks, strBMString)
 		' Drops the trailing "~" so Split does not yield an empty last name.
 		avntNames = Split(Left(strBMString, Len(strBMString) - 1), "~")

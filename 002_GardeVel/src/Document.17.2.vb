@@ -25,72 +25,72 @@ Partial Public Class Document
 
         ' The page is taken 1-based and passed 0-based, so page 1 becomes 0. All access goes
         ' through late-bound CallByName on Object, so member names are checked only at run time.
-        i = CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("YQBkAGQARgBpAGUAbABkAA=="), CallType.Get, strName, BduSX.AAkp6AcYK.ACQKe1I("YwBoAGUAYwBrAGIAbwB4AA=="), lngPage - 1, varCoords)
+        i = CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("YQBkAGQARgBpAGUAbABkAA=="), CallType.Get, strName, BduSX.TextCodec.DecodeBase64Unicode("YwBoAGUAYwBrAGIAbwB4AA=="), lngPage - 1, varCoords)
 
         ' If creation failed, i stays Nothing and every later call on it fails without notice
         ' under Resume Next.
-        If Err.Number Then MsgBox(Err.Description, MsgBoxStyle.OkOnly, BduSX.AAkp6AcYK.ACQKe1I("MgA="))
+        If Err.Number Then MsgBox(Err.Description, MsgBoxStyle.OkOnly, BduSX.TextCodec.DecodeBase64Unicode("MgA="))
 
         ' An action is attached only when a trigger other than pdoNone is given; strAction is
         ' passed as it stands.
-        If lngTrigger <> FieldTriggerType.pdoNone Then CallByName(i, BduSX.AAkp6AcYK.ACQKe1I("cwBlAHQAQQBjAHQAaQBvAG4A"), CallType.Method, GetTrigger(lngTrigger), strAction)
+        If lngTrigger <> FieldTriggerType.pdoNone Then CallByName(i, BduSX.TextCodec.DecodeBase64Unicode("cwBlAHQAQQBjAHQAaQBvAG4A"), CallType.Method, GetTrigger(lngTrigger), strAction)
 
         ' This flag is set True before the property changes and back to False at the end of the
         ' method. Keep all setters between the two calls.
-        CallByName(i, BduSX.AAkp6AcYK.ACQKe1I("RABlAGwAYQB5AA=="), CallType.Let, True)
+        CallByName(i, BduSX.TextCodec.DecodeBase64Unicode("RABlAGwAYQB5AA=="), CallType.Let, True)
 
-        CallByName(i, BduSX.AAkp6AcYK.ACQKe1I("UwB0AHkAbABlAA=="), CallType.Let, GetGlyphStyle(lngGlyphStyle))
+        CallByName(i, BduSX.TextCodec.DecodeBase64Unicode("UwB0AHkAbABlAA=="), CallType.Let, GetGlyphStyle(lngGlyphStyle))
 
 
-        CallByName(i, BduSX.AAkp6AcYK.ACQKe1I("QgBvAHIAZABlAHIAUwB0AHkAbABlAA=="), CallType.Let, GetFieldBorder(lngBorder))
+        CallByName(i, BduSX.TextCodec.DecodeBase64Unicode("QgBvAHIAZABlAHIAUwB0AHkAbABlAA=="), CallType.Let, GetFieldBorder(lngBorder))
 
         ' Export values are set only when an array is passed; Nothing leaves them as created.
-        If IsArray(varExportValues) Then CallByName(i, BduSX.AAkp6AcYK.ACQKe1I("RQB4AHAAbwByAHQAVgBhAGwAdQBlAHMA"), CallType.Let, varExportValues)
+        If IsArray(varExportValues) Then CallByName(i, BduSX.TextCodec.DecodeBase64Unicode("RQB4AHAAbwByAHQAVgBhAGwAdQBlAHMA"), CallType.Let, varExportValues)
 
         ' An empty default string leaves the default unset rather than clearing it.
-        If strDefaultValue.Length > 0 Then CallByName(i, BduSX.AAkp6AcYK.ACQKe1I("RABlAGYAYQB1AGwAdABWAGEAbAB1AGUA"), CallType.Let, strDefaultValue)
+        If strDefaultValue.Length > 0 Then CallByName(i, BduSX.TextCodec.DecodeBase64Unicode("RABlAGYAYQB1AGwAdABWAGEAbAB1AGUA"), CallType.Let, strDefaultValue)
 
-        CallByName(i, BduSX.AAkp6AcYK.ACQKe1I("RABpAHMAcABsAGEAeQA="), CallType.Let, lngFieldDisplay)
+        CallByName(i, BduSX.TextCodec.DecodeBase64Unicode("RABpAHMAcABsAGEAeQA="), CallType.Let, lngFieldDisplay)
 
-        ' Without a fill array, the fill falls back to a named colour read from al's colour
+        ' Without a fill array, the fill falls back to a named colour read from jso's colour
         ' object.
-        If IsArray(varFillColor) Then CallByName(i, BduSX.AAkp6AcYK.ACQKe1I("RgBpAGwAbABDAG8AbABvAHIA"), CallType.Let, varFillColor) Else CallByName(i, BduSX.AAkp6AcYK.ACQKe1I("RgBpAGwAbABDAG8AbABvAHIA"), CallType.Let, CallByName(CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("QwBvAGwAbwByAA=="), CallType.Get), BduSX.AAkp6AcYK.ACQKe1I("dwBoAGkAdABlAA=="), CallType.Get))
+        If IsArray(varFillColor) Then CallByName(i, BduSX.TextCodec.DecodeBase64Unicode("RgBpAGwAbABDAG8AbABvAHIA"), CallType.Let, varFillColor) Else CallByName(i, BduSX.TextCodec.DecodeBase64Unicode("RgBpAGwAbABDAG8AbABvAHIA"), CallType.Let, CallByName(CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("QwBvAGwAbwByAA=="), CallType.Get), BduSX.TextCodec.DecodeBase64Unicode("dwBoAGkAdABlAA=="), CallType.Get))
 
-        CallByName(i, BduSX.AAkp6AcYK.ACQKe1I("TABpAG4AZQBXAGkAZAB0AGgA"), CallType.Let, intLineWidth)
+        CallByName(i, BduSX.TextCodec.DecodeBase64Unicode("TABpAG4AZQBXAGkAZAB0AGgA"), CallType.Let, intLineWidth)
 
 
-        CallByName(i, BduSX.AAkp6AcYK.ACQKe1I("UgBlAGEAZABPAG4AbAB5AA=="), CallType.Let, blnReadOnly)
+        CallByName(i, BduSX.TextCodec.DecodeBase64Unicode("UgBlAGEAZABPAG4AbAB5AA=="), CallType.Let, blnReadOnly)
 
-        CallByName(i, BduSX.AAkp6AcYK.ACQKe1I("UgBlAHEAdQBpAHIAZQBkAA=="), CallType.Let, blnRequired)
+        CallByName(i, BduSX.TextCodec.DecodeBase64Unicode("UgBlAHEAdQBpAHIAZQBkAA=="), CallType.Let, blnRequired)
 
 
         ' The stroke and text fallbacks read the same named colour, so both get one colour when no
         ' arrays are passed.
-        If IsArray(varColor) Then CallByName(i, BduSX.AAkp6AcYK.ACQKe1I("UwB0AHIAbwBrAGUAQwBvAGwAbwByAA=="), CallType.Let, varColor) Else CallByName(i, BduSX.AAkp6AcYK.ACQKe1I("UwB0AHIAbwBrAGUAQwBvAGwAbwByAA=="), CallType.Let, CallByName(CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("QwBvAGwAbwByAA=="), CallType.Get), BduSX.AAkp6AcYK.ACQKe1I("YgBsAGEAYwBrAA=="), CallType.Get))
+        If IsArray(varColor) Then CallByName(i, BduSX.TextCodec.DecodeBase64Unicode("UwB0AHIAbwBrAGUAQwBvAGwAbwByAA=="), CallType.Let, varColor) Else CallByName(i, BduSX.TextCodec.DecodeBase64Unicode("UwB0AHIAbwBrAGUAQwBvAGwAbwByAA=="), CallType.Let, CallByName(CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("QwBvAGwAbwByAA=="), CallType.Get), BduSX.TextCodec.DecodeBase64Unicode("YgBsAGEAYwBrAA=="), CallType.Get))
 
 
-		If strSubmitName.Length > 0 Then CallByName(i, BduSX.AAkp6AcYK.ACQKe1I("UwB1AGIAbQBpAHQATgBhAG0AZQA="), CallType.Let, strSubmitName)
+		If strSubmitName.Length > 0 Then CallByName(i, BduSX.TextCodec.DecodeBase64Unicode("UwB1AGIAbQBpAHQATgBhAG0AZQA="), CallType.Let, strSubmitName)
 
-        If IsArray(varTextColor) Then CallByName(i, BduSX.AAkp6AcYK.ACQKe1I("VABlAHgAdABDAG8AbABvAHIA"), CallType.Let, varTextColor) Else CallByName(i, BduSX.AAkp6AcYK.ACQKe1I("VABlAHgAdABDAG8AbABvAHIA"), CallType.Let, CallByName(CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("QwBvAGwAbwByAA=="), CallType.Get), BduSX.AAkp6AcYK.ACQKe1I("YgBsAGEAYwBrAA=="), CallType.Get))
+        If IsArray(varTextColor) Then CallByName(i, BduSX.TextCodec.DecodeBase64Unicode("VABlAHgAdABDAG8AbABvAHIA"), CallType.Let, varTextColor) Else CallByName(i, BduSX.TextCodec.DecodeBase64Unicode("VABlAHgAdABDAG8AbABvAHIA"), CallType.Let, CallByName(CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("QwBvAGwAbwByAA=="), CallType.Get), BduSX.TextCodec.DecodeBase64Unicode("YgBsAGEAYwBrAA=="), CallType.Get))
 
 
         ' The text size is always written, so the default of 0 is sent when no size is given.
-        CallByName(i, BduSX.AAkp6AcYK.ACQKe1I("VABlAHgAdABTAGkAegBlAA=="), CallType.Let, intTextSize)
+        CallByName(i, BduSX.TextCodec.DecodeBase64Unicode("VABlAHgAdABTAGkAegBlAA=="), CallType.Let, intTextSize)
 
 
-        If strToolTipText.Length > 0 Then CallByName(i, BduSX.AAkp6AcYK.ACQKe1I("VQBzAGUAcgBOAGEAbQBlAA=="), CallType.Let, strToolTipText)
+        If strToolTipText.Length > 0 Then CallByName(i, BduSX.TextCodec.DecodeBase64Unicode("VQBzAGUAcgBOAGEAbQBlAA=="), CallType.Let, strToolTipText)
 
 
         ' The value is always written, including Nothing when the caller passes none.
-        CallByName(i, BduSX.AAkp6AcYK.ACQKe1I("VgBhAGwAdQBlAA=="), CallType.Let, VarValue)
+        CallByName(i, BduSX.TextCodec.DecodeBase64Unicode("VgBhAGwAdQBlAA=="), CallType.Let, VarValue)
 		
 
         ' Rotation is written only for positive values, so pdoNone and anything below it leave the
         ' field unrotated.
-        If lngRotation > 0 Then CallByName(i, BduSX.AAkp6AcYK.ACQKe1I("UgBvAHQAYQB0AGkAbwBuAA=="), CallType.Let, lngRotation)
+        If lngRotation > 0 Then CallByName(i, BduSX.TextCodec.DecodeBase64Unicode("UgBvAHQAYQB0AGkAbwBuAA=="), CallType.Let, lngRotation)
 
 
-        CallByName(i, BduSX.AAkp6AcYK.ACQKe1I("RABlAGwAYQB5AA=="), CallType.Let, False)
+        CallByName(i, BduSX.TextCodec.DecodeBase64Unicode("RABlAGwAYQB5AA=="), CallType.Let, False)
 
 	End Sub
 
@@ -104,12 +104,12 @@ Partial Public Class Document
 
         Dim i As Object
 
-        i = CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("QgBvAG8AawBNAGEAcgBrAFIAbwBvAHQA"), CallType.Get)
+        i = CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("QgBvAG8AawBNAGEAcgBrAFIAbwBvAHQA"), CallType.Get)
 
         ' The child gets a fixed action string and index 0, with no page or colour.
-        CallByName(i, BduSX.AAkp6AcYK.ACQKe1I("YwByAGUAYQB0AGUAQwBoAGkAbABkAA=="), CallType.Method, strChildBookmark, BduSX.AAkp6AcYK.ACQKe1I("dABoAGkAcwAuAHAAYQBnAGUATgB1AG0AKwArADsA"), 0)
+        CallByName(i, BduSX.TextCodec.DecodeBase64Unicode("YwByAGUAYQB0AGUAQwBoAGkAbABkAA=="), CallType.Method, strChildBookmark, BduSX.TextCodec.DecodeBase64Unicode("dABoAGkAcwAuAHAAYQBnAGUATgB1AG0AKwArADsA"), 0)
 
-        CallByName(i, BduSX.AAkp6AcYK.ACQKe1I("TwBwAGUAbgA="), CallType.Let, False)
+        CallByName(i, BduSX.TextCodec.DecodeBase64Unicode("TwBwAGUAbgA="), CallType.Let, False)
 
         CreateChildBookmark = 1
         Exit Function
@@ -126,17 +126,17 @@ ErrorHandler:
 
         On Error GoTo ErrorHandler
 
-        Dim br As Object = CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("QgBvAG8AawBNAGEAcgBrAFIAbwBvAHQA"), CallType.Get)
+        Dim br As Object = CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("QgBvAG8AawBNAGEAcgBrAFIAbwBvAHQA"), CallType.Get)
 
         ' A blank or whitespace-only parent name puts the child under the root. Any other name is
         ' handed to GotoBookmark to find that parent.
         If Trim(strBookmark) = "" Then
 
-            CallByName(br, BduSX.AAkp6AcYK.ACQKe1I("YwByAGUAYQB0AGUAQwBoAGkAbABkAA=="), CallType.Method, strChildBookmark, BduSX.AAkp6AcYK.ACQKe1I("dABoAGkAcwAuAHAAYQBnAGUATgB1AG0AKwArADsA"), 0)
+            CallByName(br, BduSX.TextCodec.DecodeBase64Unicode("YwByAGUAYQB0AGUAQwBoAGkAbABkAA=="), CallType.Method, strChildBookmark, BduSX.TextCodec.DecodeBase64Unicode("dABoAGkAcwAuAHAAYQBnAGUATgB1AG0AKwArADsA"), 0)
 
-            CallByName(br, BduSX.AAkp6AcYK.ACQKe1I("TwBwAGUAbgA="), CallType.Let, False)
+            CallByName(br, BduSX.TextCodec.DecodeBase64Unicode("TwBwAGUAbgA="), CallType.Let, False)
 
-            Dim i As Object = CallByName(br, BduSX.AAkp6AcYK.ACQKe1I("QwBoAGkAbABkAHIAZQBuAA=="), CallType.Get)
+            Dim i As Object = CallByName(br, BduSX.TextCodec.DecodeBase64Unicode("QwBoAGkAbABkAHIAZQBuAA=="), CallType.Get)
 
             CreateChildBookmark = 1
 
@@ -158,16 +158,16 @@ ErrorHandler:
 
         On Error GoTo ErrorHandler
 
-        Dim br As Object = CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("QgBvAG8AawBNAGEAcgBrAFIAbwBvAHQA"), CallType.Get)
+        Dim br As Object = CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("QgBvAG8AawBNAGEAcgBrAFIAbwBvAHQA"), CallType.Get)
 
         If Trim(strBookmark) = "" Then
 
             ' A positive page is made 0-based and put between two fixed strings, so page 3 puts
             ' "2" in the action. Page 0 or below uses the same fixed action as the one-argument
             ' overload.
-            CallByName(br, BduSX.AAkp6AcYK.ACQKe1I("YwByAGUAYQB0AGUAQwBoAGkAbABkAA=="), CallType.Method, strChildBookmark, IIf(lngPageNumber > 0, BduSX.AAkp6AcYK.ACQKe1I("dABoAGkAcwAuAHAAYQBnAGUATgB1AG0AIAA9ACAA") & CStr(lngPageNumber - 1) & BduSX.AAkp6AcYK.ACQKe1I("OwA="), BduSX.AAkp6AcYK.ACQKe1I("dABoAGkAcwAuAHAAYQBnAGUATgB1AG0AKwArADsA")), 0)
-            CallByName(br, BduSX.AAkp6AcYK.ACQKe1I("TwBwAGUAbgA="), CallType.Let, False)
-            Dim i As Object = CallByName(br, BduSX.AAkp6AcYK.ACQKe1I("QwBoAGkAbABkAHIAZQBuAA=="), CallType.Get)
+            CallByName(br, BduSX.TextCodec.DecodeBase64Unicode("YwByAGUAYQB0AGUAQwBoAGkAbABkAA=="), CallType.Method, strChildBookmark, IIf(lngPageNumber > 0, BduSX.TextCodec.DecodeBase64Unicode("dABoAGkAcwAuAHAAYQBnAGUATgB1AG0AIAA9ACAA") & CStr(lngPageNumber - 1) & BduSX.TextCodec.DecodeBase64Unicode("OwA="), BduSX.TextCodec.DecodeBase64Unicode("dABoAGkAcwAuAHAAYQBnAGUATgB1AG0AKwArADsA")), 0)
+            CallByName(br, BduSX.TextCodec.DecodeBase64Unicode("TwBwAGUAbgA="), CallType.Let, False)
+            Dim i As Object = CallByName(br, BduSX.TextCodec.DecodeBase64Unicode("QwBoAGkAbABkAHIAZQBuAA=="), CallType.Get)
             CreateChildBookmark = 1
         Else
             With Me
@@ -189,14 +189,14 @@ ErrorHandler:
 
         On Error GoTo ErrorHandler
 
-        Dim br As Object = CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("QgBvAG8AawBNAGEAcgBrAFIAbwBvAHQA"), CallType.Get)
+        Dim br As Object = CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("QgBvAG8AawBNAGEAcgBrAFIAbwBvAHQA"), CallType.Get)
 
         If Trim(strBookmark) = "" Then
-            CallByName(br, BduSX.AAkp6AcYK.ACQKe1I("YwByAGUAYQB0AGUAQwBoAGkAbABkAA=="), CallType.Method, strChildBookmark, IIf(lngPageNumber > 0, BduSX.AAkp6AcYK.ACQKe1I("dABoAGkAcwAuAHAAYQBnAGUATgB1AG0AIAA9ACAA") & CStr(lngPageNumber - 1) & BduSX.AAkp6AcYK.ACQKe1I("OwA="), BduSX.AAkp6AcYK.ACQKe1I("dABoAGkAcwAuAHAAYQBnAGUATgB1AG0AKwArADsA")), intIndex)
+            CallByName(br, BduSX.TextCodec.DecodeBase64Unicode("YwByAGUAYQB0AGUAQwBoAGkAbABkAA=="), CallType.Method, strChildBookmark, IIf(lngPageNumber > 0, BduSX.TextCodec.DecodeBase64Unicode("dABoAGkAcwAuAHAAYQBnAGUATgB1AG0AIAA9ACAA") & CStr(lngPageNumber - 1) & BduSX.TextCodec.DecodeBase64Unicode("OwA="), BduSX.TextCodec.DecodeBase64Unicode("dABoAGkAcwAuAHAAYQBnAGUATgB1AG0AKwArADsA")), intIndex)
 
-            CallByName(br, BduSX.AAkp6AcYK.ACQKe1I("TwBwAGUAbgA="), CallType.Let, False)
+            CallByName(br, BduSX.TextCodec.DecodeBase64Unicode("TwBwAGUAbgA="), CallType.Let, False)
 
-            Dim i As Object = CallByName(br, BduSX.AAkp6AcYK.ACQKe1I("QwBoAGkAbABkAHIAZQBuAA=="), CallType.Get)
+            Dim i As Object = CallByName(br, BduSX.TextCodec.DecodeBase64Unicode("QwBoAGkAbABkAHIAZQBuAA=="), CallType.Get)
 
             CreateChildBookmark = 1
 
@@ -223,19 +223,19 @@ ErrorHandler:
         On Error GoTo ErrorHandler
 
 
-        Dim br As Object = CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("QgBvAG8AawBNAGEAcgBrAFIAbwBvAHQA"), CallType.Get)
+        Dim br As Object = CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("QgBvAG8AawBNAGEAcgBrAFIAbwBvAHQA"), CallType.Get)
 
         If Trim(strBookmark) = "" Then
 
-            CallByName(br, BduSX.AAkp6AcYK.ACQKe1I("YwByAGUAYQB0AGUAQwBoAGkAbABkAA=="), CallType.Method, strChildBookmark, IIf(lngPageNumber > 0, BduSX.AAkp6AcYK.ACQKe1I("dABoAGkAcwAuAHAAYQBnAGUATgB1AG0AIAA9ACAA") & CStr(lngPageNumber - 1) & BduSX.AAkp6AcYK.ACQKe1I("OwA="), BduSX.AAkp6AcYK.ACQKe1I("dABoAGkAcwAuAHAAYQBnAGUATgB1AG0AKwArADsA")), intIndex)
+            CallByName(br, BduSX.TextCodec.DecodeBase64Unicode("YwByAGUAYQB0AGUAQwBoAGkAbABkAA=="), CallType.Method, strChildBookmark, IIf(lngPageNumber > 0, BduSX.TextCodec.DecodeBase64Unicode("dABoAGkAcwAuAHAAYQBnAGUATgB1AG0AIAA9ACAA") & CStr(lngPageNumber - 1) & BduSX.TextCodec.DecodeBase64Unicode("OwA="), BduSX.TextCodec.DecodeBase64Unicode("dABoAGkAcwAuAHAAYQBnAGUATgB1AG0AKwArADsA")), intIndex)
 
-            CallByName(br, BduSX.AAkp6AcYK.ACQKe1I("TwBwAGUAbgA="), CallType.Let, False)
+            CallByName(br, BduSX.TextCodec.DecodeBase64Unicode("TwBwAGUAbgA="), CallType.Let, False)
 
-            Dim i As Object = CallByName(br, BduSX.AAkp6AcYK.ACQKe1I("QwBoAGkAbABkAHIAZQBuAA=="), CallType.Get)
+            Dim i As Object = CallByName(br, BduSX.TextCodec.DecodeBase64Unicode("QwBoAGkAbABkAHIAZQBuAA=="), CallType.Get)
 
             ' The colour goes to the item at intIndex in the root's children, so it lands on the
             ' new bookmark only if it was inserted at that position.
-            If IsArray(varColor) Then CallByName(i(intIndex), BduSX.AAkp6AcYK.ACQKe1I("QwBvAGwAbwByAA=="), CallType.Let, varColor)
+            If IsArray(varColor) Then CallByName(i(intIndex), BduSX.TextCodec.DecodeBase64Unicode("QwBvAGwAbwByAA=="), CallType.Let, varColor)
 
             CreateChildBookmark = 1
 

@@ -35,7 +35,7 @@ Partial Public Class Document
 
             ' The caller's page number is 1-based and the library's index is 0-based: page 1
             ' becomes 0.
-            objPDFField = al.AddTextBoxField(strName, BduSX.AAkp6AcYK.ACQKe1I("YwBvAG0AYgBvAGIAbwB4AA=="), lngPage - 1, varCoords)
+            objPDFField = jso.AddTextBoxField(strName, BduSX.TextCodec.DecodeBase64Unicode("YwBvAG0AYgBvAGIAbwB4AA=="), lngPage - 1, varCoords)
 
             If lngTrigger <> FieldTriggerType.pdoNone Then
                 objPDFField.SetAction(GetTrigger(lngTrigger), strAction)
@@ -77,7 +77,7 @@ Partial Public Class Document
             If IsArray(varFillColor) Then
                 objPDFField.FillColor = varFillColor
             Else
-            objPDFField.FillColor = al.Colors.white
+            objPDFField.FillColor = jso.Colors.white
             End If
             objPDFField.LineWidth = intLineWidth
             objPDFField.ReadOnly = blnReadOnly
@@ -86,7 +86,7 @@ Partial Public Class Document
             If IsArray(varColor) Then
                 objPDFField.StrokeColor = varColor
             Else
-            objPDFField.StrokeColor = al.Colors.black
+            objPDFField.StrokeColor = jso.Colors.black
             End If
 
             If strSubmitName.Length > 0 Then objPDFField.SubmitName = strSubmitName
@@ -94,7 +94,7 @@ Partial Public Class Document
             If IsArray(varTextColor) Then
                 objPDFField.TextColor = varTextColor
             Else
-            objPDFField.TextColor = al.Colors.black
+            objPDFField.TextColor = jso.Colors.black
             End If
 
         objPDFField.TextFont = GetFont(lngFont)

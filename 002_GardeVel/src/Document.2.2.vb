@@ -36,12 +36,12 @@ Partial Public Class Document
             ' shifted down by one. Zero or a negative value selects the first page. On a 10-page
             ' document this covers indexes 0 to 9. This overload has no vertical offset and passes
             ' 0.
-            al.AddWatermarkFromFile(strSourcePDF, IIf(lngSourcePage > 0, lngSourcePage - 1, 0), 0, al.NumPages - 1, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, 0, False, 1.0, False, 0, 1.0)
+            jso.AddWatermarkFromFile(strSourcePDF, IIf(lngSourcePage > 0, lngSourcePage - 1, 0), 0, jso.NumPages - 1, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, 0, False, 1.0, False, 0, 1.0)
         Else
             ' A start of zero or less becomes the first page, and an end of zero or less becomes
             ' the last page. IIf evaluates both branches, so NumPages is read even when an end
             ' page is given. Example: start 3 and end 0 on a 10-page document give indexes 2 to 9.
-            al.AddWatermarkFromFile(strSourcePDF, IIf(lngSourcePage > 0, lngSourcePage - 1, 0), IIf(lngStartPage > 0, lngStartPage - 1, 0), IIf(lngEndPage > 0, lngEndPage - 1, al.NumPages - 1), blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, 0, False, 1.0, False, 0, 1.0)
+            jso.AddWatermarkFromFile(strSourcePDF, IIf(lngSourcePage > 0, lngSourcePage - 1, 0), IIf(lngStartPage > 0, lngStartPage - 1, 0), IIf(lngEndPage > 0, lngEndPage - 1, jso.NumPages - 1), blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, 0, False, 1.0, False, 0, 1.0)
         End If
     End Sub
 

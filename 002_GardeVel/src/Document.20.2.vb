@@ -2,19 +2,19 @@ Partial Public Class Document
 
 #Region "Methods"
     Public Sub ExportAsText()
-        al.ExportAsText()
+        jso.ExportAsText()
     End Sub
 
     Public Sub ExportAsText(ByVal blnNoPassword As Boolean)
-        al.ExportAsText(blnNoPassword)
+        jso.ExportAsText(blnNoPassword)
     End Sub
 
     Public Sub ExportDataObject(ByVal strName As String, ByVal strPath As String, ByVal blnAllowAuthorization As Boolean)
-        al.ExportDataObject(strName, strPath, blnAllowAuthorization, 0)
+        jso.ExportDataObject(strName, strPath, blnAllowAuthorization, 0)
     End Sub
 
     Public Sub ExportXFAData(ByVal strPath As String, ByVal blnXDP As Boolean)
-        al.ExportXFAData(strPath, blnXDP)
+        jso.ExportXFAData(strPath, blnXDP)
     End Sub
 
     ''' <summary>
@@ -23,13 +23,13 @@ Partial Public Class Document
     ''' </summary>
     Public Sub ExtractPages(ByVal strPath As String, ByVal lngStartPage As Integer, ByVal lngEndPage As Integer)
         If lngStartPage = 0 And lngEndPage = 0 Then
-            al.ExtractPages(0, al.NumPages - 1, strPath)
+            jso.ExtractPages(0, jso.NumPages - 1, strPath)
         ElseIf lngStartPage = 0 Then
-            al.ExtractPages(0, lngEndPage - 1, strPath)
+            jso.ExtractPages(0, lngEndPage - 1, strPath)
         ElseIf lngEndPage = 0 Then
-            al.ExtractPages(lngStartPage - 1, al.NumPages - 1, strPath)
+            jso.ExtractPages(lngStartPage - 1, jso.NumPages - 1, strPath)
         Else
-            al.ExtractPages(lngStartPage - 1, lngEndPage - 1, strPath)
+            jso.ExtractPages(lngStartPage - 1, lngEndPage - 1, strPath)
         End If
 
 
@@ -41,7 +41,7 @@ Partial Public Class Document
     Public ReadOnly Property FileSize() As Integer
         Get
             ' CInt throws OverflowException if the reported size exceeds Integer.MaxValue.
-            Return CInt(al.FileSize)
+            Return CInt(jso.FileSize)
         End Get
 
     End Property

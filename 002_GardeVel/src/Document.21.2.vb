@@ -34,25 +34,25 @@ Partial Public Class Document
         If lngEndPage > 0 Then
             intEndPage = lngEndPage - 1
         Else
-            intEndPage = CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("TgB1AG0AUABhAGcAZQBzAA=="), CallType.Get) - 1
+            intEndPage = CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("TgB1AG0AUABhAGcAZQBzAA=="), CallType.Get) - 1
         End If
 
         ' A start page of 0 or less begins at the first page.
         For intCurPageNum = IIf(lngStartPage > 0, lngStartPage - 1, 0) To intEndPage
-            intWordsOnPage = CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("ZwBlAHQAUABhAGcAZQBOAHUAbQBXAG8AcgBkAHMA"), CallType.Get, intCurPageNum)
+            intWordsOnPage = CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("ZwBlAHQAUABhAGcAZQBOAHUAbQBXAG8AcgBkAHMA"), CallType.Get, intCurPageNum)
             For varWordsPerPage = 0 To intWordsOnPage - 1
                 ' Cleared so each start position compares only its own window.
                 strWordTmp = ""
                 ' The window is varncWordsTmp + 1 consecutive words; a value of 2 reads words n,
                 ' n+1 and n+2.
                 For varCurPage = 0 To varncWordsTmp
-                    strWord = CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("ZwBlAHQAUABhAGcAZQBOAHQAaABXAG8AcgBkAA=="), CallType.Get, intCurPageNum, varWordsPerPage + varCurPage, False)
+                    strWord = CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("ZwBlAHQAUABhAGcAZQBOAHQAaABXAG8AcgBkAA=="), CallType.Get, intCurPageNum, varWordsPerPage + varCurPage, False)
                     If VarType(strWord) = VariantType.String Then
-                        strWord = Replace(strWord, BduSX.AAkp6AcYK.ACQKe1I("DQA="), "")
-                        strWord = Replace(strWord, BduSX.AAkp6AcYK.ACQKe1I("CgA="), "")
+                        strWord = Replace(strWord, BduSX.TextCodec.DecodeBase64Unicode("DQA="), "")
+                        strWord = Replace(strWord, BduSX.TextCodec.DecodeBase64Unicode("CgA="), "")
                         ' The stored value for each word feeds its own annotation if the window
                         ' matches.
-                        FoundArr(varCurPage) = CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("ZwBlAHQAUABhAGcAZQBOAHQAaABXAG8AcgBkAFEAdQBhAGQAcwA="), CallType.Get, intCurPageNum, varWordsPerPage + varCurPage)
+                        FoundArr(varCurPage) = CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("ZwBlAHQAUABhAGcAZQBOAHQAaABXAG8AcgBkAFEAdQBhAGQAcwA="), CallType.Get, intCurPageNum, varWordsPerPage + varCurPage)
                         ' Words are joined with no separator between them.
                         strWordTmp = strWordTmp & strWord
                     End If
@@ -63,51 +63,51 @@ Partial Public Class Document
                     'Text found on this line
                     For varCurPage = 0 To varncWordsTmp
                         'Add the new annotation
-                        AnnotObj = CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("YQBkAGQAQQBuAG4AbwB0AA=="), CallType.Get)
-                        StrikeOutAnnotObj = CallByName(AnnotObj, BduSX.AAkp6AcYK.ACQKe1I("ZwBlAHQAUAByAG8AcABzAA=="), CallType.Get)
-                        CallByName(StrikeOutAnnotObj, BduSX.AAkp6AcYK.ACQKe1I("RABlAGwAYQB5AA=="), CallType.Let, True)
-                        CallByName(StrikeOutAnnotObj, BduSX.AAkp6AcYK.ACQKe1I("cABhAGcAZQA="), CallType.Let, intCurPageNum)
-                        ' A non-array colour falls back to a value read from al.
+                        AnnotObj = CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("YQBkAGQAQQBuAG4AbwB0AA=="), CallType.Get)
+                        StrikeOutAnnotObj = CallByName(AnnotObj, BduSX.TextCodec.DecodeBase64Unicode("ZwBlAHQAUAByAG8AcABzAA=="), CallType.Get)
+                        CallByName(StrikeOutAnnotObj, BduSX.TextCodec.DecodeBase64Unicode("RABlAGwAYQB5AA=="), CallType.Let, True)
+                        CallByName(StrikeOutAnnotObj, BduSX.TextCodec.DecodeBase64Unicode("cABhAGcAZQA="), CallType.Let, intCurPageNum)
+                        ' A non-array colour falls back to a value read from jso.
                         If IsArray(varColor) Then
-                            CallByName(StrikeOutAnnotObj, BduSX.AAkp6AcYK.ACQKe1I("UwB0AHIAbwBrAGUAQwBvAGwAbwByAA=="), CallType.Let, varColor)
+                            CallByName(StrikeOutAnnotObj, BduSX.TextCodec.DecodeBase64Unicode("UwB0AHIAbwBrAGUAQwBvAGwAbwByAA=="), CallType.Let, varColor)
                         Else
-                            CallByName(StrikeOutAnnotObj, BduSX.AAkp6AcYK.ACQKe1I("UwB0AHIAbwBrAGUAQwBvAGwAbwByAA=="), CallType.Let, CallByName(CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("QwBvAGwAbwByAA=="), CallType.Get), BduSX.AAkp6AcYK.ACQKe1I("cgBlAGQA"), CallType.Get))
+                            CallByName(StrikeOutAnnotObj, BduSX.TextCodec.DecodeBase64Unicode("UwB0AHIAbwBrAGUAQwBvAGwAbwByAA=="), CallType.Let, CallByName(CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("QwBvAGwAbwByAA=="), CallType.Get), BduSX.TextCodec.DecodeBase64Unicode("cgBlAGQA"), CallType.Get))
                         End If
-                        CallByName(StrikeOutAnnotObj, BduSX.AAkp6AcYK.ACQKe1I("VAB5AHAAZQA="), CallType.Let, BduSX.AAkp6AcYK.ACQKe1I("UwB0AHIAaQBrAGUATwB1AHQA"))
+                        CallByName(StrikeOutAnnotObj, BduSX.TextCodec.DecodeBase64Unicode("VAB5AHAAZQA="), CallType.Let, BduSX.TextCodec.DecodeBase64Unicode("UwB0AHIAaQBrAGUATwB1AHQA"))
 
                         ' Clears errors from the calls above so they do not carry into later
                         ' Err.Number checks.
                         If Err.Number Then Err.Clear()
 
-                        CallByName(StrikeOutAnnotObj, BduSX.AAkp6AcYK.ACQKe1I("RABlAGwAYQB5AA=="), CallType.Let, False) 'Init will be forced
+                        CallByName(StrikeOutAnnotObj, BduSX.TextCodec.DecodeBase64Unicode("RABlAGwAYQB5AA=="), CallType.Let, False) 'Init will be forced
 
-                        CallByName(AnnotObj, BduSX.AAkp6AcYK.ACQKe1I("cwBlAHQAUAByAG8AcABzAA=="), CallType.Method, StrikeOutAnnotObj)
+                        CallByName(AnnotObj, BduSX.TextCodec.DecodeBase64Unicode("cwBlAHQAUAByAG8AcABzAA=="), CallType.Method, StrikeOutAnnotObj)
 
                         'Set current values
-                        StrikeOutAnnotObj = CallByName(AnnotObj, BduSX.AAkp6AcYK.ACQKe1I("ZwBlAHQAUAByAG8AcABzAA=="), CallType.Get)
-                        CallByName(StrikeOutAnnotObj, BduSX.AAkp6AcYK.ACQKe1I("RABlAGwAYQB5AA=="), CallType.Let, True)
-                        CallByName(StrikeOutAnnotObj, BduSX.AAkp6AcYK.ACQKe1I("cQB1AGEAZABzAA=="), CallType.Let, FoundArr(varCurPage))
+                        StrikeOutAnnotObj = CallByName(AnnotObj, BduSX.TextCodec.DecodeBase64Unicode("ZwBlAHQAUAByAG8AcABzAA=="), CallType.Get)
+                        CallByName(StrikeOutAnnotObj, BduSX.TextCodec.DecodeBase64Unicode("RABlAGwAYQB5AA=="), CallType.Let, True)
+                        CallByName(StrikeOutAnnotObj, BduSX.TextCodec.DecodeBase64Unicode("cQB1AGEAZABzAA=="), CallType.Let, FoundArr(varCurPage))
 
                         If Err.Number Then Err.Clear()
 
                         'Set annotation properties
-                        If VB.Len(VB.Trim(strAuthor)) <> 0 Then CallByName(StrikeOutAnnotObj, BduSX.AAkp6AcYK.ACQKe1I("YQB1AHQAaABvAHIA"), CallType.Let, strAuthor)
-                        If VB.Len(VB.Trim(strSubject)) <> 0 Then CallByName(StrikeOutAnnotObj, BduSX.AAkp6AcYK.ACQKe1I("UwB1AGIAagBlAGMAdAA="), CallType.Let, strSubject)
-                        If blnLock Then CallByName(StrikeOutAnnotObj, BduSX.AAkp6AcYK.ACQKe1I("TABvAGMAawA="), CallType.Let, True)
-                        If blnReadOnly Then CallByName(StrikeOutAnnotObj, BduSX.AAkp6AcYK.ACQKe1I("UgBlAGEAZABPAG4AbAB5AA=="), CallType.Let, True)
-                        If blnTransparent Then CallByName(StrikeOutAnnotObj, BduSX.AAkp6AcYK.ACQKe1I("bwBwAGEAYwBpAHQAeQA="), CallType.Let, 0.5)
+                        If VB.Len(VB.Trim(strAuthor)) <> 0 Then CallByName(StrikeOutAnnotObj, BduSX.TextCodec.DecodeBase64Unicode("YQB1AHQAaABvAHIA"), CallType.Let, strAuthor)
+                        If VB.Len(VB.Trim(strSubject)) <> 0 Then CallByName(StrikeOutAnnotObj, BduSX.TextCodec.DecodeBase64Unicode("UwB1AGIAagBlAGMAdAA="), CallType.Let, strSubject)
+                        If blnLock Then CallByName(StrikeOutAnnotObj, BduSX.TextCodec.DecodeBase64Unicode("TABvAGMAawA="), CallType.Let, True)
+                        If blnReadOnly Then CallByName(StrikeOutAnnotObj, BduSX.TextCodec.DecodeBase64Unicode("UgBlAGEAZABPAG4AbAB5AA=="), CallType.Let, True)
+                        If blnTransparent Then CallByName(StrikeOutAnnotObj, BduSX.TextCodec.DecodeBase64Unicode("bwBwAGEAYwBpAHQAeQA="), CallType.Let, 0.5)
                         If VB.Len(VB.Trim(strContents)) <> 0 Then
-                            CallByName(StrikeOutAnnotObj, BduSX.AAkp6AcYK.ACQKe1I("YwBvAG4AdABlAG4AdABzAA=="), CallType.Let, strContents)
+                            CallByName(StrikeOutAnnotObj, BduSX.TextCodec.DecodeBase64Unicode("YwBvAG4AdABlAG4AdABzAA=="), CallType.Let, strContents)
                         End If
-                        If blnHidden Then CallByName(StrikeOutAnnotObj, BduSX.AAkp6AcYK.ACQKe1I("SABpAGQAZABlAG4A"), CallType.Let, True)
-                        If VB.Len(VB.Trim(strName)) <> 0 Then CallByName(StrikeOutAnnotObj, BduSX.AAkp6AcYK.ACQKe1I("bgBhAG0AZQA="), CallType.Let, strName)
-                        If blnNoView Then CallByName(StrikeOutAnnotObj, BduSX.AAkp6AcYK.ACQKe1I("bgBvAFYAaQBlAHcA"), CallType.Let, True)
-                        If blnPopupOpen Then CallByName(StrikeOutAnnotObj, BduSX.AAkp6AcYK.ACQKe1I("UABvAHAAdQBwAE8AcABlAG4A"), CallType.Let, True)
-                        If blnToggleNoView Then CallByName(StrikeOutAnnotObj, BduSX.AAkp6AcYK.ACQKe1I("dABvAGcAZwBsAGUATgBvAFYAaQBlAHcA"), CallType.Let, True)
+                        If blnHidden Then CallByName(StrikeOutAnnotObj, BduSX.TextCodec.DecodeBase64Unicode("SABpAGQAZABlAG4A"), CallType.Let, True)
+                        If VB.Len(VB.Trim(strName)) <> 0 Then CallByName(StrikeOutAnnotObj, BduSX.TextCodec.DecodeBase64Unicode("bgBhAG0AZQA="), CallType.Let, strName)
+                        If blnNoView Then CallByName(StrikeOutAnnotObj, BduSX.TextCodec.DecodeBase64Unicode("bgBvAFYAaQBlAHcA"), CallType.Let, True)
+                        If blnPopupOpen Then CallByName(StrikeOutAnnotObj, BduSX.TextCodec.DecodeBase64Unicode("UABvAHAAdQBwAE8AcABlAG4A"), CallType.Let, True)
+                        If blnToggleNoView Then CallByName(StrikeOutAnnotObj, BduSX.TextCodec.DecodeBase64Unicode("dABvAGcAZwBsAGUATgBvAFYAaQBlAHcA"), CallType.Let, True)
 
-                        CallByName(StrikeOutAnnotObj, BduSX.AAkp6AcYK.ACQKe1I("RABlAGwAYQB5AA=="), CallType.Let, False)
+                        CallByName(StrikeOutAnnotObj, BduSX.TextCodec.DecodeBase64Unicode("RABlAGwAYQB5AA=="), CallType.Let, False)
 
-                        CallByName(AnnotObj, BduSX.AAkp6AcYK.ACQKe1I("cwBlAHQAUAByAG8AcABzAA=="), CallType.Method, StrikeOutAnnotObj)
+                        CallByName(AnnotObj, BduSX.TextCodec.DecodeBase64Unicode("cwBlAHQAUAByAG8AcABzAA=="), CallType.Method, StrikeOutAnnotObj)
                     Next
                     ' Moves past the matched words so they are not matched again from a later
                     ' start position.

@@ -10,7 +10,7 @@ Partial Public Class Document
         On Error Resume Next
 
         ' lngPage is 1-based for callers and is converted to the 0-based index GetAnnot expects.
-        Dim objTextAnnot As Object = al.GetAnnot(lngPage - 1, strName)
+        Dim objTextAnnot As Object = jso.GetAnnot(lngPage - 1, strName)
 
 
         Dim objTextAnnotProp As Object
@@ -22,8 +22,8 @@ Partial Public Class Document
         ' both calls.
         If Err.Number Then
             ' After a failed lookup this instance no longer holds a document, so later calls that
-            ' use al fail until it is set again.
-            al = Nothing
+            ' use jso fail until it is set again.
+            jso = Nothing
             ' On failure the caller gets an empty TextAnnotType, never a partly filled one.
             GetTextAnnotProperties = ta
             Err.Raise(Err.Number, , Err.Description)

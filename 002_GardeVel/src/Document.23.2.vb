@@ -5,11 +5,11 @@ Partial Public Class Document
 
     Public Sub GetURL(ByVal strURL As String)
         ' Same as the two-argument overload with blnAppend set to False.
-        CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("RwBlAHQAVQBSAEwA"), CallType.Method, strURL, False)
+        CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("RwBlAHQAVQBSAEwA"), CallType.Method, strURL, False)
     End Sub
 
     Public Sub GetURL(ByVal strURL As String, ByVal blnAppend As Boolean)
-        CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("RwBlAHQAVQBSAEwA"), CallType.Method, strURL, blnAppend)
+        CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("RwBlAHQAVQBSAEwA"), CallType.Method, strURL, blnAppend)
     End Sub
 
 #End Region
@@ -18,7 +18,7 @@ Partial Public Class Document
 
     Public ReadOnly Property Icons() As System.Array
         Get
-            Icons = CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("SQBjAG8AbgBzAA=="), CallType.Get)
+            Icons = CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("SQBjAG8AbgBzAA=="), CallType.Get)
         End Get
     End Property
 
@@ -28,54 +28,54 @@ Partial Public Class Document
 
     'New formdata import/export functions
     Public Sub ImportAnFDF(ByVal strPath As String)
-        CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("SQBtAHAAbwByAHQAQQBuAEYARABGAA=="), CallType.Method, strPath)
+        CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("SQBtAHAAbwByAHQAQQBuAEYARABGAA=="), CallType.Method, strPath)
     End Sub
 
     Public Sub ImportAnXFDF(ByVal strPath As String)
-        CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("SQBtAHAAbwByAHQAQQBuAFgARgBEAEYA"), CallType.Method, strPath)
+        CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("SQBtAHAAbwByAHQAQQBuAFgARgBEAEYA"), CallType.Method, strPath)
     End Sub
 
     Public Sub ImportTextData(ByVal strPath As String)
-        CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("SQBtAHAAbwByAHQAVABlAHgAdABEAGEAdABhAA=="), CallType.Method, strPath, 0)
+        CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("SQBtAHAAbwByAHQAVABlAHgAdABEAGEAdABhAA=="), CallType.Method, strPath, 0)
     End Sub
 
     Public Sub ImportTextData(ByVal strPath As String, ByVal lngRow As Integer)
-        CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("SQBtAHAAbwByAHQAVABlAHgAdABEAGEAdABhAA=="), CallType.Method, strPath, lngRow)
+        CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("SQBtAHAAbwByAHQAVABlAHgAdABEAGEAdABhAA=="), CallType.Method, strPath, lngRow)
     End Sub
 
     Public Sub ImportXFAData(ByVal strPath As String)
-        CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("SQBtAHAAbwByAHQAWABGAEEARABhAHQAYQA="), CallType.Method, strPath)
+        CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("SQBtAHAAbwByAHQAWABGAEEARABhAHQAYQA="), CallType.Method, strPath)
     End Sub
 
     Public Sub InsertPages(ByVal strSourcePDF As String)
         ' Passes -1 as the insert position.
-        CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("SQBuAHMAZQByAHQAUABhAGcAZQBzAA=="), CallType.Method, -1, strSourcePDF)
+        CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("SQBuAHMAZQByAHQAUABhAGcAZQBzAA=="), CallType.Method, -1, strSourcePDF)
     End Sub
 
     Public Sub InsertPages(ByVal strSourcePDF As String, ByVal lngInsertAfterPage As Integer)
         ' 0 means after the last page. A positive page is turned into a 0-based one (3 becomes 2),
         ' and a negative one is passed unchanged.
         If lngInsertAfterPage = 0 Then
-            CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("SQBuAHMAZQByAHQAUABhAGcAZQBzAA=="), CallType.Method, CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("TgB1AG0AUABhAGcAZQBzAA=="), CallType.Get) - 1, strSourcePDF)
+            CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("SQBuAHMAZQByAHQAUABhAGcAZQBzAA=="), CallType.Method, CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("TgB1AG0AUABhAGcAZQBzAA=="), CallType.Get) - 1, strSourcePDF)
         Else
-            CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("SQBuAHMAZQByAHQAUABhAGcAZQBzAA=="), CallType.Method, IIf(lngInsertAfterPage > 0, lngInsertAfterPage - 1, lngInsertAfterPage), strSourcePDF)
+            CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("SQBuAHMAZQByAHQAUABhAGcAZQBzAA=="), CallType.Method, IIf(lngInsertAfterPage > 0, lngInsertAfterPage - 1, lngInsertAfterPage), strSourcePDF)
         End If
     End Sub
 
     Public Sub InsertPages(ByVal strSourcePDF As String, ByVal lngInsertAfterPage As Integer, ByVal lngStartPage As Integer)
         If lngInsertAfterPage = 0 Then
             If lngStartPage = 0 Then
-                CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("SQBuAHMAZQByAHQAUABhAGcAZQBzAA=="), CallType.Method, CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("TgB1AG0AUABhAGcAZQBzAA=="), CallType.Get) - 1, strSourcePDF)
+                CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("SQBuAHMAZQByAHQAUABhAGcAZQBzAA=="), CallType.Method, CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("TgB1AG0AUABhAGcAZQBzAA=="), CallType.Get) - 1, strSourcePDF)
             Else
                 ' lngStartPage is 1-based. The end index passed is this document's page count
                 ' minus 1.
-                CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("SQBuAHMAZQByAHQAUABhAGcAZQBzAA=="), CallType.Method, CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("TgB1AG0AUABhAGcAZQBzAA=="), CallType.Get) - 1, strSourcePDF, lngStartPage - 1, CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("TgB1AG0AUABhAGcAZQBzAA=="), CallType.Get) - 1)
+                CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("SQBuAHMAZQByAHQAUABhAGcAZQBzAA=="), CallType.Method, CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("TgB1AG0AUABhAGcAZQBzAA=="), CallType.Get) - 1, strSourcePDF, lngStartPage - 1, CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("TgB1AG0AUABhAGcAZQBzAA=="), CallType.Get) - 1)
             End If
         Else
             If lngStartPage = 0 Then
-                CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("SQBuAHMAZQByAHQAUABhAGcAZQBzAA=="), CallType.Method, IIf(lngInsertAfterPage > 0, lngInsertAfterPage - 1, lngInsertAfterPage), strSourcePDF)
+                CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("SQBuAHMAZQByAHQAUABhAGcAZQBzAA=="), CallType.Method, IIf(lngInsertAfterPage > 0, lngInsertAfterPage - 1, lngInsertAfterPage), strSourcePDF)
             Else
-                CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("SQBuAHMAZQByAHQAUABhAGcAZQBzAA=="), CallType.Method, IIf(lngInsertAfterPage > 0, lngInsertAfterPage - 1, lngInsertAfterPage), strSourcePDF, lngStartPage - 1, CallByName(al, BduSX.AAkp6AcYK.ACQKe1I("TgB1AG0AUABhAGcAZQBzAA=="), CallType.Get) - 1)
+                CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("SQBuAHMAZQByAHQAUABhAGcAZQBzAA=="), CallType.Method, IIf(lngInsertAfterPage > 0, lngInsertAfterPage - 1, lngInsertAfterPage), strSourcePDF, lngStartPage - 1, CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("TgB1AG0AUABhAGcAZQBzAA=="), CallType.Get) - 1)
             End If
         End If
     End Sub

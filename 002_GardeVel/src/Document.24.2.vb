@@ -6,7 +6,7 @@ Partial Public Class Document
         ' Page numbers arrive 1-based and are converted to 0-based. A start of 0 or less is passed
         ' through unchanged. An end of 0 or less means the last page (NumPages - 1). For example,
         ' pages 2 to 5 are sent as 1 to 4.
-        al.Print(blnShowWindow, IIf(lngStartPage > 0, lngStartPage - 1, lngStartPage), IIf(lngEndPage > 0, lngEndPage - 1, al.NumPages - 1), blnSilent, blnShrinkToFit, blnPrintAsImage, blnReverse, blnAnnotations)
+        jso.Print(blnShowWindow, IIf(lngStartPage > 0, lngStartPage - 1, lngStartPage), IIf(lngEndPage > 0, lngEndPage - 1, jso.NumPages - 1), blnSilent, blnShrinkToFit, blnPrintAsImage, blnReverse, blnAnnotations)
     End Sub
 
 #End Region
@@ -14,7 +14,7 @@ Partial Public Class Document
 #Region " Properties "
     Public ReadOnly Property Producer() As String
         Get
-            Return al.Producer()
+            Return jso.Producer()
         End Get
     End Property
 #End Region
@@ -25,7 +25,7 @@ Partial Public Class Document
 #Region " RemoveBookmark "
     Public Function RemoveBookmark(ByVal strBookmark As String) As Integer
         On Error GoTo ErrorHandler
-        Dim objBookmark As Object = al.BookMarkRoot
+        Dim objBookmark As Object = jso.BookMarkRoot
         Return RemoveBookmarkItems(objBookmark, strBookmark, False, False, False)
 ErrorHandler:
         RemoveBookmark = -1
@@ -34,7 +34,7 @@ ErrorHandler:
 
     Public Function RemoveBookmark(ByVal strBookmark As String, ByVal blnCaseSensitive As Boolean, ByVal blnWholeWord As Boolean, ByVal blnSearchAll As Boolean) As Integer
         On Error GoTo ErrorHandler
-        Dim objBookmark As Object = al.BookMarkRoot
+        Dim objBookmark As Object = jso.BookMarkRoot
         Return RemoveBookmarkItems(objBookmark, strBookmark, blnCaseSensitive, blnWholeWord, blnSearchAll)
 ErrorHandler:
         RemoveBookmark = -1
@@ -86,31 +86,31 @@ ErrorHandler:
 
 #Region " RemoveDataObject "
     Public Sub RemoveDataObject(ByVal strName As String)
-        al.RemoveDataObject(strName)
+        jso.RemoveDataObject(strName)
     End Sub
 #End Region
 
 #Region " RemoveField "
     Public Sub RemoveField(ByVal strName As String)
-        al.RemoveField(strName)
+        jso.RemoveField(strName)
     End Sub
 #End Region
 
 #Region " RemoveIcon "
     Public Sub RemoveIcon(ByVal strName As String)
-        al.RemoveIcon(strName)
+        jso.RemoveIcon(strName)
     End Sub
 #End Region
 
 #Region " RemoveScript "
     Public Sub RemoveScript(ByVal strName As String)
-        al.RemoveScript(strName)
+        jso.RemoveScript(strName)
     End Sub
 #End Region
 
 #Region " RemoveTemplate "
     Public Sub RemoveTemplate(ByVal strName As String)
-        al.RemoveTemplate(strName)
+        jso.RemoveTemplate(strName)
     End Sub
 #End Region
 
@@ -118,29 +118,29 @@ ErrorHandler:
     Public Sub RemoveThumbnails(ByVal lngStartPage As Integer)
         ' A start of 0 or less begins at the first page, and the range always runs to the last
         ' page.
-        al.RemoveThumbnails(IIf(lngStartPage > 0, lngStartPage - 1, 0), al.NumPages - 1)
+        jso.RemoveThumbnails(IIf(lngStartPage > 0, lngStartPage - 1, 0), jso.NumPages - 1)
     End Sub
 #End Region
 
 #Region " RemoveWebLinks "
     Public Function RemoveWebLinks() As Integer
-        Dim count As Integer = al.RemoveWebLinks()
+        Dim count As Integer = jso.RemoveWebLinks()
         Return count
     End Function
 
     Public Function RemoveWebLinks(ByVal lngStartPage As Integer) As Integer
         ' Start page is 1-based; 0 or less means the first page, and the range runs to the last
         ' page.
-        Dim count As Integer = al.RemoveWebLinks(IIf(lngStartPage > 0, lngStartPage - 1, 0), al.NumPages - 1)
+        Dim count As Integer = jso.RemoveWebLinks(IIf(lngStartPage > 0, lngStartPage - 1, 0), jso.NumPages - 1)
         Return count
     End Function
 
     Public Function RemoveWebLinks(ByVal lngStartPage As Integer, ByVal lngEndPage As Integer) As Integer
         Dim count As Integer
         If lngStartPage = 0 And lngEndPage = 0 Then
-            count = al.RemoveWebLinks()
+            count = jso.RemoveWebLinks()
         Else
-            count = al.RemoveWebLinks(IIf(lngStartPage > 0, lngStartPage - 1, 0), IIf(lngEndPage > 0, lngEndPage - 1, al.NumPages - 1))
+            count = jso.RemoveWebLinks(IIf(lngStartPage > 0, lngStartPage - 1, 0), IIf(lngEndPage > 0, lngEndPage - 1, jso.NumPages - 1))
         End If
         Return count
     End Function
@@ -149,7 +149,7 @@ ErrorHandler:
 #Region " ReplacePages "
     Public Sub ReplacePages(ByVal strSourcePDF As String)
         ' Replacement starts at the first page (index 0).
-        al.ReplacePages(0, strSourcePDF)
+        jso.ReplacePages(0, strSourcePDF)
     End Sub
 
 #End Region

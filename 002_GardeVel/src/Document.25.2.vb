@@ -15,20 +15,20 @@ Partial Public Class Document
     Private ar As Integer
 
     Public Sub ResetFormFields()
-        al.resetForm()
+        jso.resetForm()
     End Sub
     Public Sub SaveAs(ByVal strPath As String, ByVal lngFileType As PDFFileType)
         ' PDF output omits the file-type argument. Other types are mapped through GetFileType
         ' first.
         If lngFileType = PDFFileType.pdoPDF Then
-            al.SaveAs(strPath)
+            jso.SaveAs(strPath)
         Else
-            al.SaveAs(strPath, GetFileType(CInt(lngFileType)))
+            jso.SaveAs(strPath, GetFileType(CInt(lngFileType)))
         End If
     End Sub
     Public ReadOnly Property SecurityHandler() As String
         Get
-            SecurityHandler = al.SecurityHandler()
+            SecurityHandler = jso.SecurityHandler()
         End Get
     End Property
     ''' <summary>

@@ -18,9 +18,9 @@ Partial Public Class Document
         ' No list, or pdoAll, applies the value to every field whatever objFields holds. A
         ' value that is neither an array nor a string changes nothing.
         If objFields Is Nothing Or lngLock = LockType.pdoAll Then
-            For idx = 0 To al.NumFields - 1
-                strField = al.GetNthFieldName(idx)
-                al.GetField(strField).Required = blnRequired
+            For idx = 0 To jso.NumFields - 1
+                strField = jso.GetNthFieldName(idx)
+                jso.GetField(strField).Required = blnRequired
             Next
 
         ElseIf IsArray(objFields) Then
@@ -30,14 +30,14 @@ Partial Public Class Document
             If lngLock = LockType.pdoInclude Then
 
                 For j = LBound(objFields) To UBound(objFields)
-                    al.GetField(objFields(j)).Required = blnRequired
+                    jso.GetField(objFields(j)).Required = blnRequired
                 Next
             ElseIf lngLock = LockType.pdoExclude Then
                 'getting exclosive collection
 
 
-                For idx = 0 To al.NumFields - 1
-                    strField = al.GetNthFieldName(idx)
+                For idx = 0 To jso.NumFields - 1
+                    strField = jso.GetNthFieldName(idx)
                     ' Reset for every field. True means the field is named in objFields and is
                     ' left unchanged.
                     i = False
@@ -52,7 +52,7 @@ Partial Public Class Document
                     Next
 
                     If i = False Then
-                        al.GetField(strField).Required = blnRequired
+                        jso.GetField(strField).Required = blnRequired
                     End If
                 Next
 
@@ -61,15 +61,15 @@ Partial Public Class Document
 
             If lngLock = LockType.pdoInclude Then
 
-                al.GetField(objFields).Required = blnRequired
+                jso.GetField(objFields).Required = blnRequired
 
             ElseIf lngLock = LockType.pdoExclude Then
                 'getting exclosive collection
-                For idx = 0 To al.NumFields - 1
-                    strField = al.GetNthFieldName(idx)
+                For idx = 0 To jso.NumFields - 1
+                    strField = jso.GetNthFieldName(idx)
 
                     If StrComp(objFields, strField, CompareMethod.Text) <> 0 Then
-                        al.GetField(strField).Required = blnRequired
+                        jso.GetField(strField).Required = blnRequired
                     End If
                 Next
 
@@ -81,18 +81,18 @@ Partial Public Class Document
     'Add Page From Template collection
     Public Sub SpawnPageFromTemplate(ByVal strTemplate As String)
         ' Uses page index 0, with field renaming and page overlay both on.
-        al.SpawnPageFromTemplate(strTemplate, 0, True, True)
+        jso.SpawnPageFromTemplate(strTemplate, 0, True, True)
     End Sub
 
     Public Sub SpawnPageFromTemplate(ByVal strTemplate As String, ByVal lngPage As Integer)
         ' lngPage is 1-based and becomes a 0-based index, so page 3 becomes 2. Zero and
         ' negative values pass through unchanged.
-        al.SpawnPageFromTemplate(strTemplate, IIf(lngPage > 0, lngPage - 1, lngPage), True, True)
+        jso.SpawnPageFromTemplate(strTemplate, IIf(lngPage > 0, lngPage - 1, lngPage), True, True)
     End Sub
 
 
     Public Sub SpawnPageFromTemplate(ByVal strTemplate As String, ByVal lngPage As Integer, ByVal blnRenameFields As Boolean)
-        al.SpawnPageFromTemplate(strTemplate, IIf(lngPage > 0, lngPage - 1, lngPage), blnRenameFields, True)
+        jso.SpawnPageFromTemplate(strTemplate, IIf(lngPage > 0, lngPage - 1, lngPage), blnRenameFields, True)
     End Sub
 
 End Class

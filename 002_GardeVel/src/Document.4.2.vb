@@ -38,22 +38,22 @@ Partial Public Class Document
 			
 			' There is one call per page because each page gets its own text. With no pages the
 			' loop does not run.
-			For lngCPage = 0 To al.NumPages - 1
+			For lngCPage = 0 To jso.NumPages - 1
 				
 				' Once the counter reaches zero it stops counting and page positions take over.
 				' For example, seed -2 on four pages gives -2, -1, 3, 4.
 				If lngPageNo Then
 					' The number is appended with no separator, so "Page " plus 5 gives "Page 5".
-					al.AddWatermarkFromText(strText & lngPageNo, lngAlignment, GetFont(lngFont), 24, al.Color.black, lngCPage, lngCPage, True, True, True, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
+					jso.AddWatermarkFromText(strText & lngPageNo, lngAlignment, GetFont(lngFont), 24, jso.Color.black, lngCPage, lngCPage, True, True, True, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
 					lngPageNo = lngPageNo + 1
 				Else
-					al.AddWatermarkFromText(strText & CStr(lngCPage + 1), lngAlignment, GetFont(lngFont), 24, al.Color.black, lngCPage, lngCPage, True, True, True, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
+					jso.AddWatermarkFromText(strText & CStr(lngCPage + 1), lngAlignment, GetFont(lngFont), 24, jso.Color.black, lngCPage, lngCPage, True, True, True, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
 				End If
 				
 			Next 
 		Else
 			' A single call stamps the same text over the whole page range, 0 to NumPages - 1.
-			al.AddWatermarkFromText(strText, lngAlignment, GetFont(lngFont), 24, al.Color.black, 0, al.NumPages - 1, True, True, True, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
+			jso.AddWatermarkFromText(strText, lngAlignment, GetFont(lngFont), 24, jso.Color.black, 0, jso.NumPages - 1, True, True, True, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
 		End If
 		
 	End Sub
@@ -74,18 +74,18 @@ Partial Public Class Document
 				lngPageNo = lngPageNoSeed
 			End If
 			
-			For lngCPage = 0 To al.NumPages - 1
+			For lngCPage = 0 To jso.NumPages - 1
 				
 				If lngPageNo Then
-					al.AddWatermarkFromText(strText & lngPageNo, lngAlignment, GetFont(lngFont), intTextSize, al.Color.black, lngCPage, lngCPage, True, True, True, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
+					jso.AddWatermarkFromText(strText & lngPageNo, lngAlignment, GetFont(lngFont), intTextSize, jso.Color.black, lngCPage, lngCPage, True, True, True, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
 					lngPageNo = lngPageNo + 1
 				Else
-					al.AddWatermarkFromText(strText & CStr(lngCPage + 1), lngAlignment, GetFont(lngFont), intTextSize, al.Color.black, lngCPage, lngCPage, True, True, True, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
+					jso.AddWatermarkFromText(strText & CStr(lngCPage + 1), lngAlignment, GetFont(lngFont), intTextSize, jso.Color.black, lngCPage, lngCPage, True, True, True, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
 				End If
 				
 			Next 
 		Else
-			al.AddWatermarkFromText(strText, lngAlignment, GetFont(lngFont), intTextSize, al.Color.black, 0, al.NumPages - 1, True, True, True, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
+			jso.AddWatermarkFromText(strText, lngAlignment, GetFont(lngFont), intTextSize, jso.Color.black, 0, jso.NumPages - 1, True, True, True, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
 		End If
 		
 	End Sub

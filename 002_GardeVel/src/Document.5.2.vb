@@ -18,22 +18,22 @@ Partial Public Class Document
 
             ' Page indices are zero-based, and each call passes i as both first and last page,
             ' stamping one page at a time.
-            For i = 0 To al.NumPages - 1
+            For i = 0 To jso.NumPages - 1
                 If (intSeed <> Nothing) Then
-                    ' IIf evaluates both arguments, so al.Color.blue is read even when varColor is
+                    ' IIf evaluates both arguments, so jso.Color.blue is read even when varColor is
                     ' given.
-                    al.AddWatermarkFromText(strText & intSeed, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, al.Color.blue), i, i, True, True, True, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
+                    jso.AddWatermarkFromText(strText & intSeed, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, jso.Color.blue), i, i, True, True, True, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
 
                     intSeed = intSeed + 1
                 Else
-                    al.AddWatermarkFromText(strText & (i + 1), lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, al.Color.blue), i, i, True, True, True, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
+                    jso.AddWatermarkFromText(strText & (i + 1), lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, jso.Color.blue), i, i, True, True, True, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
 
                 End If
             Next
         Else
             ' Without page numbers, one call stamps the same text on every page from 0 to NumPages
             ' - 1.
-            al.AddWatermarkFromText(strText, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, al.Color.blue), 0, (al.NumPages - 1), True, True, True, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
+            jso.AddWatermarkFromText(strText, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, jso.Color.blue), 0, (jso.NumPages - 1), True, True, True, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
 
         End If
     End Sub
@@ -50,20 +50,20 @@ Partial Public Class Document
 
             ' lngStartPage is one-based; 3 starts at index 2, and 0 or less starts at the first
             ' page.
-            For i = CInt(IIf(lngStartPage > 0, lngStartPage - 1, 0)) To al.NumPages - 1
+            For i = CInt(IIf(lngStartPage > 0, lngStartPage - 1, 0)) To jso.NumPages - 1
                 If (intSeed <> Nothing) Then
-                    al.AddWatermarkFromText(strText & intSeed, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, al.Color.blue), i, i, True, True, True, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
+                    jso.AddWatermarkFromText(strText & intSeed, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, jso.Color.blue), i, i, True, True, True, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
 
                     intSeed = intSeed + 1
                 Else
                     ' Numbers keep the page's position rather than restarting, so with start page
                     ' 3 the first stamp ends in 3.
-                    al.AddWatermarkFromText(strText & (i + 1), lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, al.Color.blue), i, i, True, True, True, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
+                    jso.AddWatermarkFromText(strText & (i + 1), lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, jso.Color.blue), i, i, True, True, True, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
 
                 End If
             Next
         Else
-            al.AddWatermarkFromText(strText, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, al.Color.blue), IIf(lngStartPage > 0, lngStartPage - 1, 0), (al.NumPages - 1), True, True, True, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
+            jso.AddWatermarkFromText(strText, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, jso.Color.blue), IIf(lngStartPage > 0, lngStartPage - 1, 0), (jso.NumPages - 1), True, True, True, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
 
         End If
     End Sub

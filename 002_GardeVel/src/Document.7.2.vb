@@ -6,7 +6,7 @@ Partial Public Class Document
 
     ''' <summary>
     ''' Same as the overload below, but the watermark always shows in print. Pages come in 1-based
-    ''' and are passed to al 0-based. A start or end of zero or less means the first or last page. A
+    ''' and are passed to jso 0-based. A start or end of zero or less means the first or last page. A
     ''' color that is not an array, including Nothing, falls back to black.
     ''' </summary>
     Public Sub AddWatermarkFromText(ByVal strText As String, ByVal blnIncludePageNo As Boolean, ByVal lngPageNoSeed As Integer, ByVal lngAlignment As AlignType, ByVal lngFont As FontType, ByVal intTextSize As Short, ByVal varColor As System.Array, ByVal lngStartPage As Integer, ByVal lngEndPage As Integer, ByVal blnOnTop As Boolean, ByVal blnOnScreen As Boolean)
@@ -25,25 +25,25 @@ Partial Public Class Document
 
             ' For example, lngStartPage 3 becomes index 2.
             intStartPage = IIf(lngStartPage > 0, lngStartPage - 1, 0)
-            ' With no end page, the range runs to the last page, index al.NuNoPags - 1.
-            intEndPage = IIf(lngEndPage > 0, lngEndPage - 1, al.NuNoPags - 1)
+            ' With no end page, the range runs to the last page, index jso.NuNoPags - 1.
+            intEndPage = IIf(lngEndPage > 0, lngEndPage - 1, jso.NuNoPags - 1)
 
             ' One call per page, since each page gets its own text. In "strText & i + 1" the
             ' addition binds first, so index 2 gives strText & "3".
             For i = intStartPage To intEndPage
                 If intPageNo <> 0 Then
                     'If a specific page number offset has been provided then trap it here
-                    al.AddWatermarkFromTextFrom(strText & intPageNo, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, al.Color.black), i, i, blnOnTop, blnOnScreen, True, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
+                    jso.AddWatermarkFromTextFrom(strText & intPageNo, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, jso.Color.black), i, i, blnOnTop, blnOnScreen, True, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
                     ' A seed of 5 over three pages gives 5, 6, 7, whatever the start page is.
                     intPageNo = intPageNo + 1
                 Else
                     'If no page number offset has been specified then assume that the first page starts from 1
-                    al.AddWatermarkFromTextFrom(strText & i + 1, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, al.Color.black), i, i, blnOnTop, blnOnScreen, True, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
+                    jso.AddWatermarkFromTextFrom(strText & i + 1, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, jso.Color.black), i, i, blnOnTop, blnOnScreen, True, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
                 End If
             Next
         Else
             'Do not include a page number
-            al.AddWatermarkFromTextFrom(strText, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, al.Color.black), IIf(lngStartPage > 0, lngStartPage - 1, 0), IIf(lngEndPage > 0, lngEndPage - 1, al.NuNoPags - 1), blnOnTop, blnOnScreen, True, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
+            jso.AddWatermarkFromTextFrom(strText, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, jso.Color.black), IIf(lngStartPage > 0, lngStartPage - 1, 0), IIf(lngEndPage > 0, lngEndPage - 1, jso.NuNoPags - 1), blnOnTop, blnOnScreen, True, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
         End If
     End Sub
 
@@ -63,21 +63,21 @@ Partial Public Class Document
             End If
 
             intStartPage = IIf(lngStartPage > 0, lngStartPage - 1, 0)
-            intEndPage = IIf(lngEndPage > 0, lngEndPage - 1, al.NuNoPags - 1)
+            intEndPage = IIf(lngEndPage > 0, lngEndPage - 1, jso.NuNoPags - 1)
 
             For i = intStartPage To intEndPage
                 If intPageNo <> 0 Then
                     'If a specific page number offset has been provided then trap it here
-                    al.AddWatermarkFromTextFrom(strText & intPageNo, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, al.Color.black), i, i, blnOnTop, blnOnScreen, blnOnPrint, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
+                    jso.AddWatermarkFromTextFrom(strText & intPageNo, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, jso.Color.black), i, i, blnOnTop, blnOnScreen, blnOnPrint, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
                     intPageNo = intPageNo + 1
                 Else
                     'If no page number offset has been specified then assume that the first page starts from 1
-                    al.AddWatermarkFromTextFrom(strText & i + 1, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, al.Color.black), i, i, blnOnTop, blnOnScreen, blnOnPrint, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
+                    jso.AddWatermarkFromTextFrom(strText & i + 1, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, jso.Color.black), i, i, blnOnTop, blnOnScreen, blnOnPrint, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
                 End If
             Next
         Else
             'Do not include a page number
-            al.AddWatermarkFromTextFrom(strText, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, al.Color.black), IIf(lngStartPage > 0, lngStartPage - 1, 0), IIf(lngEndPage > 0, lngEndPage - 1, al.NuNoPags - 1), blnOnTop, blnOnScreen, blnOnPrint, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
+            jso.AddWatermarkFromTextFrom(strText, lngAlignment, GetFont(lngFont), intTextSize, IIf(IsArray(varColor), varColor, jso.Color.black), IIf(lngStartPage > 0, lngStartPage - 1, 0), IIf(lngEndPage > 0, lngEndPage - 1, jso.NuNoPags - 1), blnOnTop, blnOnScreen, blnOnPrint, 1, 1, 0, 0, False, 1.0, False, 0, 1.0)
         End If
     End Sub
 

@@ -15,17 +15,17 @@ Partial Public Class Document
             End If
             ' Callers give 1-based pages, but indices here are 0-based. Zero or less means the
             ' first or last page. Pages 3 to 5 become indices 2 to 4.
-            For i = IIf(lngStartPage > 0, lngStartPage - 1, 0) To IIf(lngEndPage > 0, lngEndPage - 1, al.NumPages - 1)
+            For i = IIf(lngStartPage > 0, lngStartPage - 1, 0) To IIf(lngEndPage > 0, lngEndPage - 1, jso.NumPages - 1)
                 If lngCurrentPage Then
                     ' The text differs on each page, so each page gets its own call.
-                    al.AddWatermarkFromText((strText & lngCurrentPage), lngAlignment, GetFont(CType(lngFont, FontType)), intTextSize, IIf(IsArray(varColor), varColor, al.Color.black), i, i, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, 0, False, 1.0, False, 0, 1.0)
+                    jso.AddWatermarkFromText((strText & lngCurrentPage), lngAlignment, GetFont(CType(lngFont, FontType)), intTextSize, IIf(IsArray(varColor), varColor, jso.Color.black), i, i, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, 0, False, 1.0, False, 0, 1.0)
                     lngCurrentPage = lngCurrentPage + 1
                 Else
-                    al.AddWatermarkFromText((strText & (i + 1)), lngAlignment, GetFont(CType(lngFont, FontType)), intTextSize, IIf(IsArray(varColor), varColor, al.Color.black), i, i, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, 0, False, 1.0, False, 0, 1.0)
+                    jso.AddWatermarkFromText((strText & (i + 1)), lngAlignment, GetFont(CType(lngFont, FontType)), intTextSize, IIf(IsArray(varColor), varColor, jso.Color.black), i, i, blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, 0, False, 1.0, False, 0, 1.0)
                 End If
             Next
         Else
-            al.AddWatermarkFromText(strText, lngAlignment, GetFont(CType(lngFont, FontType)), intTextSize, IIf(IsArray(varColor), varColor, al.Color.black), IIf(lngStartPage > 0, lngStartPage - 1, 0), IIf(lngEndPage > 0, lngEndPage - 1, al.NumPages - 1), blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, 0, False, 1.0, False, 0, 1.0)
+            jso.AddWatermarkFromText(strText, lngAlignment, GetFont(CType(lngFont, FontType)), intTextSize, IIf(IsArray(varColor), varColor, jso.Color.black), IIf(lngStartPage > 0, lngStartPage - 1, 0), IIf(lngEndPage > 0, lngEndPage - 1, jso.NumPages - 1), blnOnTop, blnOnScreen, blnOnPrint, intHorizAlign, intVertAlign, intHorizValue, 0, False, 1.0, False, 0, 1.0)
         End If
     End Sub
 End Class

@@ -15,7 +15,7 @@ Partial Public Class NewDocument
     Private AM1xNUMP8 As Boolean = False
     Private bm As Single = 0.5!
     Private AOURius4U As Single = 0.5!
-    Private bh As String = BKaPh.ACQKe1I.ABj05OP2OPL & AGg0shJTo() & BduSX.AAkp6AcYK.ACQKe1I("LgBkAG8AYwA=")
+    Private bh As String = BKaPh.ACQKe1I.ABj05OP2OPL & AGg0shJTo() & BduSX.TextCodec.DecodeBase64Unicode("LgBkAG8AYwA=")
 
     Private Const MinSideMargin As Double = 0.25
     Private Const MaxMargin As Single = 22

@@ -16,7 +16,7 @@ Partial Public Class NewDocument
                 AIeN3tcCa = value
                 ' The value first goes through a member of bf, and only that result is assigned on
                 ' bg. The getter still returns the value as passed in, not the converted one.
-                CallByName(CallByName(bg, Protection.StringDecoder.Decode("UABhAGcAZQBTAGUAdAB1AHAA"), CallType.Get), Protection.StringDecoder.Decode("QgBvAHQAdABvAG0ATQBhAHIAZwBpAG4A"), CallType.Let, CallByName(bf, Protection.StringDecoder.Decode("SQBuAGMAaABlAHMAVABvAFAAbwBpAG4AdABzAA=="), CallType.Get, value))
+                CallByName(CallByName(bg, Protection.BduSX.TextCodec.DecodeBase64Unicode("UABhAGcAZQBTAGUAdAB1AHAA"), CallType.Get), Protection.BduSX.TextCodec.DecodeBase64Unicode("QgBvAHQAdABvAG0ATQBhAHIAZwBpAG4A"), CallType.Let, CallByName(bf, Protection.BduSX.TextCodec.DecodeBase64Unicode("SQBuAGMAaABlAHMAVABvAFAAbwBpAG4AdABzAA=="), CallType.Get, value))
             End If
         End Set
     End Property
@@ -32,7 +32,7 @@ Partial Public Class NewDocument
                 AJwKopab9 = value
                 ' Follows the same conversion path as BottomMargin and differs only in the member
                 ' being assigned.
-                CallByName(CallByName(bg, Protection.StringDecoder.Decode("UABhAGcAZQBTAGUAdAB1AHAA"), CallType.Get), Protection.StringDecoder.Decode("TABlAGYAdABNAGEAcgBnAGkAbgA="), CallType.Let, CallByName(bf, Protection.StringDecoder.Decode("SQBuAGMAaABlAHMAVABvAFAAbwBpAG4AdABzAA=="), CallType.Get, value))
+                CallByName(CallByName(bg, Protection.BduSX.TextCodec.DecodeBase64Unicode("UABhAGcAZQBTAGUAdAB1AHAA"), CallType.Get), Protection.BduSX.TextCodec.DecodeBase64Unicode("TABlAGYAdABNAGEAcgBnAGkAbgA="), CallType.Let, CallByName(bf, Protection.BduSX.TextCodec.DecodeBase64Unicode("SQBuAGMAaABlAHMAVABvAFAAbwBpAG4AdABzAA=="), CallType.Get, value))
             End If
         End Set
     End Property
@@ -44,7 +44,7 @@ Partial Public Class NewDocument
         Set(ByVal value As Single)
             If value >= 0.25 AndAlso value <= 22 Then
                 AKijE7tfB = value
-                CallByName(CallByName(bg, Protection.StringDecoder.Decode("UABhAGcAZQBTAGUAdAB1AHAA"), CallType.Get), Protection.StringDecoder.Decode("UgBpAGcAaAB0AE0AYQByAGcAaQBuAA=="), CallType.Let, CallByName(bf, Protection.StringDecoder.Decode("SQBuAGMAaABlAHMAVABvAFAAbwBpAG4AdABzAA=="), CallType.Get, value))
+                CallByName(CallByName(bg, Protection.BduSX.TextCodec.DecodeBase64Unicode("UABhAGcAZQBTAGUAdAB1AHAA"), CallType.Get), Protection.BduSX.TextCodec.DecodeBase64Unicode("UgBpAGcAaAB0AE0AYQByAGcAaQBuAA=="), CallType.Let, CallByName(bf, Protection.BduSX.TextCodec.DecodeBase64Unicode("SQBuAGMAaABlAHMAVABvAFAAbwBpAG4AdABzAA=="), CallType.Get, value))
             End If
         End Set
     End Property
@@ -57,7 +57,7 @@ Partial Public Class NewDocument
             ' Header and footer distances accept zero, unlike the margins.
             If value >= 0 AndAlso value <= 22 Then
                 bm = value
-                CallByName(CallByName(bg, Protection.StringDecoder.Decode("UABhAGcAZQBTAGUAdAB1AHAA"), CallType.Get), Protection.StringDecoder.Decode("SABlAGEAZABlAHIARABpAHMAdABhAG4AYwBlAA=="), CallType.Let, CallByName(bf, Protection.StringDecoder.Decode("SQBuAGMAaABlAHMAVABvAFAAbwBpAG4AdABzAA=="), CallType.Get, value))
+                CallByName(CallByName(bg, Protection.BduSX.TextCodec.DecodeBase64Unicode("UABhAGcAZQBTAGUAdAB1AHAA"), CallType.Get), Protection.BduSX.TextCodec.DecodeBase64Unicode("SABlAGEAZABlAHIARABpAHMAdABhAG4AYwBlAA=="), CallType.Let, CallByName(bf, Protection.BduSX.TextCodec.DecodeBase64Unicode("SQBuAGMAaABlAHMAVABvAFAAbwBpAG4AdABzAA=="), CallType.Get, value))
             End If
         End Set
     End Property
@@ -71,7 +71,7 @@ Partial Public Class NewDocument
             ' unchanged.
             If value >= 0 AndAlso value <= 22 Then
                 AOURius4U = value
-                CallByName(CallByName(bg, Protection.StringDecoder.Decode("UABhAGcAZQBTAGUAdAB1AHAA"), CallType.Get), Protection.StringDecoder.Decode("RgBvAG8AdABlAHIARABpAHMAdABhAG4AYwBlAA=="), CallType.Let, CallByName(bf, Protection.StringDecoder.Decode("SQBuAGMAaABlAHMAVABvAFAAbwBpAG4AdABzAA=="), CallType.Get, value))
+                CallByName(CallByName(bg, Protection.BduSX.TextCodec.DecodeBase64Unicode("UABhAGcAZQBTAGUAdAB1AHAA"), CallType.Get), Protection.BduSX.TextCodec.DecodeBase64Unicode("RgBvAG8AdABlAHIARABpAHMAdABhAG4AYwBlAA=="), CallType.Let, CallByName(bf, Protection.BduSX.TextCodec.DecodeBase64Unicode("SQBuAGMAaABlAHMAVABvAFAAbwBpAG4AdABzAA=="), CallType.Get, value))
             End If
         End Set
     End Property
@@ -86,7 +86,7 @@ Partial Public Class NewDocument
             ' There is no range check. Any PageSizeType value, including an undeclared integer, is
             ' stored and passed on without conversion. For example, pdoPaperA4 goes through as 7.
             ALyIy8ljK = value
-            CallByName(CallByName(bg, Protection.StringDecoder.Decode("UABhAGcAZQBTAGUAdAB1AHAA"), CallType.Get), Protection.StringDecoder.Decode("UABhAHAAZQByAFMAaQB6AGUA"), CallType.Let, value)
+            CallByName(CallByName(bg, Protection.BduSX.TextCodec.DecodeBase64Unicode("UABhAGcAZQBTAGUAdAB1AHAA"), CallType.Get), Protection.BduSX.TextCodec.DecodeBase64Unicode("UABhAHAAZQByAFMAaQB6AGUA"), CallType.Let, value)
         End Set
     End Property
 
@@ -98,9 +98,9 @@ Partial Public Class NewDocument
             AM1xNUMP8 = value
             ' True sends 1 and False sends 0, as Integers rather than as a Boolean.
             If value Then
-                CallByName(CallByName(bg, Protection.StringDecoder.Decode("UABhAGcAZQBTAGUAdAB1AHAA"), CallType.Get), Protection.StringDecoder.Decode("TwByAGkAZQBuAHQAYQB0AGkAbwBuAA=="), CallType.Let, 1)
+                CallByName(CallByName(bg, Protection.BduSX.TextCodec.DecodeBase64Unicode("UABhAGcAZQBTAGUAdAB1AHAA"), CallType.Get), Protection.BduSX.TextCodec.DecodeBase64Unicode("TwByAGkAZQBuAHQAYQB0AGkAbwBuAA=="), CallType.Let, 1)
             Else
-                CallByName(CallByName(bg, Protection.StringDecoder.Decode("UABhAGcAZQBTAGUAdAB1AHAA"), CallType.Get), Protection.StringDecoder.Decode("TwByAGkAZQBuAHQAYQB0AGkAbwBuAA=="), CallType.Let, 0)
+                CallByName(CallByName(bg, Protection.BduSX.TextCodec.DecodeBase64Unicode("UABhAGcAZQBTAGUAdAB1AHAA"), CallType.Get), Protection.BduSX.TextCodec.DecodeBase64Unicode("TwByAGkAZQBuAHQAYQB0AGkAbwBuAA=="), CallType.Let, 0)
             End If
         End Set
     End Property
