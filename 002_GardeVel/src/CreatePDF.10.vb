@@ -125,7 +125,7 @@ Partial Public NotInheritable Class CreatePDF
                     Kill(strPDFFile)
                 End If
 
-                objPDFDocOriginal.Save(CShort(PDSaveFull), strPDFFile)
+                objPDFDocOriginal.Save(CShort(SaveType.pdoSaveEntireFile), strPDFFile)
 
 
                 WaitForFileCreation(strPDFFile)
@@ -243,7 +243,7 @@ Partial Public NotInheritable Class CreatePDF
                     Kill(strPDFFile)
                 End If
 
-                objPDFDocOriginal.Save(CShort(PDSaveFull), strPDFFile)
+                objPDFDocOriginal.Save(CShort(SaveType.pdoSaveEntireFile), strPDFFile)
 
                 WaitForFileCreation(strPDFFile)
 
@@ -370,7 +370,7 @@ Partial Public NotInheritable Class CreatePDF
                     Kill(strPDFFile)
                 End If
 
-                objPDFDocOriginal.Save(CShort(PDSaveFull), strPDFFile)
+                objPDFDocOriginal.Save(CShort(SaveType.pdoSaveEntireFile), strPDFFile)
 
                 WaitForFileCreation(strPDFFile)
 
@@ -454,11 +454,11 @@ Partial Public NotInheritable Class CreatePDF
             Next i
             ' Val reads the leading number of AcrobatVersion, and text with no leading digits
             ' gives 0, which takes the first branch; versions below 7 save with the literal flag 5
-            ' instead of PDSaveFull.
+            ' instead of SaveType.pdoSaveEntireFile.
             If Val(AcrobatVersion) < 7 Then
                 objPDFDocOriginal.Save(CShort(5), strPDFFile)
             Else
-                objPDFDocOriginal.Save(PDSaveFull, strPDFFile)
+                objPDFDocOriginal.Save(SaveType.pdoSaveEntireFile, strPDFFile)
             End If
 
             WaitForFileCreation(strPDFFile)

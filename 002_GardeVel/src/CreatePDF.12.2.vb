@@ -52,7 +52,7 @@ Partial Public NotInheritable Class CreatePDF
             strPostScriptFile = TempFilePath
             ' The temporary file gets a new name on each call, so separate runs write to separate
             ' capture files.
-            strPostScriptFile = strPostScriptFile & NewTempFileName() & BduSX.TextCodec.DecodeBase64Unicode("LgBwAHMA")
+            strPostScriptFile = strPostScriptFile & UniqueFileName() & BduSX.TextCodec.DecodeBase64Unicode("LgBwAHMA")
             If File.Exists(strPostScriptFile) = True Then
                 'delete the file
                 Kill(strPostScriptFile)
@@ -94,7 +94,7 @@ Partial Public NotInheritable Class CreatePDF
             End If
             ' The conversion below reads strPostScriptFile, so it must not start until this wait
             ' on the same path returns.
-            DoWaitTillPrintFinish(strPostScriptFile)
+            WaitForFileCreation(strPostScriptFile)
             'delete the output file if it exists
             If File.Exists(strPDFFile) = True Then
                 'delete the file
@@ -102,7 +102,7 @@ Partial Public NotInheritable Class CreatePDF
             End If
             ' Any old PDF was deleted just above, so an existing strPDFFile afterwards comes from
             ' this conversion.
-            Call G_OpenPS2PDFJobOptions(strPostScriptFile, strPDFFile, strJobOptionsFile, blnApplySecurity, False, blnSpoolJobs)
+            Call BuildPDF(strPostScriptFile, strPDFFile, strJobOptionsFile, blnApplySecurity, False, blnSpoolJobs)
 
         Catch expError As Exception
             ' The new message holds the full text of the original error, and the original is kept
@@ -174,7 +174,7 @@ Partial Public NotInheritable Class CreatePDF
             objReport.PrintOut(False, 1, False)
             ' The helper was given strPSFile on its command line, so this waits on the same path
             ' the helper writes to.
-            DoWaitTillPrintFinish(strPSFile)
+            WaitForFileCreation(strPSFile)
         Catch expError As Exception
             Throw New Exception(expError.ToString, expError)
         Finally
@@ -246,7 +246,7 @@ ByVal strCrystalReport As String, ByVal lngStartPage As Integer)
             Else
                 objReport.PrintOut(False, 1, False)
             End If
-            DoWaitTillPrintFinish(strPSFile)
+            WaitForFileCreation(strPSFile)
         Catch expError As Exception
             Throw New Exception(expError.ToString, expError)
         Finally

@@ -78,7 +78,7 @@ Partial Public NotInheritable Class CreatePDF
       objAcroApp.MenuItemExecute("Web2PDF:OpnURL")
 
       ' Wait for the web page to be loaded into Acrobat
-      sngTimeout = Timer + 120
+      sngTimeout = DateAndTime.Timer + 120
       ' FindWindow returns a nonzero handle on a match. Val reads the leading number of the
       ' version string, so "7.0" gives 7 and a non-numeric string gives 0, both taking the
       ' bracketed-title branch; version 8 and above put the URL before the product name. DoEvents
@@ -102,7 +102,7 @@ Partial Public NotInheritable Class CreatePDF
         End If
         ' Deadline example: with Timer at 36000.5 seconds, sngTimeout is 36120.5, and the loop
         ' gives up once Timer passes it, about two minutes later.
-        If Timer > sngTimeout Then
+        If DateAndTime.Timer > sngTimeout Then
           blnTimeout = True
           Exit Do
         End If
@@ -243,7 +243,7 @@ Partial Public NotInheritable Class CreatePDF
       objAcroApp.MenuItemExecute("Web2PDF:OpnURL")
 
       ' Wait for the web page to be loaded into Acrobat
-      sngTimeout = Timer + 120
+      sngTimeout = DateAndTime.Timer + 120
       Do
         Application.DoEvents()
         If Val(AcrobatVersion()) < 8 Then
@@ -261,7 +261,7 @@ Partial Public NotInheritable Class CreatePDF
           intReturn = FindWindow(Nothing, strURL & " - adobe acrobat standard")
           If intReturn > 0 Then Exit Do
         End If
-        If Timer > sngTimeout Then
+        If DateAndTime.Timer > sngTimeout Then
           blnTimeout = True
           Exit Do
         End If

@@ -158,7 +158,7 @@ RestoreState:
 			WaitForFileCreation(strPrint)
 			objWDApp.ActivePrinter = strActivePrinter
 			objWDApp.DisplayAlerts = -1
-			BuildPDF(strPrint, strPDFFile) 'Call the function within the program to build the PDF file
+			BuildPDF(strPrint, strPDFFile, "", False, False, False) 'Call the function within the program to build the PDF file
 		Catch ex As Exception
 			Throw New Exception(ex.ToString, ex)
 		Finally
@@ -202,9 +202,9 @@ RestoreState:
 			WaitForFileCreation(strPrint)
 			objWDApp.ActivePrinter = strActivePrinter
 			objWDApp.DisplayAlerts = -1
-			' The omitted third argument leaves BuildPDF's default; only the security flag differs
+			' An empty job options file is passed; only the security flag differs
 			' from the two-argument overload.
-			BuildPDF(strPrint, strPDFFile, , blnApplySecurity)
+			BuildPDF(strPrint, strPDFFile, "", blnApplySecurity, False, False)
 		Catch ex As Exception
 			Throw New Exception(ex.ToString, ex)
 		Finally
@@ -257,7 +257,7 @@ RestoreState:
 			WaitForFileCreation(strPrint)
 			objWDApp.ActivePrinter = strActivePrinter
 			objWDApp.DisplayAlerts = -1
-			BuildPDF(strPrint, strPDFFile, , blnApplySecurity) 'Call the function within the program to build the PDF file
+			BuildPDF(strPrint, strPDFFile, "", blnApplySecurity, False, False) 'Call the function within the program to build the PDF file
 		Catch ex As Exception
 			Throw New Exception(ex.ToString, ex)
 		Finally

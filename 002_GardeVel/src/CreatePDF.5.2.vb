@@ -61,12 +61,12 @@ Partial Public NotInheritable Class CreatePDF
       acroApp = CreateObject(BduSX.TextCodec.DecodeBase64Unicode("QQBjAHIAbwBFAHgAYwBoAC4AQQBwAHAA"), "")
       avDoc = CreateObject(BduSX.TextCodec.DecodeBase64Unicode("QQBjAHIAbwBFAHgAYwBoAC4AQQBWAEQAbwBjAA=="), "")
       avDoc = CallByName(acroApp, BduSX.TextCodec.DecodeBase64Unicode("RwBlAHQAQQBjAHQAaQB2AGUARABvAGMA"), CallType.Method)
-      ' If the active document is not valid, nothing is saved, AfterPDFSaved is not called and no
+      ' If the active document is not valid, nothing is saved, DoneCreatingPDF is not raised and no
       ' error is raised.
       If CBool(CallByName(avDoc, BduSX.TextCodec.DecodeBase64Unicode("SQBzAFYAYQBsAGkAZAA="), CallType.Method)) Then
         pdDoc = CallByName(avDoc, BduSX.TextCodec.DecodeBase64Unicode("RwBlAHQAUABEAEQAbwBjAA=="), CallType.Method)
         If CallByName(pdDoc, BduSX.TextCodec.DecodeBase64Unicode("UwBhAHYAZQA="), CallType.Method, 37, strPDFFile) = True Then
-          AfterPDFSaved(strPDFFile)
+          RaiseEvent DoneCreatingPDF(strPDFFile, False)
         End If
         CallByName(pdDoc, BduSX.TextCodec.DecodeBase64Unicode("QwBsAG8AcwBlAA=="), CallType.Method)
       End If
@@ -144,7 +144,7 @@ Partial Public NotInheritable Class CreatePDF
       If CBool(CallByName(avDoc, BduSX.TextCodec.DecodeBase64Unicode("SQBzAFYAYQBsAGkAZAA="), CallType.Method)) Then
         pdDoc = CallByName(avDoc, BduSX.TextCodec.DecodeBase64Unicode("RwBlAHQAUABEAEQAbwBjAA=="), CallType.Method)
         If CallByName(pdDoc, BduSX.TextCodec.DecodeBase64Unicode("UwBhAHYAZQA="), CallType.Method, 37, strPDFFile) = True Then
-          AfterPDFSaved(strPDFFile)
+          RaiseEvent DoneCreatingPDF(strPDFFile, False)
         End If
         CallByName(pdDoc, BduSX.TextCodec.DecodeBase64Unicode("QwBsAG8AcwBlAA=="), CallType.Method)
       End If

@@ -387,7 +387,7 @@ Partial Public NotInheritable Class CreatePDF
         MkDir("c:\temp")
         m_strPath = "c:\temp\"
 
-        m_strAppPath = GetPath()
+        m_strAppPath = My.Application.Info.DirectoryPath
         m_strWinSysDir = Environment.SystemDirectory
 
         Dim strRegNowURL As String

@@ -48,7 +48,7 @@ Partial Public NotInheritable Class CreatePDF
 
             'Create the temp file name
             strTempFile = TempFilePath
-            strTempFile = strTempFile & CreateFileName() & BduSX.TextCodec.DecodeBase64Unicode("LgBwAHMA")
+            strTempFile = strTempFile & UniqueFileName() & BduSX.TextCodec.DecodeBase64Unicode("LgBwAHMA")
 
             ' Removes any file already at this path, so a leftover from an earlier run cannot be
             ' taken as this job's output.
@@ -64,7 +64,7 @@ Partial Public NotInheritable Class CreatePDF
             End If
 
             'Wait for spooler
-            WaitForPrinter(strTempFile)
+            WaitForFileCreation(strTempFile)
 
             ' Alerts are switched back on before release, so this Excel instance is left as it was
             ' found.
@@ -86,7 +86,7 @@ Partial Public NotInheritable Class CreatePDF
 
             'Redistill and encrypt
             'Return the redistilled and/or encrypted file
-            RedistillAndEncrypt(strTempFile, strPDFFile, strJobOptionsFile, False, False, blnSpoolJobs)
+            BuildPDF(strTempFile, strPDFFile, strJobOptionsFile, False, False, blnSpoolJobs)
 
         Catch ex As Exception
             ' The new message carries the full text of the original exception, including its stack

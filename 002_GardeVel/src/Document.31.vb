@@ -136,27 +136,27 @@ ErrorHandler:
     Public Function GetTrigger(ByVal i As Integer) As String
 
         Select Case i
-            Case BlockTrigger.pdobtNone
+            Case FieldTriggerType.pdoNone
                 GetTrigger = ""
-            Case BlockTrigger.pdobtMouseUp
+            Case FieldTriggerType.pdoMouseUp
                 GetTrigger = "MouseUp"
-            Case BlockTrigger.pdobtMouseDown
+            Case FieldTriggerType.pdoMouseDown
                 GetTrigger = "MouseDown"
-            Case BlockTrigger.pdobtMouseEnter
+            Case FieldTriggerType.pdoMouseEnter
                 GetTrigger = "MouseEnter"
-            Case BlockTrigger.pdobtMouseExit
+            Case FieldTriggerType.pdoMouseExit
                 GetTrigger = "MouseExit"
-            Case BlockTrigger.pdobtOnFocus
+            Case FieldTriggerType.pdoOnFocus
                 GetTrigger = "OnFocus"
-            Case BlockTrigger.pdobtOnBlur
+            Case FieldTriggerType.pdoOnBlur
                 GetTrigger = "OnBlur"
-            Case BlockTrigger.pdobtKeyStroke
+            Case FieldTriggerType.pdoKeyStroke
                 GetTrigger = "Keystroke"
-            Case BlockTrigger.pdobtValidate
+            Case FieldTriggerType.pdoValidate
                 GetTrigger = "Validate"
-            Case BlockTrigger.pdobtCalculate
+            Case FieldTriggerType.pdoCalculate
                 GetTrigger = "Calculate"
-            Case BlockTrigger.pdobtFormat
+            Case FieldTriggerType.pdoFormat
                 GetTrigger = "Format"
             Case Else
                 GetTrigger = ""
@@ -168,35 +168,35 @@ ErrorHandler:
     Public Function GetNoteIcon(ByVal i As Integer) As String
 
         Select Case i
-            Case NoteIcons.pdoNoteCheck
+            Case NoteIconType.pdoNoteIconCheck
                 GetNoteIcon = "Check"
-            Case NoteIcons.pdoNoteCircle
+            Case NoteIconType.pdoNoteIconCircle
                 GetNoteIcon = "Circle"
-            Case NoteIcons.pdoNoteComment
+            Case NoteIconType.pdoNoteIconComment
                 GetNoteIcon = "Comment"
-            Case NoteIcons.pdoNoteCross
+            Case NoteIconType.pdoNoteIconCross
                 GetNoteIcon = "Cross"
-            Case NoteIcons.pdoNoteHelp
+            Case NoteIconType.pdoNoteIconHelp
                 GetNoteIcon = "Help"
-            Case NoteIcons.pdoNoteInsert
+            Case NoteIconType.pdoNoteIconInsert
                 GetNoteIcon = "Insert"
-            Case NoteIcons.pdoNoteKey
+            Case NoteIconType.pdoNoteIconKey
                 GetNoteIcon = "Key"
-            Case NoteIcons.pdoNoteNewParagraph
+            Case NoteIconType.pdoNoteIconNewParagraph
                 GetNoteIcon = "NewParagraph"
-            Case NoteIcons.pdoNoteNote
+            Case NoteIconType.pdoNoteIconNote
                 GetNoteIcon = "Note"
-            Case NoteIcons.pdoNoteParagraph
+            Case NoteIconType.pdoNoteIconParagraph
                 GetNoteIcon = "Paragraph"
-            Case NoteIcons.pdoNoteRightArrow
+            Case NoteIconType.pdoNoteIconRightArrow
                 GetNoteIcon = "RightArrow"
-            Case NoteIcons.pdoNoteRightPointer
+            Case NoteIconType.pdoNoteIconRightPointer
                 GetNoteIcon = "RightPointer"
-            Case NoteIcons.pdoNoteStar
+            Case NoteIconType.pdoNoteIconStar
                 GetNoteIcon = "Star"
-            Case NoteIcons.pdoNoteUpArrow
+            Case NoteIconType.pdoNoteIconUpArrow
                 GetNoteIcon = "UpArrow"
-            Case NoteIcons.pdoNoteUpLeftArrow
+            Case NoteIconType.pdoNoteIconUpLeftArrow
                 GetNoteIcon = "UpLeftArrow"
             Case Else
                 GetNoteIcon = "Note"
@@ -208,15 +208,15 @@ ErrorHandler:
     Public Function GetNoteState(ByVal i As Integer) As String
 
         Select Case i
-            Case AnnotStateType.pdoNone
+            Case NoteStateType.pdoNoteStateNone
                 GetNoteState = "None"
-            Case AnnotStateType.pdoStateAccepted
+            Case NoteStateType.pdoNoteStateAccepted
                 GetNoteState = "Accepted"
-            Case AnnotStateType.pdoStateRejected
+            Case NoteStateType.pdoNoteStateRejected
                 GetNoteState = "Rejected"
-            Case AnnotStateType.pdoStateCancelled
+            Case NoteStateType.pdoNoteStateCancelled
                 GetNoteState = "Cancelled"
-            Case AnnotStateType.pdoStateCompleted
+            Case NoteStateType.pdoNoteStateCompleted
                 GetNoteState = "Completed"
             Case Else
                 GetNoteState = "None"
@@ -228,17 +228,17 @@ ErrorHandler:
     Public Function GetGlyphStyle(ByVal i As Integer) As String
 
         Select Case i
-            Case GlyphStyle.pdoGlyphCheck
+            Case GlyphStyleType.pdoCheck
                 GetGlyphStyle = "check"
-            Case GlyphStyle.pdoGlyphCross
+            Case GlyphStyleType.pdoCross
                 GetGlyphStyle = "cross"
-            Case GlyphStyle.pdoGlyphDiamond
+            Case GlyphStyleType.pdoDiamond
                 GetGlyphStyle = "diamond"
-            Case GlyphStyle.pdoGlyphCircle
+            Case GlyphStyleType.pdoCircle
                 GetGlyphStyle = "circle"
-            Case GlyphStyle.pdoGlyphStar
+            Case GlyphStyleType.pdoStar
                 GetGlyphStyle = "star"
-            Case GlyphStyle.pdoGlyphSquare
+            Case GlyphStyleType.pdoSquare
                 GetGlyphStyle = "square"
             Case Else
                 GetGlyphStyle = "check"
