@@ -528,4 +528,65 @@ ErrorHandler:
         AddTextFileTable = -2
     End Function
 
+    ''' <summary>
+    ''' Writes each element of varArray as its own paragraph at the end of the document, with the
+    ''' font, alignment and spacing given; lngColor is passed to Word as its colour index. Returns
+    ''' 1; an error is left to the caller's handler.
+    ''' </summary>
+    Private Function AddOneDArray(ByVal varArray As Object, ByVal blnBold As Boolean, ByVal strFont As String, ByVal intSize As Integer, ByVal intSpaceAfter As Integer, ByVal lngParagraphAlign As ParagraphAlignType, ByVal lngColor As ColorType, ByVal blnItalic As Boolean, ByVal blnUnderline As Boolean, ByVal lngAnimation As AnimationType, ByVal blnEmboss As Boolean, ByVal blnEngrave As Boolean, ByVal blnShadow As Boolean, ByVal blnStrikeThrough As Boolean) As Short
+        Dim i As Integer
+        For i = LBound(varArray) To UBound(varArray)
+            oPara = m_objDoc.Content.Paragraphs.Add
+            oPara.Range.Text = CStr(varArray(i))
+            oPara.Alignment = lngParagraphAlign
+            With oPara.Range.Font
+                .Name = strFont
+                .Size = intSize
+                .Bold = blnBold
+                .Italic = blnItalic
+                .Underline = IIf(blnUnderline, 1, 0)
+                .ColorIndex = lngColor
+                .Animation = lngAnimation
+                .Emboss = blnEmboss
+                .Engrave = blnEngrave
+                .Shadow = blnShadow
+                .StrikeThrough = blnStrikeThrough
+            End With
+            oPara.Format.SpaceAfter = intSpaceAfter
+            oPara.Range.InsertParagraphAfter()
+        Next
+        AddOneDArray = 1
+    End Function
+
+    ''' <summary>
+    ''' Sets bold, italic, underline and strikethrough on objRange from one TextStyleType code,
+    ''' each code being its own combination; 0 or an unknown code clears all four.
+    ''' </summary>
+    Private Sub SetTextStyle(ByVal objRange As Object, ByVal intTextStyle As TextStyleType)
+        Dim blnBold, blnItalic, blnUnderline, blnStrike As Boolean
+        Select Case intTextStyle
+            Case TextStyleType.pdoBold : blnBold = True
+            Case TextStyleType.pdoItalic : blnItalic = True
+            Case TextStyleType.pdoUnderline : blnUnderline = True
+            Case TextStyleType.pdoBoldUnderline : blnBold = True : blnUnderline = True
+            Case TextStyleType.pdoBoldItalic : blnBold = True : blnItalic = True
+            Case TextStyleType.pdoItalicUnderline : blnItalic = True : blnUnderline = True
+            Case TextStyleType.pdoBoldItalicUnderline : blnBold = True : blnItalic = True : blnUnderline = True
+            Case TextStyleType.pdoStrikethrough : blnStrike = True
+            Case TextStyleType.pdoStrikethroughBold : blnStrike = True : blnBold = True
+            Case TextStyleType.pdoStrikethroughBoldItalic : blnStrike = True : blnBold = True : blnItalic = True
+        End Select
+        objRange.Font.Bold = blnBold
+        objRange.Font.Italic = blnItalic
+        objRange.Font.Underline = IIf(blnUnderline, 1, 0)
+        objRange.Font.StrikeThrough = blnStrike
+    End Sub
+
+    ''' <summary>
+    ''' Applies SetTextStyle to the whole range of the paragraph objPara.
+    ''' </summary>
+    Private Sub SetParaTextStyle(ByVal objPara As Object, ByVal intTextStyle As TextStyleType)
+        SetTextStyle(objPara.Range, intTextStyle)
+    End Sub
+
 End Class
