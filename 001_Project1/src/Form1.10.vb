@@ -77,7 +77,7 @@ Partial Friend Class Form1
             MyArray(3) = myFCoordinates(1) - 50
 
             'Create textfield
-            myDoc.CreateTextField("Label1", 1, MyArray, 0, FieldBorderType.eBorderInset, 0, False, 0, "", FieldDisplayType.eDisplayVisible, True, False, Nothing, FieldLineWidthType.eThick, False, False, True, False, myColor, "", Nothing, FontType.eCourier, 24, "", "Enter Number", FieldTriggerType.eTriggerNone, "", 0)
+            myDoc.CreateTextField("Label1", 1, MyArray, 0, FieldBorderType.pdoFieldBorderInset, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThick, False, False, True, False, myColor, "", Nothing, FontType.pdoCourier, 24, "", "Enter Number", FieldTriggerType.pdoNone, "", 0)
 
             'Locate Label2
             myFCoordinates = myDoc.GetTextCoordinates("Label2")
@@ -87,7 +87,7 @@ Partial Friend Class Form1
             MyArray(3) = myFCoordinates(1) - 50
 
             'Create textfield
-            myDoc.CreateTextField("Label2", 1, MyArray, 0, FieldBorderType.eBorderInset, 0, False, 0, "", FieldDisplayType.eDisplayVisible, True, False, Nothing, FieldLineWidthType.eThick, False, False, True, False, myColor, "", Nothing, FontType.eCourier, 24, "", "Enter Number", FieldTriggerType.eTriggerNone, "", 0)
+            myDoc.CreateTextField("Label2", 1, MyArray, 0, FieldBorderType.pdoFieldBorderInset, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThick, False, False, True, False, myColor, "", Nothing, FontType.pdoCourier, 24, "", "Enter Number", FieldTriggerType.pdoNone, "", 0)
 
             'Locate Label3
             myFCoordinates = myDoc.GetTextCoordinates("Label3")
@@ -97,7 +97,7 @@ Partial Friend Class Form1
             MyArray(3) = myFCoordinates(1) - 50
 
             'Create textfield
-            myDoc.CreateTextField("Label3", 1, MyArray, 0, FieldBorderType.eBorderInset, 0, False, 0, "", FieldDisplayType.eDisplayVisible, True, False, Nothing, FieldLineWidthType.eThick, False, False, True, False, myColor, "", Nothing, FontType.eCourier, 24, "", "Result", FieldTriggerType.eTriggerNone, "", 0)
+            myDoc.CreateTextField("Label3", 1, MyArray, 0, FieldBorderType.pdoFieldBorderInset, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThick, False, False, True, False, myColor, "", Nothing, FontType.pdoCourier, 24, "", "Result", FieldTriggerType.pdoNone, "", 0)
 
             'Locate TextBox1
             myFCoordinates = myDoc.GetTextCoordinates("TextBox1")
@@ -109,11 +109,11 @@ Partial Friend Class Form1
             MyArray(3) = myFCoordinates(1) - 50
 
             'Create textfield
-            myDoc.CreateTextField("Field1", 1, MyArray, 0, FieldBorderType.eBorderSolid, 10, False, 0, CStr(2), FieldDisplayType.eDisplayNoPrint, True, False, Nothing, FieldLineWidthType.eExtraThick, False, False, False, False, Nothing, "", Nothing, FontType.eCourier, 24, "Enter number", Nothing, FieldTriggerType.eTriggerKeystroke, "var txtField = event.target; txtField.fillColor = color.red; txtField.textColor = color.white;", 0)
+            myDoc.CreateTextField("Field1", 1, MyArray, 0, FieldBorderType.pdoFieldBorderSolid, 10, False, 0, CStr(2), FieldDisplayType.pdoFieldDisplayNoPrint, True, False, Nothing, FieldLineWidthType.eExtraThick, False, False, False, False, Nothing, "", Nothing, FontType.pdoCourier, 24, "Enter number", Nothing, FieldTriggerType.pdoKeystroke, "var txtField = event.target; txtField.fillColor = color.red; txtField.textColor = color.white;", 0)
             ' Actions can only be set once the field exists. The name must match the one given to
             ' CreateTextField. The keystroke script set at creation turns the field red while
             ' typing, and this blur script turns it back to white.
-            myDoc.GetField("Field1").SetFieldAction(FieldTriggerType.eTriggerOnBlur, "var txtField = event.target; txtField.fillColor = color.white; txtField.textColor = color.black;")
+            myDoc.GetField("Field1").SetFieldAction(FieldTriggerType.pdoOnBlur, "var txtField = event.target; txtField.fillColor = color.white; txtField.textColor = color.black;")
             ' event.change holds the inserted text and must be exactly one digit, so a multi-digit
             ' paste is refused too. The check runs only while willCommit is false, which is during
             ' typing and not on commit.
@@ -128,8 +128,8 @@ Partial Friend Class Form1
             MyArray(3) = myFCoordinates(1) - 50
 
             'Create textfield
-            myDoc.CreateTextField("Field2", 1, MyArray, 0, FieldBorderType.eBorderSolid, 10, False, 1, CStr(3), FieldDisplayType.eDisplayNoPrint, True, False, Nothing, FieldLineWidthType.eExtraThick, False, False, False, False, Nothing, "", Nothing, FontType.eCourier, 24, "Enter number", Nothing, FieldTriggerType.eTriggerKeystroke, "var txtField = event.target; txtField.fillColor = color.red; txtField.textColor = color.white;", 0)
-            myDoc.GetField("Field2").SetFieldAction(FieldTriggerType.eTriggerOnBlur, "var txtField = event.target; txtField.fillColor = color.white; txtField.textColor = color.black;")
+            myDoc.CreateTextField("Field2", 1, MyArray, 0, FieldBorderType.pdoFieldBorderSolid, 10, False, 1, CStr(3), FieldDisplayType.pdoFieldDisplayNoPrint, True, False, Nothing, FieldLineWidthType.eExtraThick, False, False, False, False, Nothing, "", Nothing, FontType.pdoCourier, 24, "Enter number", Nothing, FieldTriggerType.pdoKeystroke, "var txtField = event.target; txtField.fillColor = color.red; txtField.textColor = color.white;", 0)
+            myDoc.GetField("Field2").SetFieldAction(FieldTriggerType.pdoOnBlur, "var txtField = event.target; txtField.fillColor = color.white; txtField.textColor = color.black;")
             myDoc.GetField("Field2").SetFieldAction(FieldTriggerType.eTriggerOnKeyPress, "var re = /^\d$/;if (event.willCommit == false) { if (re.test(event.change) == false) { app.beep(); event.rc = false; } }")
 
             'Locate TextBox3
@@ -141,7 +141,7 @@ Partial Friend Class Form1
             MyArray(3) = myFCoordinates(1) - 50
 
             'Create textfield
-            myDoc.CreateTextField("Field3", 1, MyArray, 0, FieldBorderType.eBorderSolid, 10, False, 2, "", FieldDisplayType.eDisplayVisible, True, False, Nothing, FieldLineWidthType.eExtraThick, False, False, True, False, Nothing, "", Nothing, FontType.eCourier, 24, "Enter text here", Nothing, FieldTriggerType.eTriggerCalculate, "var f1 = this.getField('Field1');var f2 = this.getField('Field2');var f = this.getField('Radio');if(f.isBoxChecked(0)) event.value = f1.value + f2.value;else event.value = f1.value - f2.value;", 0)
+            myDoc.CreateTextField("Field3", 1, MyArray, 0, FieldBorderType.pdoFieldBorderSolid, 10, False, 2, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.eExtraThick, False, False, True, False, Nothing, "", Nothing, FontType.pdoCourier, 24, "Enter text here", Nothing, FieldTriggerType.pdoCalculate, "var f1 = this.getField('Field1');var f2 = this.getField('Field2');var f = this.getField('Radio');if(f.isBoxChecked(0)) event.value = f1.value + f2.value;else event.value = f1.value - f2.value;", 0)
 
             ' The foreground colour is set only after the three labels and three input fields
             ' exist.
@@ -155,7 +155,7 @@ Partial Friend Class Form1
             MyArray(3) = myFCoordinates(1) - 50
 
             'Add Pushbutton
-            myDoc.CreateButtonField("Button1", 1, MyArray, "Calculate", FieldBorderType.eBorderSolid, 50, 50, True, FieldDisplayType.eDisplayVisible, myColor, FieldLineWidthType.eExtraThick, False, Nothing, "", Nothing, FontType.eCourier, 20, "Button Field", FieldTriggerType.eTriggerMouseUp, "this.calculateNow();", 0)
+            myDoc.CreateButtonField("Button1", 1, MyArray, "Calculate", FieldBorderType.pdoFieldBorderSolid, 50, 50, True, FieldDisplayType.pdoFieldDisplayVisible, myColor, FieldLineWidthType.eExtraThick, False, Nothing, "", Nothing, FontType.pdoCourier, 20, "Button Field", FieldTriggerType.pdoMouseUp, "this.calculateNow();", 0)
 
             'Locate Button2
             myFCoordinates = myDoc.GetTextCoordinates("Button2")
@@ -165,7 +165,7 @@ Partial Friend Class Form1
             MyArray(3) = myFCoordinates(1) - 50
 
             'Add Pushbutton
-            myDoc.CreateButtonField("Button2", 1, MyArray, "Submit", FieldBorderType.eBorderSolid, 50, 50, True, FieldDisplayType.eDisplayVisible, myColor, FieldLineWidthType.eExtraThick, False, Nothing, "", Nothing, FontType.eCourier, 20, "Button Field", FieldTriggerType.eTriggerMouseUp, "this.submitForm('http://www.website.com/langerhans.asp', false, true);", 0)
+            myDoc.CreateButtonField("Button2", 1, MyArray, "Submit", FieldBorderType.pdoFieldBorderSolid, 50, 50, True, FieldDisplayType.pdoFieldDisplayVisible, myColor, FieldLineWidthType.eExtraThick, False, Nothing, "", Nothing, FontType.pdoCourier, 20, "Button Field", FieldTriggerType.pdoMouseUp, "this.submitForm('http://www.website.com/langerhans.asp', false, true);", 0)
 
             'create radiobutton fields
             myColor(0) = "G"
@@ -184,13 +184,13 @@ Partial Friend Class Form1
             ' Label4 and Label5 are 40 wide and 20 high.
             MyArray(3) = myFCoordinates(1) - 20
             'Create textfield
-            myDoc.CreateTextField("Label4", 1, MyArray, 2, FieldBorderType.eBorderInset, 0, False, 0, "", FieldDisplayType.eDisplayVisible, True, False, Nothing, FieldLineWidthType.eThick, False, False, True, False, myColor, "", Nothing, FontType.eCourier, 24, "", "+", FieldTriggerType.eTriggerNone, "", 0)
+            myDoc.CreateTextField("Label4", 1, MyArray, 2, FieldBorderType.pdoFieldBorderInset, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThick, False, False, True, False, myColor, "", Nothing, FontType.pdoCourier, 24, "", "+", FieldTriggerType.pdoNone, "", 0)
             'Calculate radio button location
             MyArray(0) = MyArray(0) + 40
             MyArray(2) = MyArray(2) + 40
 
             'Create button
-            myDoc.CreateRadioButtonField("Radio", 1, MyArray, myValues, FieldBorderType.eBorderSolid, myValues(0), FieldDisplayType.eDisplayVisible, Nothing, FieldLineWidthType.eExtraThick, False, False, Nothing, "", Nothing, 8, "", myValues(0), False, FieldTriggerType.eTriggerNone, "", 0, GlyphStyleType.eCircle)
+            myDoc.CreateRadioButtonField("Radio", 1, MyArray, myValues, FieldBorderType.pdoFieldBorderSolid, myValues(0), FieldDisplayType.pdoFieldDisplayVisible, Nothing, FieldLineWidthType.eExtraThick, False, False, Nothing, "", Nothing, 8, "", myValues(0), False, FieldTriggerType.pdoNone, "", 0, GlyphStyleType.pdoCircle)
 
             'Locate Label5
             myFCoordinates = myDoc.GetTextCoordinates("Label5")
@@ -199,7 +199,7 @@ Partial Friend Class Form1
             MyArray(2) = myFCoordinates(0) + 40
             MyArray(3) = myFCoordinates(1) - 20
             'Create textfield
-            myDoc.CreateTextField("Label5", 1, MyArray, 2, FieldBorderType.eBorderInset, 0, False, 0, "", FieldDisplayType.eDisplayVisible, True, False, Nothing, FieldLineWidthType.eThick, False, False, True, False, myColor, "", Nothing, FontType.eCourier, 24, "", "-", FieldTriggerType.eTriggerNone, "", 0)
+            myDoc.CreateTextField("Label5", 1, MyArray, 2, FieldBorderType.pdoFieldBorderInset, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThick, False, False, True, False, myColor, "", Nothing, FontType.pdoCourier, 24, "", "-", FieldTriggerType.pdoNone, "", 0)
             'Calculate radio button location
             MyArray(0) = MyArray(0) + 40
             ' This second call uses the same name "Radio", so it adds a widget to the group rather
@@ -207,7 +207,7 @@ Partial Friend Class Form1
             MyArray(2) = MyArray(2) + 40
 
             'Create button
-            myDoc.CreateRadioButtonField("Radio", 1, MyArray, myValues, FieldBorderType.eBorderSolid, myValues(1), FieldDisplayType.eDisplayVisible, Nothing, FieldLineWidthType.eExtraThick, False, False, Nothing, "", Nothing, 8, "", Nothing, False, FieldTriggerType.eTriggerNone, "", 0, GlyphStyleType.eCross)
+            myDoc.CreateRadioButtonField("Radio", 1, MyArray, myValues, FieldBorderType.pdoFieldBorderSolid, myValues(1), FieldDisplayType.pdoFieldDisplayVisible, Nothing, FieldLineWidthType.eExtraThick, False, False, Nothing, "", Nothing, 8, "", Nothing, False, FieldTriggerType.pdoNone, "", 0, GlyphStyleType.pdoCross)
 
             'Read all fieldnames in the document
             iFieldCount = myDoc.GetFieldsArray(myFieldNames)

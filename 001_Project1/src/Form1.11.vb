@@ -32,30 +32,30 @@ Partial Friend Class Form1
         Ndocument.HeaderDistance = 1
         Ndocument.FooterDistance = 1
 
-        Ndocument.Println("Print Example", GardeVel.NewDocument.TextJustifyType.CenterText, GardeVel.NewDocument.TextStyleType.REGULAR, RGB(255, 0, 0), 20, "MS Sans Serif")
+        Ndocument.Println("Print Example", GardeVel.NewDocument.TextJustifyType.pdoCenter, GardeVel.NewDocument.TextStyleType.pdoNormal, RGB(255, 0, 0), 20, "MS Sans Serif")
         Ndocument.NewLine(3)
 
         ' Print keeps adding to the current line, so each call can use its own style. NewLine ends
         ' the line.
-        Ndocument.Print("This ", GardeVel.NewDocument.TextStyleType.BOLD, RGB(150, 30, 100), 12, "Courier New")
-        Ndocument.Print("is ", GardeVel.NewDocument.TextStyleType.BOLDITALICS, RGB(150, 50, 20), 20, "Verdana")
+        Ndocument.Print("This ", GardeVel.NewDocument.TextStyleType.pdoBold, RGB(150, 30, 100), 12, "Courier New")
+        Ndocument.Print("is ", GardeVel.NewDocument.TextStyleType.pdoBoldItalic, RGB(150, 50, 20), 20, "Verdana")
         Ndocument.Print("some ")
-        Ndocument.Print("text ", GardeVel.NewDocument.TextStyleType.ITALICS, RGB(50, 150, 20), 30, "Helvetica")
+        Ndocument.Print("text ", GardeVel.NewDocument.TextStyleType.pdoItalic, RGB(50, 150, 20), 30, "Helvetica")
         Ndocument.Print("using ")
-        Ndocument.Print("method ", GardeVel.NewDocument.TextStyleType.UNDERLINE, RGB(0, 200, 100), 20, "Tahoma")
+        Ndocument.Print("method ", GardeVel.NewDocument.TextStyleType.pdoUnderline, RGB(0, 200, 100), 20, "Tahoma")
         Ndocument.Print("Print.")
         Ndocument.NewLine()
         Ndocument.Print("Notice that this method allows different text styles, colors, fonts, and font sizes on the same line")
         Ndocument.NewLine()
 
         Ndocument.AddPageBreak()
-        Ndocument.Println("Println Example", GardeVel.NewDocument.TextJustifyType.CenterText, GardeVel.NewDocument.TextStyleType.REGULAR, RGB(255, 0, 0), 20, "MS Sans Serif")
+        Ndocument.Println("Println Example", GardeVel.NewDocument.TextJustifyType.pdoCenter, GardeVel.NewDocument.TextStyleType.pdoNormal, RGB(255, 0, 0), 20, "MS Sans Serif")
         Ndocument.NewLine(3)
-        Ndocument.Println("This is some text using method Println.", GardeVel.NewDocument.TextJustifyType.CenterText, GardeVel.NewDocument.TextStyleType.BOLD, RGB(0, 0, 255), 20, "Arial")
+        Ndocument.Println("This is some text using method Println.", GardeVel.NewDocument.TextJustifyType.pdoCenter, GardeVel.NewDocument.TextStyleType.pdoBold, RGB(0, 0, 255), 20, "Arial")
         Ndocument.Println("Use this method when you want to justify text and use the same text formatting for a line")
 
         Ndocument.AddPageBreak()
-        Ndocument.Println("TwoDArrayToTable Example", GardeVel.NewDocument.TextJustifyType.CenterText, GardeVel.NewDocument.TextStyleType.REGULAR, RGB(255, 0, 0), 20, "MS Sans Serif")
+        Ndocument.Println("TwoDArrayToTable Example", GardeVel.NewDocument.TextJustifyType.pdoCenter, GardeVel.NewDocument.TextStyleType.pdoNormal, RGB(255, 0, 0), 20, "MS Sans Serif")
         Ndocument.NewLine(3)
         'Populate the data array with values
         data(0, 0) = "Employee"
@@ -81,7 +81,7 @@ Partial Friend Class Form1
         Ndocument.TwoDArrayToTable(data, GardeVel.NewDocument.TableType.HORIZONTAL_STRIPED_W_BORDER, False, "Arial", 12, 0, 0, 0, True, True, True, True, True, False, False, False, True)
 
         Ndocument.AddPageBreak()
-        Ndocument.Println("AddChart Example", GardeVel.NewDocument.TextJustifyType.CenterText, GardeVel.NewDocument.TextStyleType.REGULAR, RGB(255, 0, 0), 20, "MS Sans Serif")
+        Ndocument.Println("AddChart Example", GardeVel.NewDocument.TextJustifyType.pdoCenter, GardeVel.NewDocument.TextStyleType.pdoNormal, RGB(255, 0, 0), 20, "MS Sans Serif")
         Ndocument.NewLine(3)
         ' ReDim without Preserve throws away the table values. The new 4 x 3 shape holds 3
         ' products by 2 years.
@@ -106,7 +106,7 @@ Partial Friend Class Form1
         Ndocument.AddChart(data, GardeVel.NewDocument.ChartType.COLUMN_WITH_3D_VERTICAL_LOOK, "Annual Sales", "Dollars ($)", 100, 100, 350, 200, 8, 10, False)
 
         Ndocument.AddPageBreak()
-        Ndocument.Println("Database Data Example", GardeVel.NewDocument.TextJustifyType.CenterText, GardeVel.NewDocument.TextStyleType.REGULAR, RGB(255, 0, 0), 20, "MS Sans Serif")
+        Ndocument.Println("Database Data Example", GardeVel.NewDocument.TextJustifyType.pdoCenter, GardeVel.NewDocument.TextStyleType.pdoNormal, RGB(255, 0, 0), 20, "MS Sans Serif")
         Ndocument.NewLine(3)
         ' If the query fails, these starting values are never overwritten.
         RecordCount = 1
@@ -146,17 +146,17 @@ Partial Friend Class Form1
         Cn = Nothing
 
         Ndocument.AddPageBreak()
-        Ndocument.Println("AddTextFile Example", GardeVel.NewDocument.TextJustifyType.CenterText, GardeVel.NewDocument.TextStyleType.REGULAR, RGB(255, 0, 0), 20, "MS Sans Serif")
+        Ndocument.Println("AddTextFile Example", GardeVel.NewDocument.TextJustifyType.pdoCenter, GardeVel.NewDocument.TextStyleType.pdoNormal, RGB(255, 0, 0), 20, "MS Sans Serif")
         Ndocument.NewLine(3)
         Ndocument.AddTextFile(AppPath & "\file.txt", False, "Times New Roman", 12, 10, 0, 0, False, False, 0, False, False, False, False)
 
         Ndocument.AddPageBreak()
-        Ndocument.Println("AddImage Example", GardeVel.NewDocument.TextJustifyType.CenterText, GardeVel.NewDocument.TextStyleType.REGULAR, RGB(255, 0, 0), 20, "MS Sans Serif")
+        Ndocument.Println("AddImage Example", GardeVel.NewDocument.TextJustifyType.pdoCenter, GardeVel.NewDocument.TextStyleType.pdoNormal, RGB(255, 0, 0), 20, "MS Sans Serif")
         Ndocument.NewLine(3)
         Ndocument.AddImage(AppPath & "\logo.jpg")
 
         Ndocument.AddPageBreak()
-        Ndocument.Println("Add Excel Data Example", GardeVel.NewDocument.TextJustifyType.CenterText, GardeVel.NewDocument.TextStyleType.REGULAR, RGB(255, 0, 0), 20, "MS Sans Serif")
+        Ndocument.Println("Add Excel Data Example", GardeVel.NewDocument.TextJustifyType.pdoCenter, GardeVel.NewDocument.TextStyleType.pdoNormal, RGB(255, 0, 0), 20, "MS Sans Serif")
         Ndocument.NewLine(3)
         ' A return value of 1 means the table was filled. Any other value prints a message in
         ' place of the table.
@@ -167,7 +167,7 @@ Partial Friend Class Form1
         End If
 
         Ndocument.AddPageBreak()
-        Ndocument.Println("Add XML File Example", GardeVel.NewDocument.TextJustifyType.CenterText, GardeVel.NewDocument.TextStyleType.REGULAR, RGB(255, 0, 0), 20, "MS Sans Serif")
+        Ndocument.Println("Add XML File Example", GardeVel.NewDocument.TextJustifyType.pdoCenter, GardeVel.NewDocument.TextStyleType.pdoNormal, RGB(255, 0, 0), 20, "MS Sans Serif")
         Ndocument.NewLine(3)
         If Ndocument.XMLFileToArray(AppPath & "\portfolio.xml", dxml, False) = 1 Then 'Success
             Ndocument.TwoDArrayToTable(dxml, GardeVel.NewDocument.TableType.RTF_W_BORDER_AND_SHADED_ODD_ROWS, False, "Arial", 12, 0, 0, 0, True, True, True, True, False, False, False, False, True)

@@ -57,19 +57,19 @@ Partial Friend Class Form1
 				varComment(3) = 0.76
 				
 				' The three comments go on pages 1, 2 and 3, one call per page.
-				oDoc.CreateComment(1, "Hello World!", varComment, "Demo Software", "Message", 50, 50, GardeVel.NoteIconType.eComment, "Comment1", False, False, True, GardeVel.NoteStateType.eAccepted, 1, 0.5)
+				oDoc.CreateComment(1, "Hello World!", varComment, "Demo Software", "Message", 50, 50, GardeVel.NoteIconType.pdoNoteIconComment, "Comment1", False, False, True, GardeVel.NoteStateType.pdoNoteStateAccepted, 1, 0.5)
 				
 				' Only indexes 1 to 3 are reset. Index 0 still holds "RGB" from above, so the
 				' array can be reused as is.
 				varComment(1) = 0
 				varComment(2) = 1
 				varComment(3) = 0
-				oDoc.CreateComment(2, "Locked, read-only comment.", varComment, "Demo Software", "Message", 50, 50, GardeVel.NoteIconType.eParagraph, "Comment2", True, True, False, GardeVel.NoteStateType.eCompleted, 0, 0.5)
+				oDoc.CreateComment(2, "Locked, read-only comment.", varComment, "Demo Software", "Message", 50, 50, GardeVel.NoteIconType.pdoNoteIconParagraph, "Comment2", True, True, False, GardeVel.NoteStateType.pdoNoteStateCompleted, 0, 0.5)
 				
 				varComment(1) = 1
 				varComment(2) = 0
 				varComment(3) = 1
-				oDoc.CreateComment(3, "Last comment.", varComment, "Demo Software", "Message", 50, 50, GardeVel.NoteIconType.eNewParagraph, "Comment3", False, False, False, GardeVel.NoteStateType.eRejected, 0, 1)
+				oDoc.CreateComment(3, "Last comment.", varComment, "Demo Software", "Message", 50, 50, GardeVel.NoteIconType.pdoNoteIconNewParagraph, "Comment3", False, False, False, GardeVel.NoteStateType.pdoNoteStateRejected, 0, 1)
 				
 				oDoc.Save(GardeVel.SaveType.eAcrobatSave)
 				oDoc.CloseDoc()
@@ -313,7 +313,7 @@ Partial Friend Class Form1
 			varWatermarkColor(2) = 0
 			varWatermarkColor(3) = 0
 			
-			oDoc.AddWatermarkFromText("This header created with AddWatermarkFromText()    Page ", True, 0, GardeVel.AlignType.eTopCenter, GardeVel.FontType.eHelvetica, 14, varWatermarkColor, 1, 0, True, True, True, 1, 1, -100, 360, False, 1, False, 0, 1)
+			oDoc.AddWatermarkFromText("This header created with AddWatermarkFromText()    Page ", True, 0, GardeVel.AlignType.eTopCenter, GardeVel.FontType.pdoHelvetica, 14, varWatermarkColor, 1, 0, True, True, True, 1, 1, -100, 360, False, 1, False, 0, 1)
 			
 			oPDFmaker.GarbageCollect()
 			

@@ -74,7 +74,7 @@ Partial Friend Class Form1
                 RetValue = NewPDF.SetBookmarkAction("this.pageNum = 1;this.scroll(30,500);", "b.1", False, True, False)
 
                 ' Set Page View
-                Dim b As Boolean = NewPDF.SetPageView(PageViewStyle.FullScreen)
+                Dim b As Boolean = NewPDF.SetPageView(PageViewStyle.pdoPageViewFullScreen)
 
                 ' Save the new PDF.
                 NewPDF.Save(SaveType.Save)
@@ -157,7 +157,7 @@ Partial Friend Class Form1
                 End If
 
                 ' Set Page View
-                Dim b As Boolean = NewPDF.SetPageView(PageViewStyle.FullScreen)
+                Dim b As Boolean = NewPDF.SetPageView(PageViewStyle.pdoPageViewFullScreen)
 
                 ' Save the new PDF.
                 NewPDF.Save(SaveType.Save)
@@ -273,7 +273,7 @@ Partial Friend Class Form1
                 End If
 
                 ' Set Page View
-                Dim b As Boolean = NewPDF.SetPageView(PageViewStyle.FullScreen)
+                Dim b As Boolean = NewPDF.SetPageView(PageViewStyle.pdoPageViewFullScreen)
 
                 ' Save the new PDF.
                 NewPDF.Save(SaveType.Save)
@@ -373,7 +373,7 @@ Partial Friend Class Form1
                 End If
 
                 ' Set Page View
-                Dim b As Boolean = NewPDF.SetPageView(PageViewStyle.FullScreen)
+                Dim b As Boolean = NewPDF.SetPageView(PageViewStyle.pdoPageViewFullScreen)
 
                 ' Save the new PDF.
                 NewPDF.Save(SaveType.Save)
@@ -549,7 +549,7 @@ Partial Friend Class Form1
                 RetValue = NewPDF.CreateBookmarksFromArray3(aryValues)
 
                 ' Set Page View
-                Dim b As Boolean = NewPDF.SetPageView(PageViewStyle.FullScreen)
+                Dim b As Boolean = NewPDF.SetPageView(PageViewStyle.pdoPageViewFullScreen)
 
                 ' Save the new PDF.
                 NewPDF.Save(SaveType.Save)
@@ -692,7 +692,7 @@ Partial Friend Class Form1
         End If
 
         ' Set Page View
-        Dim b As Boolean = NewPDF.SetPageView(PageViewStyle.FullScreen)
+        Dim b As Boolean = NewPDF.SetPageView(PageViewStyle.pdoPageViewFullScreen)
 
         ' Save the new PDF.
         NewPDF.Save(SaveType.Save, AppPath & "\test.pdf")
@@ -742,7 +742,7 @@ Partial Friend Class Form1
                 RetValue = NewPDF.CreateBookmarksFromPages("Page ")
 
                 ' Set Page View
-                Dim b As Boolean = NewPDF.SetPageView(PageViewStyle.FullScreen)
+                Dim b As Boolean = NewPDF.SetPageView(PageViewStyle.pdoPageViewFullScreen)
 
                 ' Save the new PDF.
                 NewPDF.Save(SaveType.Save)

@@ -47,11 +47,11 @@ Partial Friend Class Form1
             Else
                 ' 1,0,0 is red, 0,1,0 below is green and 1,0,1 is magenta.
                 RGB(0) = "RGB" : RGB(1) = 1 : RGB(2) = 0 : RGB(3) = 0
-                CommentDoc.CreateComment(1, "Hello World!", RGB, "Sample Vendor", "Message", 50, 50, NoteIconType.Comment, "Comment1", False, False, False, NoteStateType.None, 0, 1)
+                CommentDoc.CreateComment(1, "Hello World!", RGB, "Sample Vendor", "Message", 50, 50, NoteIconType.pdoNoteIconComment, "Comment1", False, False, False, NoteStateType.pdoNoteStateNone, 0, 1)
                 RGB(1) = 0 : RGB(2) = 1 : RGB(3) = 0
-                CommentDoc.CreateComment(2, "Another comment.", RGB, "Sample Vendor", "Message", 50, 50, NoteIconType.Help, "Comment2", False, False, False, NoteStateType.None, 0, 1)
+                CommentDoc.CreateComment(2, "Another comment.", RGB, "Sample Vendor", "Message", 50, 50, NoteIconType.pdoNoteIconHelp, "Comment2", False, False, False, NoteStateType.pdoNoteStateNone, 0, 1)
                 RGB(1) = 1 : RGB(2) = 0 : RGB(3) = 1
-                CommentDoc.CreateComment(3, "Last comment.", RGB, "Sample Vendor", "Message", 50, 50, NoteIconType.Key, "Comment3", False, False, False, NoteStateType.None, 0, 1)
+                CommentDoc.CreateComment(3, "Last comment.", RGB, "Sample Vendor", "Message", 50, 50, NoteIconType.pdoNoteIconKey, "Comment3", False, False, False, NoteStateType.pdoNoteStateNone, 0, 1)
                 ' The first save keeps all three comments before some are removed further down.
                 CommentDoc.Save(SaveType.Default)
 
@@ -166,7 +166,7 @@ Partial Friend Class Form1
                 AnnotDoc.CreateFreeTextAnnot(2, Rect, "Read-only Free Text with no border.", RGB, "Sample Vendor", "Message", "Comment2", True, True, AlignType.Default, RGB, FontType.Default, 8, 0, 0)
                 RGB(1) = 1 : RGB(2) = 0 : RGB(3) = 1
                 ' Nothing passes no color for the third annotation.
-                AnnotDoc.CreateFreeTextAnnot(3, Rect, "Free Text with thick border rotated 90 degrees.", Nothing, "Sample Vendor", "Message", "Comment3", False, False, AlignType.Default, Nothing, FontType.Default, 8, 5, RotationType.p90)
+                AnnotDoc.CreateFreeTextAnnot(3, Rect, "Free Text with thick border rotated 90 degrees.", Nothing, "Sample Vendor", "Message", "Comment3", False, False, AlignType.Default, Nothing, FontType.Default, 8, 5, RotationType.pdo_90)
 
                 ' The name and page must match the CreateFreeTextAnnot call for Comment1 on page
                 ' 1. The edits reach the document only through SetFreeTextAnnotProperties.
@@ -215,11 +215,11 @@ Partial Friend Class Form1
                 MsgBox("Unable to create object. You must have Adobe Acrobat Standard or Professional installed.")
             Else
                 RGB(0) = "RGB" : RGB(1) = 1 : RGB(2) = 0 : RGB(3) = 0
-                AnnotDoc.CreateTextAnnot(1, "Popup Text Annotation.", RGB, "Sample Vendor", "Message", 50, 50, NoteIconType.Comment, "Comment1", False, False, True, NoteStateType.Open, 0, 0.5)
+                AnnotDoc.CreateTextAnnot(1, "Popup Text Annotation.", RGB, "Sample Vendor", "Message", 50, 50, NoteIconType.pdoNoteIconComment, "Comment1", False, False, True, NoteStateType.Open, 0, 0.5)
                 RGB(1) = 0 : RGB(2) = 1 : RGB(3) = 0
-                AnnotDoc.CreateTextAnnot(2, "Read-only Text Annotation.", RGB, "Sample Vendor", "Message", 50, 50, NoteIconType.Insert, "Comment2", True, True, False)
+                AnnotDoc.CreateTextAnnot(2, "Read-only Text Annotation.", RGB, "Sample Vendor", "Message", 50, 50, NoteIconType.pdoNoteIconInsert, "Comment2", True, True, False)
                 RGB(1) = 1 : RGB(2) = 1 : RGB(3) = 0.8
-                AnnotDoc.CreateTextAnnot(3, "Text Annotation.", RGB, "Sample Vendor", "Message", 50, 50, NoteIconType.Paragraph, "Comment3", False, False, False, NoteStateType.Open, 5)
+                AnnotDoc.CreateTextAnnot(3, "Text Annotation.", RGB, "Sample Vendor", "Message", 50, 50, NoteIconType.pdoNoteIconParagraph, "Comment3", False, False, False, NoteStateType.Open, 5)
 
                 ' The name and page must match the CreateTextAnnot call for Comment1 on page 1.
                 ' The edits are written back by SetTextAnnotProperties.
@@ -267,12 +267,12 @@ Partial Friend Class Form1
 			Else
 				'Create a text field at bottom of page
 				Rect(0) = 10 : Rect(1) = 765 : Rect(2) = 570 : Rect(3) = 715
-				FormDoc.CreateTextField("Field1", 1, Rect, AlignType.Default, FieldBorderType.Solid, 10, False, 0, "", FieldDisplayType.Visible, True, True, Nothing, 2, False, False, False, False, Nothing, "", Nothing, FontType.Default, 24, "")
+				FormDoc.CreateTextField("Field1", 1, Rect, AlignType.Default, FieldBorderType.pdoFieldBorderSolid, 10, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, True, Nothing, 2, False, False, False, False, Nothing, "", Nothing, FontType.Default, 24, "")
 				FormDoc.SetColor(ColorType.Fill, RGB)
 				Dim fld As Field
 				fld = FormDoc.GetField("Field1")
 				fld.FillColor = RGB
-				fld.TextFont = FormDoc.GetFont(FontType.Courier)
+				fld.TextFont = FormDoc.GetFont(FontType.pdoCourier)
 				fld.BorderStyle = fld.GetBorderStyle(BorderStyleType.Beveled)
 				fld.ReadOnly = True
 				FormDoc.SetColor(ColorType.Text, RGB)
@@ -285,7 +285,7 @@ Partial Friend Class Form1
 				BtnJS = "var f = this.getField('Field1');" & "f.browseForFileToSubmit();"
 				' Rect is now [10, 695, 270, 645], which makes the button 260 by 50 points. Its
 				' top sits 20 points below the bottom edge of Field1, which runs from 765 to 715.
-				FormDoc.CreateButtonField("Button1", 1, Rect, "File Dialog", FieldBorderType.Solid, 50, 50, True, FieldDisplayType.VisibleNoPrint, RGB, 2, False, Nothing, "", Nothing, FontType.Default, 20, "Button Field", FieldTriggerType.MouseUp, BtnJS)
+				FormDoc.CreateButtonField("Button1", 1, Rect, "File Dialog", FieldBorderType.pdoFieldBorderSolid, 50, 50, True, FieldDisplayType.pdoFieldDisplayNoPrint, RGB, 2, False, Nothing, "", Nothing, FontType.Default, 20, "Button Field", FieldTriggerType.pdoMouseUp, BtnJS)
 				
 				'Create a field that only accepts 7 or 10 digit phone 
 				'numbers, which will be auto-formatted to phone format.
@@ -301,15 +301,15 @@ Partial Friend Class Form1
 				RGB(0) = "G" : RGB(1) = 1 : RGB(2) = 0 : RGB(3) = 0
 				' Label1 occupies [10, 645, 270, 595]. Each later 50-point step equals the row
 				' height, so Field2, Label2 and Field3 stack directly below with no gap.
-				FormDoc.CreateTextField("Label1", 1, Rect, AlignType.Default, FieldBorderType.None, 0, False, 0, "7 Digit Phone Number", FieldDisplayType.Visible, True, False, Nothing, 0, False, False, True, False, RGB, "", Nothing, FontType.Default, 24, "Enter phone number (7 or 10 digits)")
+				FormDoc.CreateTextField("Label1", 1, Rect, AlignType.Default, FieldBorderType.None, 0, False, 0, "7 Digit Phone Number", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, 0, False, False, True, False, RGB, "", Nothing, FontType.Default, 24, "Enter phone number (7 or 10 digits)")
 				Rect(1) = Rect(1) - 50 : Rect(3) = Rect(3) - 50
-				FormDoc.CreateTextField("Field2", 1, Rect, AlignType.Default, FieldBorderType.Solid, 12, False, 0, "", FieldDisplayType.Visible, True, False, Nothing, 2, False, False, False, False, Nothing, "", Nothing, FontType.Default, 24, "")
+				FormDoc.CreateTextField("Field2", 1, Rect, AlignType.Default, FieldBorderType.pdoFieldBorderSolid, 12, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, 2, False, False, False, False, Nothing, "", Nothing, FontType.Default, 24, "")
 
 				' 10 digit phone field title and entry box.
 				Rect(1) = Rect(1) - 50 : Rect(3) = Rect(3) - 50
-				FormDoc.CreateTextField("Label2", 1, Rect, AlignType.Default, FieldBorderType.None, 0, False, 0, "10 Digit Phone Number", FieldDisplayType.Visible, True, False, Nothing, 0, False, False, True, False, RGB, "", Nothing, FontType.Default, 24, "Enter phone number (7 or 10 digits)")
+				FormDoc.CreateTextField("Label2", 1, Rect, AlignType.Default, FieldBorderType.None, 0, False, 0, "10 Digit Phone Number", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, 0, False, False, True, False, RGB, "", Nothing, FontType.Default, 24, "Enter phone number (7 or 10 digits)")
 				Rect(1) = Rect(1) - 50 : Rect(3) = Rect(3) - 50
-				FormDoc.CreateTextField("Field3", 1, Rect, AlignType.Default, FieldBorderType.Solid, 12, False, 0, "", FieldDisplayType.Visible, True, False, Nothing, 2, False, False, False, False, Nothing, "", Nothing, FontType.Default, 24, "Enter phone number (7 or 10 digits)")
+				FormDoc.CreateTextField("Field3", 1, Rect, AlignType.Default, FieldBorderType.pdoFieldBorderSolid, 12, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, 2, False, False, False, False, Nothing, "", Nothing, FontType.Default, 24, "Enter phone number (7 or 10 digits)")
 				
 				'Add the PhoneJS script to the Format (onKeyPress) of both
 				'new phone fields.
@@ -324,7 +324,7 @@ Partial Friend Class Form1
 				Rect(0) = 10 : Rect(1) = 365 : Rect(2) = 270 : Rect(3) = 315
 				' The signature field is 260 by 50 points and is visible on screen but not
 				' printed.
-				FormDoc.CreateSignatureField("SigField1", 1, Rect, FieldBorderType.Solid, FieldDisplayType.VisibleNoPrint, Nothing, 0, False, False, Nothing, "", Nothing, 10, "Signature Field")
+				FormDoc.CreateSignatureField("SigField1", 1, Rect, FieldBorderType.pdoFieldBorderSolid, FieldDisplayType.pdoFieldDisplayNoPrint, Nothing, 0, False, False, Nothing, "", Nothing, 10, "Signature Field")
 				
 				'The following locks the digital signature to fields on the form.
 				'If you omit this step and the document contains no digital 
@@ -334,12 +334,12 @@ Partial Friend Class Form1
 				' ReDim fldName(2) gives indices 0 to 2, so adding a name means raising the bound.
 				' Each name must match a field created above, or the lock list refers to nothing.
 				fldName(0) = "Field1" : fldName(1) = "Button1" : fldName(2) = "SigField1"
-				FormDoc.GetField("SigField1").SetSignatureFieldLocks(fldName, LockType.Exclude)
+				FormDoc.GetField("SigField1").SetSignatureFieldLocks(fldName, LockType.pdoExclude)
 				
 				'The following locks the entire document.
 				'If you want to lock only the fields referenced by the 
 				'digital signature, omit this step.
-				FormDoc.SetRequired(True, "SigField1", LockType.Exclude)
+				FormDoc.SetRequired(True, "SigField1", LockType.pdoExclude)
 				'The PFX file name must be fully qualified.
 				FormDoc.GetField("SigField1").SignDocument("C:\Documents and Settings\Sample User\Application Data\Adobe\Acrobat\7.0\Security\SampleUser.pfx", "password")
 				'*** Use the above statement if you have a password on your PFX file.
@@ -389,7 +389,7 @@ Partial Friend Class Form1
 				MsgBox("Unable to create object. You must have Adobe Acrobat Standard or Professional installed.")
 			Else
 				RGB(0) = "RGB" : RGB(1) = 0 : RGB(2) = 0 : RGB(3) = 1
-				wmDoc.AddWatermarkFromText("This is a watermark", False, 0, AlignType.Center, FontType.HelveticaBold, 20, RGB, 1, 3, True, True, True, 1, 1, 0, 0, False, 1, False, 45, 0.25)
+				wmDoc.AddWatermarkFromText("This is a watermark", False, 0, AlignType.pdoAlignCenter, FontType.pdoHelveticaBold, 20, RGB, 1, 3, True, True, True, 1, 1, 0, 0, False, 1, False, 45, 0.25)
 				' A failed watermark does not stop the save below, and this message is the only
 				' sign of the failure.
 				If Err.Number Then

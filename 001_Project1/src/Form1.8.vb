@@ -42,9 +42,9 @@ Partial Friend Class Form1
                         "Standard or Professional installed.")
             Else
                 'Set page rotation
-                doc1.SetPageRotations(1, 3, RotationType.Rotate_90)
-                doc1.SetPageRotations(5, 5, RotationType.Rotate_180)
-                doc1.SetPageRotations(8, 10, RotationType.Rotate_270)
+                doc1.SetPageRotations(1, 3, RotationType.pdo_90)
+                doc1.SetPageRotations(5, 5, RotationType.pdo180)
+                doc1.SetPageRotations(8, 10, RotationType.pdo270)
 
                 'Save and close PDF
                 doc1.Save(SaveDoc)

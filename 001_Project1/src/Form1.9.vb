@@ -135,7 +135,7 @@ Partial Friend Class Form1
 				'' 'New Word Processor Methods
 				
 				' Insert the comment
-				lNumInserted = oDOCfile.FindAndCommentText("the debugger", "replace this text", 3, 3, False, NoteIconType.NoteIconNone, Nothing, "John Doe", "Subject", 0, False, False, AlignType.LeftAlign, NoteStateType.StateNone, True)
+				lNumInserted = oDOCfile.FindAndCommentText("the debugger", "replace this text", 3, 3, False, NoteIconType.NoteIconNone, Nothing, "John Doe", "Subject", 0, False, False, AlignType.pdoAlignLeft, NoteStateType.pdoNoteStateNone, True)
 				
 				' Save the document
 				oDOCfile.Save(SaveType.SaveTypeIncremental)
@@ -374,7 +374,7 @@ Partial Friend Class Form1
 				
 				' Add a signature field
 				'' 'New Form Methods
-				oDOCfile.CreateSignatureField("MyField", 1, New Object(){10, 765, 270, 715}, FieldBorderType.SolidBorder, FieldDisplayType.VisibleField, Nothing, 2, False, False, Nothing, "", Nothing, 10, "Signature Field", "Lemon", FieldTriggerType.OpenOrClose, "app.alert('I was clicked.', 1, 0);", 0)
+				oDOCfile.CreateSignatureField("MyField", 1, New Object(){10, 765, 270, 715}, FieldBorderType.pdoFieldBorderSolid, FieldDisplayType.pdoFieldDisplayVisible, Nothing, 2, False, False, Nothing, "", Nothing, 10, "Signature Field", "Lemon", FieldTriggerType.OpenOrClose, "app.alert('I was clicked.', 1, 0);", 0)
 				
 				' Save the document
 				oDOCfile.Save(SaveType.SaveTypeIncremental)
@@ -450,7 +450,7 @@ Partial Friend Class Form1
 				' All four calls use the name MyField, so each adds one widget to the same radio
 				' group. Each rectangle is left, top, right, bottom and 20 by 20, e.g. 200, 520,
 				' 220, 500.
-				oDOCfile.CreateRadioButtonField("MyField", 1, rctRadio, lExport, FieldBorderType.SolidBorder, lExport(0), FieldDisplayType.VisibleField, Nothing, 2, False, False, Nothing, "", Nothing, 8, "Select a fruit", Nothing, False, 1, "app.alert('I was clicked.', 1, 0);", 0, 4)
+				oDOCfile.CreateRadioButtonField("MyField", 1, rctRadio, lExport, FieldBorderType.pdoFieldBorderSolid, lExport(0), FieldDisplayType.pdoFieldDisplayVisible, Nothing, 2, False, False, Nothing, "", Nothing, 8, "Select a fruit", Nothing, False, 1, "app.alert('I was clicked.', 1, 0);", 0, 4)
 				
 				' Add additional radio buttons with different sizes and export names
 				rctRadio(0) = 200 + iCounter
@@ -460,21 +460,21 @@ Partial Friend Class Form1
 				rctRadio(1) = 520 - iCounter
 				rctRadio(2) = 220 + iCounter
 				rctRadio(3) = 500 - iCounter
-				oDOCfile.CreateRadioButtonField("MyField", 1, rctRadio, lExport, FieldBorderType.SolidBorder, lExport(1), FieldDisplayType.VisibleField, Nothing, 2, False, False, Nothing, "", Nothing, 8, "Select a fruit", lExport(1), False, 10, "", 0, 4)
+				oDOCfile.CreateRadioButtonField("MyField", 1, rctRadio, lExport, FieldBorderType.pdoFieldBorderSolid, lExport(1), FieldDisplayType.pdoFieldDisplayVisible, Nothing, 2, False, False, Nothing, "", Nothing, 8, "Select a fruit", lExport(1), False, 10, "", 0, 4)
 				
 				' Add additional radio buttons with different sizes and export names
 				rctRadio(0) = 200
 				rctRadio(1) = 520 - (2 * iCounter)
 				rctRadio(2) = 220
 				rctRadio(3) = 500 - (2 * iCounter)
-				oDOCfile.CreateRadioButtonField("MyField", 1, rctRadio, lExport, FieldBorderType.SolidBorder, lExport(2), FieldDisplayType.VisibleField, Nothing, 2, False, False, Nothing, "", Nothing, 8, "Select a fruit", Nothing, False, 10, "", 0, 4)
+				oDOCfile.CreateRadioButtonField("MyField", 1, rctRadio, lExport, FieldBorderType.pdoFieldBorderSolid, lExport(2), FieldDisplayType.pdoFieldDisplayVisible, Nothing, 2, False, False, Nothing, "", Nothing, 8, "Select a fruit", Nothing, False, 10, "", 0, 4)
 				
 				' Add additional radio buttons with different sizes and export names
 				rctRadio(0) = 200 - iCounter
 				rctRadio(1) = 520 - iCounter
 				rctRadio(2) = 220 - iCounter
 				rctRadio(3) = 500 - iCounter
-				oDOCfile.CreateRadioButtonField("MyField", 1, rctRadio, lExport, FieldBorderType.SolidBorder, lExport(3), FieldDisplayType.VisibleField, Nothing, 2, False, False, Nothing, "", Nothing, 8, "Select a fruit", Nothing, False, 10, "", 0, 4)
+				oDOCfile.CreateRadioButtonField("MyField", 1, rctRadio, lExport, FieldBorderType.pdoFieldBorderSolid, lExport(3), FieldDisplayType.pdoFieldDisplayVisible, Nothing, 2, False, False, Nothing, "", Nothing, 8, "Select a fruit", Nothing, False, 10, "", 0, 4)
 				
 				' Set default for the group
 				afieldobject = oDOCfile.GetField("MyField")
@@ -592,7 +592,7 @@ Partial Friend Class Form1
 				rctListBox(1) = 750
 				rctListBox(2) = 270
 				rctListBox(3) = 550
-				oDOCfile.CreateListBoxField("ListBox", 1, rctListBox, avExport, FieldBorderType.SolidBorder, True, "Twain, Mark", FieldDisplayType.VisibleField, Nothing, False, 2, False, False, Nothing, "", Nothing, 0, 24, "Click on item and press ENTER to see scrollbar", Nothing, 0, "var f = this.getField('ListBox');var s = this.getField('Label1');var a = f.currentValueIndices;s.value = f.getItemAt(a, false);", 0, Nothing)
+				oDOCfile.CreateListBoxField("ListBox", 1, rctListBox, avExport, FieldBorderType.pdoFieldBorderSolid, True, "Twain, Mark", FieldDisplayType.pdoFieldDisplayVisible, Nothing, False, 2, False, False, Nothing, "", Nothing, 0, 24, "Click on item and press ENTER to see scrollbar", Nothing, 0, "var f = this.getField('ListBox');var s = this.getField('Label1');var a = f.currentValueIndices;s.value = f.getItemAt(a, false);", 0, Nothing)
 				
 				' Add a value change event for the listbox that updates a text field with the user's selection to the listbox
 				Dim afieldobject1 As GardeVel.Field
@@ -726,7 +726,7 @@ Partial Friend Class Form1
 				vExportName(1) = "Apl"
 				vExportName(2) = "Org"
 				vExportName(3) = "Tom"
-				oDOCfile.CreateComboBoxField("ComboBox", 1, rctCombo, lExport, FieldBorderType.SolidBorder, True, 0, "Apple", False, FieldDisplayType.VisibleField, True, Nothing, 1, False, False, Nothing, "", Nothing, 0, 24, "Select a fruit", "Orange", 8, "var f = this.getField('ComboBox');var s = this.getField('Label1');var a = f.currentValueIndices;s.value = f.getItemAt(a, false);", 0, vExportName)
+				oDOCfile.CreateComboBoxField("ComboBox", 1, rctCombo, lExport, FieldBorderType.pdoFieldBorderSolid, True, 0, "Apple", False, FieldDisplayType.pdoFieldDisplayVisible, True, Nothing, 1, False, False, Nothing, "", Nothing, 0, 24, "Select a fruit", "Orange", 8, "var f = this.getField('ComboBox');var s = this.getField('Label1');var a = f.currentValueIndices;s.value = f.getItemAt(a, false);", 0, vExportName)
 				
 				
 				afieldobject = oDOCfile.GetField("ComboBox")
