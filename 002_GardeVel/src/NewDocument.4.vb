@@ -255,4 +255,46 @@ Partial Public Class NewDocument
 
     End Sub
 
+    Public Sub Print(ByVal strText As String, ByVal intTextStyle As TextStyleType, ByVal intColor As Integer, ByVal intSize As Integer, ByVal strFont As String)
+
+        On Error Resume Next
+        oRange = m_objDoc.Bookmarks("\EndOfDoc").Range
+        oRange.InsertAfter(strText)
+
+        oRange.Font.Name = strFont
+        If intColor > -1 And intColor < 16777216 Then
+            oRange.Font.Color = intColor
+        End If
+
+        If intSize > 0 Then
+            oRange.Font.Size = intSize
+        Else
+            oRange.Font.Size = 12
+        End If
+
+        SetTextStyle(oRange, intTextStyle)
+        oRange = Nothing
+
+    End Sub
+
+    ''' <summary>
+    ''' Ends the line that Print is adding to: one paragraph mark per line at the end of the
+    ''' document, so NewLine(3) also leaves two empty lines.
+    ''' </summary>
+    Public Sub NewLine(Optional ByVal intLines As Integer = 1)
+        On Error Resume Next
+        Dim i As Integer
+        For i = 1 To intLines
+            m_objDoc.Bookmarks("\EndOfDoc").Range.InsertParagraphAfter()
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Starts a new page at the end of the document (Word's wdPageBreak, 7).
+    ''' </summary>
+    Public Sub AddPageBreak()
+        On Error Resume Next
+        m_objDoc.Bookmarks("\EndOfDoc").Range.InsertBreak(7)
+    End Sub
+
 End Class

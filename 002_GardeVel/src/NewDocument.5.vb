@@ -529,6 +529,14 @@ ErrorHandler:
     End Function
 
     ''' <summary>
+    ''' Appends strText as a plain paragraph: left aligned, no style, the current colour and 12
+    ''' points.
+    ''' </summary>
+    Public Sub Println(strText As String)
+        Println(strText, TextJustifyType.pdoLeft, TextStyleType.pdoNormal, -1, 0)
+    End Sub
+
+    ''' <summary>
     ''' Writes each element of varArray as its own paragraph at the end of the document, with the
     ''' font, alignment and spacing given; lngColor is passed to Word as its colour index. Returns
     ''' 1; an error is left to the caller's handler.
