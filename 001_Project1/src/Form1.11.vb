@@ -28,7 +28,7 @@ Partial Friend Class Form1
 
         'Create an empty two dimentional array. Data will be used to create a table
         ReDim data(3, 3)
-        Ndocument.AddPageNumber(False, GardeVel.NewDocument.PageNoAlignmentType.BottomRight, True)
+        Ndocument.AddPageNumber(False, GardeVel.NewDocument.PageNoAlignmentType.pdoRight, True)
         Ndocument.HeaderDistance = 1
         Ndocument.FooterDistance = 1
 
@@ -103,7 +103,7 @@ Partial Friend Class Form1
         data(3, 1) = 30577
         data(3, 2) = 46981
 
-        Ndocument.AddChart(data, GardeVel.NewDocument.ChartType.COLUMN_WITH_3D_VERTICAL_LOOK, "Annual Sales", "Dollars ($)", 100, 100, 350, 200, 8, 10, False)
+        Ndocument.AddChart(data, GardeVel.NewDocument.ChartType.pdo3DColumn, "Annual Sales", "Dollars ($)", 100, 100, 350, 200, 8, 10, False)
 
         Ndocument.AddPageBreak()
         Ndocument.Println("Database Data Example", GardeVel.NewDocument.TextJustifyType.pdoCenter, GardeVel.NewDocument.TextStyleType.pdoNormal, RGB(255, 0, 0), 20, "MS Sans Serif")
@@ -231,7 +231,7 @@ Partial Friend Class Form1
                               True, False, "", False, "", False, False, False)
                 ' ORIGINAL writes the annotation back into debug.pdf. The document is closed
                 ' before OpenPDF shows the same file.
-                doc.Save(GardeVel.SaveType.ORIGINAL) 'You can use GardeVel.SaveType.NEW_FILE as well
+                doc.Save(GardeVel.SaveType.pdoSaveChangesOnly) 'You can use GardeVel.SaveType.pdoSaveEntireFile as well
                 doc.CloseDoc() 'Release the object
                 oPDFmaker.GarbageCollect() 'Clean up the mess
                 oPDFmaker.OpenPDF(SFile, GardeVel.OpenViewType.REDUCED_TO_FIT)
@@ -282,7 +282,7 @@ Partial Friend Class Form1
                              "CLR debugging services", 0, 0, _
                               False, Nothing, "Elvis Presley", "Subject Here", True, _
                               True, False, "", False, "", False, False, False)
-                doc.Save(GardeVel.SaveType.ORIGINAL) 'You can use GardeVel.SaveType.NEW_FILE as well
+                doc.Save(GardeVel.SaveType.pdoSaveChangesOnly) 'You can use GardeVel.SaveType.pdoSaveEntireFile as well
                 doc.CloseDoc() 'Release the object
                 oPDFmaker.GarbageCollect() 'Clean up the mess
                 oPDFmaker.OpenPDF(SFile, GardeVel.OpenViewType.REDUCED_TO_FIT)
@@ -331,7 +331,7 @@ Partial Friend Class Form1
                               "CLR debugging services", _
                                0, 0, False, Nothing, "Elvis Presley", "Subject Here", True, True, False, "", False, _
                                "", False, False, False)
-                doc.Save(GardeVel.SaveType.ORIGINAL) 'You can use GardeVel.SaveType.NEW_FILE as well
+                doc.Save(GardeVel.SaveType.pdoSaveChangesOnly) 'You can use GardeVel.SaveType.pdoSaveEntireFile as well
                 doc.CloseDoc() 'Release the object
                 oPDFmaker.GarbageCollect() 'Clean up the mess
                 oPDFmaker.OpenPDF(SFile, 3)
@@ -406,7 +406,7 @@ Partial Friend Class Form1
         ufield.Value = "John Doe"
         ufield = udoc.GetField("form1[0].#subform[0].TextField2[0]")
         ufield.Value = "27560"
-        udoc.Save(GardeVel.SaveType.NEW_FILE, newpdffile) 'Save as new file and return the filename in last argument
+        udoc.Save(GardeVel.SaveType.pdoSaveEntireFile, newpdffile) 'Save as new file and return the filename in last argument
         udoc.CloseDoc()
         oPDFmaker.OpenPDF(newpdffile)
     End Sub

@@ -71,7 +71,7 @@ Partial Friend Class Form1
 				varComment(3) = 1
 				oDoc.CreateComment(3, "Last comment.", varComment, "Demo Software", "Message", 50, 50, GardeVel.NoteIconType.pdoNoteIconNewParagraph, "Comment3", False, False, False, GardeVel.NoteStateType.pdoNoteStateRejected, 0, 1)
 				
-				oDoc.Save(GardeVel.SaveType.eAcrobatSave)
+				oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
 				oDoc.CloseDoc()
 				
 				' This runs after the document is saved and closed, and before the file is opened
@@ -267,7 +267,7 @@ Partial Friend Class Form1
 		Else
 			' This runs only when no error was recorded, so it always works on a file that was
 			' created without a reported failure.
-			oPDFmaker.ReduceFileSize(strResultPDFfile, "", GardeVel.VersionType.eAcrobat6, "open", "password", "reduce file size", "save as")
+			oPDFmaker.ReduceFileSize(strResultPDFfile, "", GardeVel.VersionType.pdoVersion6, "open", "password", "reduce file size", "save as")
 			oPDFmaker.OpenPDF(strResultPDFfile)
 		End If
 	End Sub
@@ -323,7 +323,7 @@ Partial Friend Class Form1
 				MsgBox(CStr(Err.Number) & " : " & Err.Description, MsgBoxStyle.Exclamation, "Error Message")
 			Else
 				'save the file
-				oDoc.Save(GardeVel.SaveType.eAcrobatSave)
+				oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
 				
 				'Open the PDF file so that you can see the results
 				oPDFmaker.OpenPDF(strResultPDFfile)
@@ -487,7 +487,7 @@ Partial Friend Class Form1
 				'set the view to fit-to-page
 				bSuccess = oDoc.SetPageView(GardeVel.PageViewStyle.eFitWindow)
 				
-				oDoc.Save(GardeVel.SaveType.eAcrobatSave)
+				oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
 				oDoc.CloseDoc()
 				
 				' This call takes the file path rather than oDoc, and it runs after the document
@@ -597,7 +597,7 @@ Partial Friend Class Form1
 				'set the view to fit-to-page
 				bSuccess = oDoc.SetPageView(GardeVel.PageViewStyle.eFitWindow)
 				
-				oDoc.Save(GardeVel.SaveType.eAcrobatSave)
+				oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
 				oDoc.CloseDoc()
 				
 				oPDFmaker.GarbageCollect()
@@ -691,7 +691,7 @@ Partial Friend Class Form1
 				'set the view to fit-to-page
 				bSuccess = oDoc.SetPageView(GardeVel.PageViewStyle.eFitWindow)
 				
-				oDoc.Save(GardeVel.SaveType.eAcrobatSave)
+				oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
 				oDoc.CloseDoc()
 				
 				oPDFmaker.GarbageCollect()
@@ -766,13 +766,13 @@ Partial Friend Class Form1
 				intResult = oDoc.CreateBookmarksFromArray2(bookmark)
 				
 				'Set the styles of the bookmarks
-				intResult = oDoc.SetBookmarkStyle(GardeVel.BookmarkStyleType.eBold, "a", False, False, True)
-				intResult = oDoc.SetBookmarkStyle(GardeVel.BookmarkStyleType.eItalic, "b", False, False, True)
+				intResult = oDoc.SetBookmarkStyle(GardeVel.BookmarkStyleType.pdoBookmarkBold, "a", False, False, True)
+				intResult = oDoc.SetBookmarkStyle(GardeVel.BookmarkStyleType.pdoBookmarkItalic, "b", False, False, True)
 				
 				'set the view to fit-to-page
 				bSuccess = oDoc.SetPageView(GardeVel.PageViewStyle.eFitWindow)
 				
-				oDoc.Save(GardeVel.SaveType.eAcrobatSave)
+				oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
 				oDoc.CloseDoc()
 				
 				oPDFmaker.GarbageCollect()
@@ -854,7 +854,7 @@ Partial Friend Class Form1
 				'set the view to fit-to-page
 				bSuccess = oDoc.SetPageView(GardeVel.PageViewStyle.eFitWindow)
 				
-				oDoc.Save(GardeVel.SaveType.eAcrobatSave)
+				oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
 				oDoc.CloseDoc()
 				
 				oPDFmaker.GarbageCollect()

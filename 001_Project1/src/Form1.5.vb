@@ -77,7 +77,7 @@ Partial Friend Class Form1
                 Dim b As Boolean = NewPDF.SetPageView(PageViewStyle.pdoPageViewFullScreen)
 
                 ' Save the new PDF.
-                NewPDF.Save(SaveType.Save)
+                NewPDF.Save(SaveType.pdoSaveChangesOnly)
 
                 ' Close the new PDF.
                 NewPDF.CloseDoc()
@@ -160,7 +160,7 @@ Partial Friend Class Form1
                 Dim b As Boolean = NewPDF.SetPageView(PageViewStyle.pdoPageViewFullScreen)
 
                 ' Save the new PDF.
-                NewPDF.Save(SaveType.Save)
+                NewPDF.Save(SaveType.pdoSaveChangesOnly)
 
                 ' Close the new PDF.
                 NewPDF.CloseDoc()
@@ -276,7 +276,7 @@ Partial Friend Class Form1
                 Dim b As Boolean = NewPDF.SetPageView(PageViewStyle.pdoPageViewFullScreen)
 
                 ' Save the new PDF.
-                NewPDF.Save(SaveType.Save)
+                NewPDF.Save(SaveType.pdoSaveChangesOnly)
 
                 ' Close the new PDF.
                 NewPDF.CloseDoc()
@@ -358,7 +358,7 @@ Partial Friend Class Form1
 
                 ' A nonzero return is taken as success. The parent name "a" and the flags follow
                 ' the pattern used by the other bookmark calls.
-                If NewPDF.CreateChildBookmark("A.3", "a", 10, 2, RGB, BookmarkStyleType.BoldItalic, False, True) <> 0 Then
+                If NewPDF.CreateChildBookmark("A.3", "a", 10, 2, RGB, BookmarkStyleType.pdoBookmarkBoldItalic, False, True) <> 0 Then
                     MsgBox("Bookmark added.")
                 Else
                     MsgBox("Unable to add bookmark.")
@@ -366,7 +366,7 @@ Partial Friend Class Form1
 
                 ' The trailing 30, 500 are the same pair given to this.scroll(30,500) in the
                 ' bookmark actions.
-                If NewPDF.CreateChildBookmark("B.1.1", "b.1", 11, 0, RGB, BookmarkStyleType.BoldItalic, False, True, 30, 500) <> 0 Then
+                If NewPDF.CreateChildBookmark("B.1.1", "b.1", 11, 0, RGB, BookmarkStyleType.pdoBookmarkBoldItalic, False, True, 30, 500) <> 0 Then
                     MsgBox("Bookmark added.")
                 Else
                     MsgBox("Unable to add bookmark.")
@@ -376,7 +376,7 @@ Partial Friend Class Form1
                 Dim b As Boolean = NewPDF.SetPageView(PageViewStyle.pdoPageViewFullScreen)
 
                 ' Save the new PDF.
-                NewPDF.Save(SaveType.Save)
+                NewPDF.Save(SaveType.pdoSaveChangesOnly)
 
                 ' Close the new PDF.
                 NewPDF.CloseDoc()
@@ -552,7 +552,7 @@ Partial Friend Class Form1
                 Dim b As Boolean = NewPDF.SetPageView(PageViewStyle.pdoPageViewFullScreen)
 
                 ' Save the new PDF.
-                NewPDF.Save(SaveType.Save)
+                NewPDF.Save(SaveType.pdoSaveChangesOnly)
 
                 ' Close the new PDF.
                 NewPDF.CloseDoc()
@@ -695,7 +695,7 @@ Partial Friend Class Form1
         Dim b As Boolean = NewPDF.SetPageView(PageViewStyle.pdoPageViewFullScreen)
 
         ' Save the new PDF.
-        NewPDF.Save(SaveType.Save, AppPath & "\test.pdf")
+        NewPDF.Save(SaveType.pdoSaveChangesOnly, AppPath & "\test.pdf")
 
         ' Close Acrobat if Hidden.
         oPDFmaker.GarbageCollect()
@@ -745,7 +745,7 @@ Partial Friend Class Form1
                 Dim b As Boolean = NewPDF.SetPageView(PageViewStyle.pdoPageViewFullScreen)
 
                 ' Save the new PDF.
-                NewPDF.Save(SaveType.Save)
+                NewPDF.Save(SaveType.pdoSaveChangesOnly)
 
                 ' Close the new PDF.
                 NewPDF.CloseDoc()

@@ -53,7 +53,7 @@ Partial Friend Class Form1
                 RGB(1) = 1 : RGB(2) = 0 : RGB(3) = 1
                 CommentDoc.CreateComment(3, "Last comment.", RGB, "Sample Vendor", "Message", 50, 50, NoteIconType.pdoNoteIconKey, "Comment3", False, False, False, NoteStateType.pdoNoteStateNone, 0, 1)
                 ' The first save keeps all three comments before some are removed further down.
-                CommentDoc.Save(SaveType.Default)
+                CommentDoc.Save(SaveType.pdoSaveChangesOnly)
 
                 ' GetAnnotations fills CommentList and returns the count. The loop reads indices 0
                 ' to i-1, and a count of zero shows no box.
@@ -87,7 +87,7 @@ Partial Friend Class Form1
                     MsgBox(msg, MsgBoxStyle.OkOnly, CStr(i) & " annots after removal")
                 End If
 
-                CommentDoc.Save(SaveType.Default)
+                CommentDoc.Save(SaveType.pdoSaveChangesOnly)
                 CommentDoc.CloseDoc()
 
                 ' Collect only after CloseDoc, then let Acrobat open the saved file.
@@ -161,12 +161,12 @@ Partial Friend Class Form1
                 ' pages 1, 2 and 3.
                 RGB(0) = "RGB" : RGB(1) = 1 : RGB(2) = 1 : RGB(3) = 0.855
                 Rect(0) = 100 : Rect(1) = 700 : Rect(2) = 200 : Rect(3) = 600
-                AnnotDoc.CreateFreeTextAnnot(1, Rect, "Free Text with yellow border.", RGB, "Sample Vendor", "Message", "Comment1", False, False, AlignType.Default, Nothing, FontType.Default, 8, 0, 0)
+                AnnotDoc.CreateFreeTextAnnot(1, Rect, "Free Text with yellow border.", RGB, "Sample Vendor", "Message", "Comment1", False, False, AlignType.pdoAlignLeft, Nothing, FontType.pdoTimesRoman, 8, 0, 0)
                 RGB(1) = 0 : RGB(2) = 1 : RGB(3) = 0
-                AnnotDoc.CreateFreeTextAnnot(2, Rect, "Read-only Free Text with no border.", RGB, "Sample Vendor", "Message", "Comment2", True, True, AlignType.Default, RGB, FontType.Default, 8, 0, 0)
+                AnnotDoc.CreateFreeTextAnnot(2, Rect, "Read-only Free Text with no border.", RGB, "Sample Vendor", "Message", "Comment2", True, True, AlignType.pdoAlignLeft, RGB, FontType.pdoTimesRoman, 8, 0, 0)
                 RGB(1) = 1 : RGB(2) = 0 : RGB(3) = 1
                 ' Nothing passes no color for the third annotation.
-                AnnotDoc.CreateFreeTextAnnot(3, Rect, "Free Text with thick border rotated 90 degrees.", Nothing, "Sample Vendor", "Message", "Comment3", False, False, AlignType.Default, Nothing, FontType.Default, 8, 5, RotationType.pdo_90)
+                AnnotDoc.CreateFreeTextAnnot(3, Rect, "Free Text with thick border rotated 90 degrees.", Nothing, "Sample Vendor", "Message", "Comment3", False, False, AlignType.pdoAlignLeft, Nothing, FontType.pdoTimesRoman, 8, 5, RotationType.pdo_90)
 
                 ' The name and page must match the CreateFreeTextAnnot call for Comment1 on page
                 ' 1. The edits reach the document only through SetFreeTextAnnotProperties.
@@ -176,7 +176,7 @@ Partial Friend Class Form1
                 AnnotType.Subject = "Test Note"
                 AnnotDoc.SetFreeTextAnnotProperties("Comment1", 1, AnnotType)
 
-                AnnotDoc.Save(SaveType.Default)
+                AnnotDoc.Save(SaveType.pdoSaveChangesOnly)
                 AnnotDoc.CloseDoc()
 
                 oPDFmaker.GarbageCollect()
@@ -229,7 +229,7 @@ Partial Friend Class Form1
                 AnnotType.Subject = "Test Note"
                 AnnotDoc.SetTextAnnotProperties("Comment1", 1, AnnotType)
 
-                AnnotDoc.Save(SaveType.Default)
+                AnnotDoc.Save(SaveType.pdoSaveChangesOnly)
                 AnnotDoc.CloseDoc()
 
                 oPDFmaker.GarbageCollect()
@@ -267,13 +267,13 @@ Partial Friend Class Form1
 			Else
 				'Create a text field at bottom of page
 				Rect(0) = 10 : Rect(1) = 765 : Rect(2) = 570 : Rect(3) = 715
-				FormDoc.CreateTextField("Field1", 1, Rect, AlignType.Default, FieldBorderType.pdoFieldBorderSolid, 10, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, True, Nothing, 2, False, False, False, False, Nothing, "", Nothing, FontType.Default, 24, "")
+				FormDoc.CreateTextField("Field1", 1, Rect, AlignType.pdoAlignLeft, FieldBorderType.pdoFieldBorderSolid, 10, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, True, Nothing, 2, False, False, False, False, Nothing, "", Nothing, FontType.pdoTimesRoman, 24, "")
 				FormDoc.SetColor(ColorType.Fill, RGB)
 				Dim fld As Field
 				fld = FormDoc.GetField("Field1")
 				fld.FillColor = RGB
 				fld.TextFont = FormDoc.GetFont(FontType.pdoCourier)
-				fld.BorderStyle = fld.GetBorderStyle(BorderStyleType.Beveled)
+				fld.BorderStyle = fld.GetBorderStyle(BorderStyleType.pdoBeveled)
 				fld.ReadOnly = True
 				FormDoc.SetColor(ColorType.Text, RGB)
 				
@@ -285,7 +285,7 @@ Partial Friend Class Form1
 				BtnJS = "var f = this.getField('Field1');" & "f.browseForFileToSubmit();"
 				' Rect is now [10, 695, 270, 645], which makes the button 260 by 50 points. Its
 				' top sits 20 points below the bottom edge of Field1, which runs from 765 to 715.
-				FormDoc.CreateButtonField("Button1", 1, Rect, "File Dialog", FieldBorderType.pdoFieldBorderSolid, 50, 50, True, FieldDisplayType.pdoFieldDisplayNoPrint, RGB, 2, False, Nothing, "", Nothing, FontType.Default, 20, "Button Field", FieldTriggerType.pdoMouseUp, BtnJS)
+				FormDoc.CreateButtonField("Button1", 1, Rect, "File Dialog", FieldBorderType.pdoFieldBorderSolid, 50, 50, True, FieldDisplayType.pdoFieldDisplayNoPrint, RGB, 2, False, Nothing, "", Nothing, FontType.pdoTimesRoman, 20, "Button Field", FieldTriggerType.pdoMouseUp, BtnJS)
 				
 				'Create a field that only accepts 7 or 10 digit phone 
 				'numbers, which will be auto-formatted to phone format.
@@ -301,23 +301,23 @@ Partial Friend Class Form1
 				RGB(0) = "G" : RGB(1) = 1 : RGB(2) = 0 : RGB(3) = 0
 				' Label1 occupies [10, 645, 270, 595]. Each later 50-point step equals the row
 				' height, so Field2, Label2 and Field3 stack directly below with no gap.
-				FormDoc.CreateTextField("Label1", 1, Rect, AlignType.Default, FieldBorderType.None, 0, False, 0, "7 Digit Phone Number", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, 0, False, False, True, False, RGB, "", Nothing, FontType.Default, 24, "Enter phone number (7 or 10 digits)")
+				FormDoc.CreateTextField("Label1", 1, Rect, AlignType.pdoAlignLeft, FieldBorderType.None, 0, False, 0, "7 Digit Phone Number", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, 0, False, False, True, False, RGB, "", Nothing, FontType.pdoTimesRoman, 24, "Enter phone number (7 or 10 digits)")
 				Rect(1) = Rect(1) - 50 : Rect(3) = Rect(3) - 50
-				FormDoc.CreateTextField("Field2", 1, Rect, AlignType.Default, FieldBorderType.pdoFieldBorderSolid, 12, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, 2, False, False, False, False, Nothing, "", Nothing, FontType.Default, 24, "")
+				FormDoc.CreateTextField("Field2", 1, Rect, AlignType.pdoAlignLeft, FieldBorderType.pdoFieldBorderSolid, 12, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, 2, False, False, False, False, Nothing, "", Nothing, FontType.pdoTimesRoman, 24, "")
 
 				' 10 digit phone field title and entry box.
 				Rect(1) = Rect(1) - 50 : Rect(3) = Rect(3) - 50
-				FormDoc.CreateTextField("Label2", 1, Rect, AlignType.Default, FieldBorderType.None, 0, False, 0, "10 Digit Phone Number", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, 0, False, False, True, False, RGB, "", Nothing, FontType.Default, 24, "Enter phone number (7 or 10 digits)")
+				FormDoc.CreateTextField("Label2", 1, Rect, AlignType.pdoAlignLeft, FieldBorderType.None, 0, False, 0, "10 Digit Phone Number", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, 0, False, False, True, False, RGB, "", Nothing, FontType.pdoTimesRoman, 24, "Enter phone number (7 or 10 digits)")
 				Rect(1) = Rect(1) - 50 : Rect(3) = Rect(3) - 50
-				FormDoc.CreateTextField("Field3", 1, Rect, AlignType.Default, FieldBorderType.pdoFieldBorderSolid, 12, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, 2, False, False, False, False, Nothing, "", Nothing, FontType.Default, 24, "Enter phone number (7 or 10 digits)")
+				FormDoc.CreateTextField("Field3", 1, Rect, AlignType.pdoAlignLeft, FieldBorderType.pdoFieldBorderSolid, 12, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, 2, False, False, False, False, Nothing, "", Nothing, FontType.pdoTimesRoman, 24, "Enter phone number (7 or 10 digits)")
 				
 				'Add the PhoneJS script to the Format (onKeyPress) of both
 				'new phone fields.
-				FormDoc.GetField("Field2").SetFieldAction(FieldTriggerType.OnKeyPressed, PhoneJS)
+				FormDoc.GetField("Field2").SetFieldAction(FieldTriggerType.pdoKeystroke, PhoneJS)
 				' Both phone fields share one script. Seven digits such as 5551234 become
 				' 555-1234, and ten digits such as 2125551234 become 1-212-555-1234. Any other
 				' input fails both patterns and is left unchanged.
-				FormDoc.GetField("Field3").SetFieldAction(FieldTriggerType.OnKeyPressed, PhoneJS)
+				FormDoc.GetField("Field3").SetFieldAction(FieldTriggerType.pdoKeystroke, PhoneJS)
 				
 				'Create a digital signature field
 				FormDoc.NewPage(AfterText.Bottom)
@@ -345,7 +345,7 @@ Partial Friend Class Form1
 				'*** Use the above statement if you have a password on your PFX file.
 				
 				'Save the form
-				FormDoc.Save(SaveType.Default)
+				FormDoc.Save(SaveType.pdoSaveChangesOnly)
 				' The document is closed only after Save. Closing first would drop the form and
 				' signature changes.
 				FormDoc.CloseDoc()
@@ -395,7 +395,7 @@ Partial Friend Class Form1
 				If Err.Number Then
 					MsgBox(Err.Number & " : " & Err.Description, MsgBoxStyle.Exclamation, "Error")
 				End If
-				wmDoc.Save(SaveType.Default)
+				wmDoc.Save(SaveType.pdoSaveChangesOnly)
 				wmDoc.CloseDoc()
 				
 				oPDFmaker.GarbageCollect()
@@ -440,7 +440,7 @@ Partial Friend Class Form1
 				If Err.Number Then
 					MsgBox(Err.Number & " : " & Err.Description, MsgBoxStyle.Exclamation, "Error")
 				End If
-				wmDoc.Save(SaveType.Default)
+				wmDoc.Save(SaveType.pdoSaveChangesOnly)
 				wmDoc.CloseDoc()
 				
 				oPDFmaker.GarbageCollect()

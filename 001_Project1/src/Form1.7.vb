@@ -156,7 +156,7 @@ Partial Friend Class Form1
 
                 ' The document is saved, then exported, then closed. The export has to come before
                 ' CloseDoc because it works on the open document.
-                oDoc.Save(SaveType.saveSilent)
+                oDoc.Save(SaveType.pdoSaveChangesOnly)
 
                 ' fields.txt is overwritten on each run under AppPath. The shell then opens it
                 ' with whatever program is associated with .txt.
@@ -284,7 +284,7 @@ Partial Friend Class Form1
                False, FieldTriggerType.pdoNone, "", _
                 RotationType.pdo__0, GlyphStyleType.pdoCircle)
 
-                oDoc.Save(SaveType.saveSilent)
+                oDoc.Save(SaveType.pdoSaveChangesOnly)
 
                 ' The FDF goes to fields.fdf under AppPath, replacing any earlier file, and opens
                 ' in the program associated with .fdf.
@@ -413,7 +413,7 @@ Partial Friend Class Form1
                False, FieldTriggerType.pdoNone, "", _
                 RotationType.pdo__0, GlyphStyleType.pdoCircle)
 
-                oDoc.Save(SaveType.saveSilent)
+                oDoc.Save(SaveType.pdoSaveChangesOnly)
 
                 ' The export happens while the document is still open, followed by CloseDoc and
                 ' GarbageCollect, as in the FDF handler.

@@ -647,13 +647,13 @@ Partial Friend Class Form1
                 ' The three calls pass 1, 2 and 3 as their last argument, alongside the 3 given to
                 ' CreateBookmarksFromOutline. The colors are blue (0,0,1), red (1,0,0), and 0,
                 ' 0.5, 0.3.
-                j = doc1.SetBookmarkProperty(rgb, BookmarkStyleType.Bold, 1)
+                j = doc1.SetBookmarkProperty(rgb, BookmarkStyleType.pdoBookmarkBold, 1)
                 ' Each call must receive its own values before it runs, because the same array is
                 ' reused.
                 rgb(1) = 1 : rgb(2) = 0 : rgb(3) = 0
-                j = doc1.SetBookmarkProperty(rgb, BookmarkStyleType.Italic, 2)
+                j = doc1.SetBookmarkProperty(rgb, BookmarkStyleType.pdoBookmarkItalic, 2)
                 rgb(1) = 0 : rgb(2) = 0.5 : rgb(3) = 0.3
-                j = doc1.SetBookmarkProperty(rgb, BookmarkStyleType.Normal, 3)
+                j = doc1.SetBookmarkProperty(rgb, BookmarkStyleType.pdoBookmarkNormal, 3)
                 b = doc1.SetPageView(PageViewStyle.SetFitWidth)
 
                 'Save and close PDF

@@ -74,7 +74,7 @@ Partial Friend Class Form1
 				lNumInserted = oDOCfile.FindAndOverwriteText("debugger", "replace this text", 3, 3, False, 0, 0, Nothing, startOrEnd, False, 3)
 				
 				' Save the document
-				oDOCfile.Save(SaveType.SaveTypeIncremental)
+				oDOCfile.Save(SaveType.pdoSaveChangesOnly)
 				
 				' Close the document
 				oDOCfile.CloseDoc()
@@ -138,7 +138,7 @@ Partial Friend Class Form1
 				lNumInserted = oDOCfile.FindAndCommentText("the debugger", "replace this text", 3, 3, False, NoteIconType.NoteIconNone, Nothing, "John Doe", "Subject", 0, False, False, AlignType.pdoAlignLeft, NoteStateType.pdoNoteStateNone, True)
 				
 				' Save the document
-				oDOCfile.Save(SaveType.SaveTypeIncremental)
+				oDOCfile.Save(SaveType.pdoSaveChangesOnly)
 				
 				' Close the document
 				oDOCfile.CloseDoc()
@@ -198,7 +198,7 @@ Partial Friend Class Form1
 			
 			
 			' Save document
-			oDOCfile.Save(SaveType.SaveTypeIncremental)
+			oDOCfile.Save(SaveType.pdoSaveChangesOnly)
 			
 			' Close the document
 			oDOCfile.CloseDoc()
@@ -377,7 +377,7 @@ Partial Friend Class Form1
 				oDOCfile.CreateSignatureField("MyField", 1, New Object(){10, 765, 270, 715}, FieldBorderType.pdoFieldBorderSolid, FieldDisplayType.pdoFieldDisplayVisible, Nothing, 2, False, False, Nothing, "", Nothing, 10, "Signature Field", "Lemon", FieldTriggerType.OpenOrClose, "app.alert('I was clicked.', 1, 0);", 0)
 				
 				' Save the document
-				oDOCfile.Save(SaveType.SaveTypeIncremental)
+				oDOCfile.Save(SaveType.pdoSaveChangesOnly)
 				
 				' Close the document
 				oDOCfile.CloseDoc()
@@ -490,7 +490,7 @@ Partial Friend Class Form1
 				
 				
 				' Save document
-				oDOCfile.Save(SaveType.SaveTypeIncremental)
+				oDOCfile.Save(SaveType.pdoSaveChangesOnly)
 				
 				' Close document
 				oDOCfile.CloseDoc()
@@ -652,7 +652,7 @@ Partial Friend Class Form1
 				
 				
 				' Save the document
-				oDOCfile.Save(SaveType.SaveTypeIncremental)
+				oDOCfile.Save(SaveType.pdoSaveChangesOnly)
 				
 				' Close the document
 				oDOCfile.CloseDoc()
@@ -763,7 +763,7 @@ Partial Friend Class Form1
 				
 				
 				' Save the document
-				oDOCfile.Save(SaveType.SaveTypeIncremental)
+				oDOCfile.Save(SaveType.pdoSaveChangesOnly)
 				' NumItems and Value are read while the document is still open, before CloseDoc.
 				MsgBox((afieldobject.NumItems) & " items added.", MsgBoxStyle.OkOnly, "Total Items")
 				
