@@ -27,7 +27,7 @@ Partial Public NotInheritable Class CreatePDF
     ''' varExcelWorksheet is Object so that either a sheet index or a sheet name can be passed to
     ''' Worksheets(). A blank or whitespace-only strDistiller is replaced by PrinterName().
     ''' </summary>
-    Public Sub CreatePSfromExcel(ByVal strPSFile As String, ByVal strExcelWorkbook As String, ByVal varExcelWorksheet As Object, ByVal strRange As String, ByVal strPassword As String, ByVal strWriteResPassword As String, ByVal strDistiller As String, ByVal blnSpoolJobs As Boolean)
+    Public Sub CreatePSfromExcel(ByVal strPSFile As String, ByVal strExcelWorkbook As String, ByVal varExcelWorksheet As Object, ByVal strRange As String, Optional ByVal strPassword As String = "", Optional ByVal strWriteResPassword As String = "", Optional ByVal strDistiller As String = "", Optional ByVal blnSpoolJobs As Boolean = False)
         If Not System.IO.File.Exists(strExcelWorkbook) Then
             Err.Raise(APP_ERROR, Assembly.GetExecutingAssembly.GetName.Name, "File " & strExcelWorkbook & " does not exist.")
             Exit Sub

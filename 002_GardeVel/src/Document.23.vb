@@ -125,7 +125,7 @@ sysError:
                                     ByVal lngBorder As FieldBorderType, ByVal intButtonAlignX As Short, ByVal intButtonAlignY As Short, ByVal blnButtonFitBounds As Boolean, _
                                     ByVal lngFieldDisplay As FieldDisplayType, ByVal varFillColor As Array, ByVal intLineWidth As FieldLineWidthType, ByVal blnReadOnly As Boolean, _
                                     ByVal varColor As Array, ByVal strSubmitName As String, ByVal varTextColor As Array, ByVal lngFont As FontType, ByVal intTextSize As Short, ByVal strToolTipText As String, _
-                                    ByVal lngTrigger As FieldTriggerType, ByVal strAction As String, ByVal lngRotation As RotationType)
+                                    ByVal lngTrigger As FieldTriggerType, ByVal strAction As String, Optional ByVal lngRotation As RotationType = RotationType.pdo__0)
 
         ' With Resume Next, a failing step is skipped and the remaining properties are still
         ' applied. No error reaches the caller.

@@ -29,7 +29,7 @@ Partial Public Class Document
         ByVal intFontSize As Short, _
         ByVal intBorderWidth As Short, _
         ByVal lngRotation As RotationType, _
-        ByVal sngOpacity As Single)
+        Optional ByVal sngOpacity As Single = 1)
 
         '===============================================
         '

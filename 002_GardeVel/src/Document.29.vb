@@ -121,8 +121,8 @@ Partial Public Class Document
                                     ByVal blnRequired As Boolean, ByVal varColor As Array, _
                                     ByVal strSubmitName As String, ByVal varTextColor As Array, _
                                     ByVal intTextSize As Short, ByVal strToolTipText As String, _
-                                    ByVal VarValue As Object, ByVal lngTrigger As FieldTriggerType, _
-                                    ByVal strAction As String, ByVal lngRotation As RotationType)
+                                    Optional ByVal VarValue As Object = Nothing, Optional ByVal lngTrigger As FieldTriggerType = FieldTriggerType.pdoNone, _
+                                    Optional ByVal strAction As String = "", Optional ByVal lngRotation As RotationType = RotationType.pdo__0)
 
         Dim objField
 
@@ -213,8 +213,8 @@ Partial Public Class Document
                        ByVal intTopMargin As Short, ByVal lngNoteIcon As NoteIconType, _
                        ByVal strName As String, ByVal blnLock As Boolean, _
                        ByVal blnReadOnly As Boolean, ByVal blnPopupOpen As Boolean, _
-                       ByVal lngNoteState As NoteStateType, ByVal intBorderWidth As Short, _
-                       ByVal sngOpacity As Single)
+                       Optional ByVal lngNoteState As NoteStateType = NoteStateType.pdoNoteStateNone, Optional ByVal intBorderWidth As Short = 0, _
+                       Optional ByVal sngOpacity As Single = 1)
 
         '// The location of the note
         Dim varPoint(1) As Short

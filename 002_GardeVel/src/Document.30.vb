@@ -104,8 +104,8 @@ ByVal blnTransparent As Boolean)
    ByVal blnMultiLine As Boolean, ByVal blnPassword As Boolean, ByVal blnReadOnly As Boolean, _
    ByVal blnRequired As Boolean, ByVal varBorderColor As System.Array, _
    ByVal strSubmitName As String, ByVal varTextColor As System.Array, ByVal lngFont As FontType, _
-   ByVal intTextSize As Short, ByVal strToolTipText As String, ByVal VarValue As Object, _
-   ByVal lngTrigger As FieldTriggerType, ByVal strAction As String, ByVal lngRotation As RotationType)
+   ByVal intTextSize As Short, ByVal strToolTipText As String, Optional ByVal VarValue As Object = Nothing, _
+   Optional ByVal lngTrigger As FieldTriggerType = FieldTriggerType.pdoNone, Optional ByVal strAction As String = "", Optional ByVal lngRotation As RotationType = RotationType.pdo__0)
 
         Dim objField As Object
 
