@@ -109,7 +109,7 @@ Partial Friend Class Form1
             MyArray(3) = myFCoordinates(1) - 50
 
             'Create textfield
-            myDoc.CreateTextField("Field1", 1, MyArray, 0, FieldBorderType.pdoFieldBorderSolid, 10, False, 0, CStr(2), FieldDisplayType.pdoFieldDisplayNoPrint, True, False, Nothing, FieldLineWidthType.eExtraThick, False, False, False, False, Nothing, "", Nothing, FontType.pdoCourier, 24, "Enter number", Nothing, FieldTriggerType.pdoKeystroke, "var txtField = event.target; txtField.fillColor = color.red; txtField.textColor = color.white;", 0)
+            myDoc.CreateTextField("Field1", 1, MyArray, 0, FieldBorderType.pdoFieldBorderSolid, 10, False, 0, CStr(2), FieldDisplayType.pdoFieldDisplayNoPrint, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThick, False, False, False, False, Nothing, "", Nothing, FontType.pdoCourier, 24, "Enter number", Nothing, FieldTriggerType.pdoKeystroke, "var txtField = event.target; txtField.fillColor = color.red; txtField.textColor = color.white;", 0)
             ' Actions can only be set once the field exists. The name must match the one given to
             ' CreateTextField. The keystroke script set at creation turns the field red while
             ' typing, and this blur script turns it back to white.
@@ -128,7 +128,7 @@ Partial Friend Class Form1
             MyArray(3) = myFCoordinates(1) - 50
 
             'Create textfield
-            myDoc.CreateTextField("Field2", 1, MyArray, 0, FieldBorderType.pdoFieldBorderSolid, 10, False, 1, CStr(3), FieldDisplayType.pdoFieldDisplayNoPrint, True, False, Nothing, FieldLineWidthType.eExtraThick, False, False, False, False, Nothing, "", Nothing, FontType.pdoCourier, 24, "Enter number", Nothing, FieldTriggerType.pdoKeystroke, "var txtField = event.target; txtField.fillColor = color.red; txtField.textColor = color.white;", 0)
+            myDoc.CreateTextField("Field2", 1, MyArray, 0, FieldBorderType.pdoFieldBorderSolid, 10, False, 1, CStr(3), FieldDisplayType.pdoFieldDisplayNoPrint, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThick, False, False, False, False, Nothing, "", Nothing, FontType.pdoCourier, 24, "Enter number", Nothing, FieldTriggerType.pdoKeystroke, "var txtField = event.target; txtField.fillColor = color.red; txtField.textColor = color.white;", 0)
             myDoc.GetField("Field2").SetFieldAction(FieldTriggerType.pdoOnBlur, "var txtField = event.target; txtField.fillColor = color.white; txtField.textColor = color.black;")
             myDoc.GetField("Field2").SetFieldAction(FieldTriggerType.pdoKeystroke, "var re = /^\d$/;if (event.willCommit == false) { if (re.test(event.change) == false) { app.beep(); event.rc = false; } }")
 
@@ -141,7 +141,7 @@ Partial Friend Class Form1
             MyArray(3) = myFCoordinates(1) - 50
 
             'Create textfield
-            myDoc.CreateTextField("Field3", 1, MyArray, 0, FieldBorderType.pdoFieldBorderSolid, 10, False, 2, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.eExtraThick, False, False, True, False, Nothing, "", Nothing, FontType.pdoCourier, 24, "Enter text here", Nothing, FieldTriggerType.pdoCalculate, "var f1 = this.getField('Field1');var f2 = this.getField('Field2');var f = this.getField('Radio');if(f.isBoxChecked(0)) event.value = f1.value + f2.value;else event.value = f1.value - f2.value;", 0)
+            myDoc.CreateTextField("Field3", 1, MyArray, 0, FieldBorderType.pdoFieldBorderSolid, 10, False, 2, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThick, False, False, True, False, Nothing, "", Nothing, FontType.pdoCourier, 24, "Enter text here", Nothing, FieldTriggerType.pdoCalculate, "var f1 = this.getField('Field1');var f2 = this.getField('Field2');var f = this.getField('Radio');if(f.isBoxChecked(0)) event.value = f1.value + f2.value;else event.value = f1.value - f2.value;", 0)
 
             ' The foreground colour is set only after the three labels and three input fields
             ' exist.
@@ -155,7 +155,7 @@ Partial Friend Class Form1
             MyArray(3) = myFCoordinates(1) - 50
 
             'Add Pushbutton
-            myDoc.CreateButtonField("Button1", 1, MyArray, "Calculate", FieldBorderType.pdoFieldBorderSolid, 50, 50, True, FieldDisplayType.pdoFieldDisplayVisible, myColor, FieldLineWidthType.eExtraThick, False, Nothing, "", Nothing, FontType.pdoCourier, 20, "Button Field", FieldTriggerType.pdoMouseUp, "this.calculateNow();", 0)
+            myDoc.CreateButtonField("Button1", 1, MyArray, "Calculate", FieldBorderType.pdoFieldBorderSolid, 50, 50, True, FieldDisplayType.pdoFieldDisplayVisible, myColor, FieldLineWidthType.pdoFieldLineWidthThick, False, Nothing, "", Nothing, FontType.pdoCourier, 20, "Button Field", FieldTriggerType.pdoMouseUp, "this.calculateNow();", 0)
 
             'Locate Button2
             myFCoordinates = myDoc.GetTextCoordinates("Button2")
@@ -165,7 +165,7 @@ Partial Friend Class Form1
             MyArray(3) = myFCoordinates(1) - 50
 
             'Add Pushbutton
-            myDoc.CreateButtonField("Button2", 1, MyArray, "Submit", FieldBorderType.pdoFieldBorderSolid, 50, 50, True, FieldDisplayType.pdoFieldDisplayVisible, myColor, FieldLineWidthType.eExtraThick, False, Nothing, "", Nothing, FontType.pdoCourier, 20, "Button Field", FieldTriggerType.pdoMouseUp, "this.submitForm('http://www.website.com/langerhans.asp', false, true);", 0)
+            myDoc.CreateButtonField("Button2", 1, MyArray, "Submit", FieldBorderType.pdoFieldBorderSolid, 50, 50, True, FieldDisplayType.pdoFieldDisplayVisible, myColor, FieldLineWidthType.pdoFieldLineWidthThick, False, Nothing, "", Nothing, FontType.pdoCourier, 20, "Button Field", FieldTriggerType.pdoMouseUp, "this.submitForm('http://www.website.com/langerhans.asp', false, true);", 0)
 
             'create radiobutton fields
             myColor(0) = "G"
@@ -190,7 +190,7 @@ Partial Friend Class Form1
             MyArray(2) = MyArray(2) + 40
 
             'Create button
-            myDoc.CreateRadioButtonField("Radio", 1, MyArray, myValues, FieldBorderType.pdoFieldBorderSolid, myValues(0), FieldDisplayType.pdoFieldDisplayVisible, Nothing, FieldLineWidthType.eExtraThick, False, False, Nothing, "", Nothing, 8, "", myValues(0), False, FieldTriggerType.pdoNone, "", 0, GlyphStyleType.pdoCircle)
+            myDoc.CreateRadioButtonField("Radio", 1, MyArray, myValues, FieldBorderType.pdoFieldBorderSolid, myValues(0), FieldDisplayType.pdoFieldDisplayVisible, Nothing, FieldLineWidthType.pdoFieldLineWidthThick, False, False, Nothing, "", Nothing, 8, "", myValues(0), False, FieldTriggerType.pdoNone, "", 0, GlyphStyleType.pdoCircle)
 
             'Locate Label5
             myFCoordinates = myDoc.GetTextCoordinates("Label5")
@@ -207,7 +207,7 @@ Partial Friend Class Form1
             MyArray(2) = MyArray(2) + 40
 
             'Create button
-            myDoc.CreateRadioButtonField("Radio", 1, MyArray, myValues, FieldBorderType.pdoFieldBorderSolid, myValues(1), FieldDisplayType.pdoFieldDisplayVisible, Nothing, FieldLineWidthType.eExtraThick, False, False, Nothing, "", Nothing, 8, "", Nothing, False, FieldTriggerType.pdoNone, "", 0, GlyphStyleType.pdoCross)
+            myDoc.CreateRadioButtonField("Radio", 1, MyArray, myValues, FieldBorderType.pdoFieldBorderSolid, myValues(1), FieldDisplayType.pdoFieldDisplayVisible, Nothing, FieldLineWidthType.pdoFieldLineWidthThick, False, False, Nothing, "", Nothing, 8, "", Nothing, False, FieldTriggerType.pdoNone, "", 0, GlyphStyleType.pdoCross)
 
             'Read all fieldnames in the document
             iFieldCount = myDoc.GetFieldsArray(myFieldNames)

@@ -65,19 +65,19 @@ Partial Friend Class Form1
                 vNewField(1) = 1
                 vNewField(2) = 0
                 vNewField(3) = 0
-                oDoc.CreateTextField("Label1", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.fontArial, 24, "", "Enter Number", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Label1", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "Enter Number", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 ' The second row spans 695 to 645, and the third, for the result, spans 625 to
                 ' 575.
                 rArray(1) = rArray(1) - 70
                 rArray(3) = rArray(3) - 70
 
-                oDoc.CreateTextField("Label2", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.fontArial, 24, "", "Enter Number", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Label2", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "Enter Number", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(1) = rArray(1) - 70
                 rArray(3) = rArray(3) - 70
 
-                oDoc.CreateTextField("Label3", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.fontArial, 24, "", "Result", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Label3", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "Result", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 ' This starts the input column at 200 to 370, placed level with the three label
                 ' rows.
@@ -88,19 +88,19 @@ Partial Friend Class Form1
 
                 ' Field1 and Field2 are visible but not printable. The script on Field3 reads them
                 ' by name, so renaming them breaks the calculation.
-                oDoc.CreateTextField("Field1", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.pdoFieldBorderSolid, 10, False, 0, 2, FieldDisplayType.pdoFieldDisplayNoPrint, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthMedium, False, False, False, False, Nothing, "", Nothing, FontType.fontArial, 24, "", Nothing, FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Field1", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.pdoFieldBorderSolid, 10, False, 0, 2, FieldDisplayType.pdoFieldDisplayNoPrint, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthMedium, False, False, False, False, Nothing, "", Nothing, FontType.pdoHelvetica, 24, "", Nothing, FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(1) = rArray(1) - 70
                 rArray(3) = rArray(3) - 70
 
-                oDoc.CreateTextField("Field2", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.pdoFieldBorderSolid, 10, False, 1, 3, FieldDisplayType.pdoFieldDisplayNoPrint, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthMedium, False, False, False, False, Nothing, "", Nothing, FontType.fontArial, 24, "", Nothing, FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Field2", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.pdoFieldBorderSolid, 10, False, 1, 3, FieldDisplayType.pdoFieldDisplayNoPrint, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthMedium, False, False, False, False, Nothing, "", Nothing, FontType.pdoHelvetica, 24, "", Nothing, FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(1) = rArray(1) - 70
                 rArray(3) = rArray(3) - 70
                 ' The script reads the radio group by widget index. Index 0 is the first "Radio"
                 ' widget created, which is "Add", so swapping the two radio calls would swap the
                 ' operations. The script runs when Field3 gets focus.
-                oDoc.CreateTextField("Field3", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.pdoFieldBorderSolid, 10, False, 2, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthMedium, False, False, True, False, Nothing, "", Nothing, FontType.fontArial, 24, "Enter text here", Nothing, FieldTriggerType.pdoOnFocus, "var f1 = this.getField('Field1');var f2 = this.getField('Field2');var f3 = this.getField('Field3');var f = this.getField('Radio');if(f.isBoxChecked(0)) f3.value = f1.value + f2.value;else f3.value = f1.value - f2.value;", RotationType.pdo__0)
+                oDoc.CreateTextField("Field3", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.pdoFieldBorderSolid, 10, False, 2, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthMedium, False, False, True, False, Nothing, "", Nothing, FontType.pdoHelvetica, 24, "Enter text here", Nothing, FieldTriggerType.pdoOnFocus, "var f1 = this.getField('Field1');var f2 = this.getField('Field2');var f3 = this.getField('Field3');var f = this.getField('Radio');if(f.isBoxChecked(0)) f3.value = f1.value + f2.value;else f3.value = f1.value - f2.value;", RotationType.pdo__0)
 
                 rArray(1) = rArray(1) - 70
                 rArray(3) = rArray(3) - 70
@@ -110,7 +110,7 @@ Partial Friend Class Form1
                 oDoc.SetColor(ColorType.typeBorder, vNewField)
                 ' After the Field3 row and the extra step of 70, the button sits at 555 to 505.
                 ' Its mouse-up script calls this.calculateNow().
-                oDoc.CreateButtonField("Button1", 1, rArray, "Calculate", FieldBorderType.pdoFieldBorderSolid, 50, 50, True, FieldDisplayType.pdoFieldDisplayVisible, vNewField, FieldLineWidthType.pdoFieldLineWidthMedium, False, Nothing, "", Nothing, FontType.fontArial, 20, "Button Field", FieldTriggerType.pdoMouseUp, "this.calculateNow();", RotationType.pdo__0)
+                oDoc.CreateButtonField("Button1", 1, rArray, "Calculate", FieldBorderType.pdoFieldBorderSolid, 50, 50, True, FieldDisplayType.pdoFieldDisplayVisible, vNewField, FieldLineWidthType.pdoFieldLineWidthMedium, False, Nothing, "", Nothing, FontType.pdoHelvetica, 20, "Button Field", FieldTriggerType.pdoMouseUp, "this.calculateNow();", RotationType.pdo__0)
 
                 ' Only the first two entries are reassigned. Entries 2 and 3 keep the zeros set
                 ' earlier.
@@ -127,7 +127,7 @@ Partial Friend Class Form1
                 sList(0) = "Add"
                 sList(1) = "Subtract"
 
-                oDoc.CreateTextField("Label4", 1, rArray, AlignType.pdoAlignRight, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.fontArial, 24, "", "+", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Label4", 1, rArray, AlignType.pdoAlignRight, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "+", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(0) = rArray(0) + 40
                 rArray(2) = rArray(2) + 40
@@ -142,7 +142,7 @@ Partial Friend Class Form1
                 rArray(0) = rArray(0) + 40
                 rArray(2) = rArray(2) + 40
 
-                oDoc.CreateTextField("Label5", 1, rArray, AlignType.pdoAlignRight, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.fontArial, 24, "", "-", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Label5", 1, rArray, AlignType.pdoAlignRight, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "-", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(0) = rArray(0) + 40
                 rArray(2) = rArray(2) + 40
@@ -217,39 +217,39 @@ Partial Friend Class Form1
                 vNewField(1) = 1
                 vNewField(2) = 0
                 vNewField(3) = 0
-                oDoc.CreateTextField("Label1", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.fontArial, 24, "", "Enter Number", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Label1", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "Enter Number", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(1) = rArray(1) - 70
                 rArray(3) = rArray(3) - 70
 
-                oDoc.CreateTextField("Label2", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.fontArial, 24, "", "Enter Number", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Label2", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "Enter Number", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(1) = rArray(1) - 70
                 rArray(3) = rArray(3) - 70
 
-                oDoc.CreateTextField("Label3", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.fontArial, 24, "", "Result", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Label3", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "Result", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(0) = 200
                 rArray(1) = 765
                 rArray(2) = 370
                 rArray(3) = 715
 
-                oDoc.CreateTextField("Field1", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.pdoFieldBorderSolid, 10, False, 0, 2, FieldDisplayType.pdoFieldDisplayNoPrint, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthMedium, False, False, False, False, Nothing, "", Nothing, FontType.fontArial, 24, "", Nothing, FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Field1", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.pdoFieldBorderSolid, 10, False, 0, 2, FieldDisplayType.pdoFieldDisplayNoPrint, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthMedium, False, False, False, False, Nothing, "", Nothing, FontType.pdoHelvetica, 24, "", Nothing, FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(1) = rArray(1) - 70
                 rArray(3) = rArray(3) - 70
 
-                oDoc.CreateTextField("Field2", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.pdoFieldBorderSolid, 10, False, 1, 3, FieldDisplayType.pdoFieldDisplayNoPrint, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthMedium, False, False, False, False, Nothing, "", Nothing, FontType.fontArial, 24, "", Nothing, FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Field2", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.pdoFieldBorderSolid, 10, False, 1, 3, FieldDisplayType.pdoFieldDisplayNoPrint, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthMedium, False, False, False, False, Nothing, "", Nothing, FontType.pdoHelvetica, 24, "", Nothing, FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(1) = rArray(1) - 70
                 rArray(3) = rArray(3) - 70
-                oDoc.CreateTextField("Field3", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.pdoFieldBorderSolid, 10, False, 2, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthMedium, False, False, True, False, Nothing, "", Nothing, FontType.fontArial, 24, "Enter text here", Nothing, FieldTriggerType.pdoOnFocus, "var f1 = this.getField('Field1');var f2 = this.getField('Field2');var f3 = this.getField('Field3');var f = this.getField('Radio');if(f.isBoxChecked(0)) f3.value = f1.value + f2.value;else f3.value = f1.value - f2.value;", RotationType.pdo__0)
+                oDoc.CreateTextField("Field3", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.pdoFieldBorderSolid, 10, False, 2, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthMedium, False, False, True, False, Nothing, "", Nothing, FontType.pdoHelvetica, 24, "Enter text here", Nothing, FieldTriggerType.pdoOnFocus, "var f1 = this.getField('Field1');var f2 = this.getField('Field2');var f3 = this.getField('Field3');var f = this.getField('Radio');if(f.isBoxChecked(0)) f3.value = f1.value + f2.value;else f3.value = f1.value - f2.value;", RotationType.pdo__0)
 
                 rArray(1) = rArray(1) - 70
                 rArray(3) = rArray(3) - 70
 
                 oDoc.SetColor(ColorType.typeBorder, vNewField)
-                oDoc.CreateButtonField("Button1", 1, rArray, "Calculate", FieldBorderType.pdoFieldBorderSolid, 50, 50, True, FieldDisplayType.pdoFieldDisplayVisible, vNewField, FieldLineWidthType.pdoFieldLineWidthMedium, False, Nothing, "", Nothing, FontType.fontArial, 20, "Button Field", FieldTriggerType.pdoMouseUp, "this.calculateNow();", RotationType.pdo__0)
+                oDoc.CreateButtonField("Button1", 1, rArray, "Calculate", FieldBorderType.pdoFieldBorderSolid, 50, 50, True, FieldDisplayType.pdoFieldDisplayVisible, vNewField, FieldLineWidthType.pdoFieldLineWidthMedium, False, Nothing, "", Nothing, FontType.pdoHelvetica, 20, "Button Field", FieldTriggerType.pdoMouseUp, "this.calculateNow();", RotationType.pdo__0)
 
                 vNewField(0) = "G"
                 vNewField(1) = 1
@@ -261,7 +261,7 @@ Partial Friend Class Form1
                 sList(0) = "Add"
                 sList(1) = "Subtract"
 
-                oDoc.CreateTextField("Label4", 1, rArray, AlignType.pdoAlignRight, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.fontArial, 24, "", "+", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Label4", 1, rArray, AlignType.pdoAlignRight, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "+", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(0) = rArray(0) + 40
                 rArray(2) = rArray(2) + 40
@@ -274,7 +274,7 @@ Partial Friend Class Form1
                 rArray(0) = rArray(0) + 40
                 rArray(2) = rArray(2) + 40
 
-                oDoc.CreateTextField("Label5", 1, rArray, AlignType.pdoAlignRight, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.fontArial, 24, "", "-", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Label5", 1, rArray, AlignType.pdoAlignRight, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "-", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(0) = rArray(0) + 40
                 rArray(2) = rArray(2) + 40
@@ -346,39 +346,39 @@ Partial Friend Class Form1
                 vNewField(1) = 1
                 vNewField(2) = 0
                 vNewField(3) = 0
-                oDoc.CreateTextField("Label1", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.fontArial, 24, "", "Enter Number", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Label1", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "Enter Number", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(1) = rArray(1) - 70
                 rArray(3) = rArray(3) - 70
 
-                oDoc.CreateTextField("Label2", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.fontArial, 24, "", "Enter Number", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Label2", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "Enter Number", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(1) = rArray(1) - 70
                 rArray(3) = rArray(3) - 70
 
-                oDoc.CreateTextField("Label3", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.fontArial, 24, "", "Result", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Label3", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "Result", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(0) = 200
                 rArray(1) = 765
                 rArray(2) = 370
                 rArray(3) = 715
 
-                oDoc.CreateTextField("Field1", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.pdoFieldBorderSolid, 10, False, 0, 2, FieldDisplayType.pdoFieldDisplayNoPrint, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthMedium, False, False, False, False, Nothing, "", Nothing, FontType.fontArial, 24, "", Nothing, FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Field1", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.pdoFieldBorderSolid, 10, False, 0, 2, FieldDisplayType.pdoFieldDisplayNoPrint, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthMedium, False, False, False, False, Nothing, "", Nothing, FontType.pdoHelvetica, 24, "", Nothing, FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(1) = rArray(1) - 70
                 rArray(3) = rArray(3) - 70
 
-                oDoc.CreateTextField("Field2", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.pdoFieldBorderSolid, 10, False, 1, 3, FieldDisplayType.pdoFieldDisplayNoPrint, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthMedium, False, False, False, False, Nothing, "", Nothing, FontType.fontArial, 24, "", Nothing, FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Field2", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.pdoFieldBorderSolid, 10, False, 1, 3, FieldDisplayType.pdoFieldDisplayNoPrint, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthMedium, False, False, False, False, Nothing, "", Nothing, FontType.pdoHelvetica, 24, "", Nothing, FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(1) = rArray(1) - 70
                 rArray(3) = rArray(3) - 70
-                oDoc.CreateTextField("Field3", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.pdoFieldBorderSolid, 10, False, 2, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthMedium, False, False, True, False, Nothing, "", Nothing, FontType.fontArial, 24, "Enter text here", Nothing, FieldTriggerType.pdoOnFocus, "var f1 = this.getField('Field1');var f2 = this.getField('Field2');var f3 = this.getField('Field3');var f = this.getField('Radio');if(f.isBoxChecked(0)) f3.value = f1.value + f2.value;else f3.value = f1.value - f2.value;", RotationType.pdo__0)
+                oDoc.CreateTextField("Field3", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.pdoFieldBorderSolid, 10, False, 2, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthMedium, False, False, True, False, Nothing, "", Nothing, FontType.pdoHelvetica, 24, "Enter text here", Nothing, FieldTriggerType.pdoOnFocus, "var f1 = this.getField('Field1');var f2 = this.getField('Field2');var f3 = this.getField('Field3');var f = this.getField('Radio');if(f.isBoxChecked(0)) f3.value = f1.value + f2.value;else f3.value = f1.value - f2.value;", RotationType.pdo__0)
 
                 rArray(1) = rArray(1) - 70
                 rArray(3) = rArray(3) - 70
 
                 oDoc.SetColor(ColorType.typeBorder, vNewField)
-                oDoc.CreateButtonField("Button1", 1, rArray, "Calculate", FieldBorderType.pdoFieldBorderSolid, 50, 50, True, FieldDisplayType.pdoFieldDisplayVisible, vNewField, FieldLineWidthType.pdoFieldLineWidthMedium, False, Nothing, "", Nothing, FontType.fontArial, 20, "Button Field", FieldTriggerType.pdoMouseUp, "this.calculateNow();", RotationType.pdo__0)
+                oDoc.CreateButtonField("Button1", 1, rArray, "Calculate", FieldBorderType.pdoFieldBorderSolid, 50, 50, True, FieldDisplayType.pdoFieldDisplayVisible, vNewField, FieldLineWidthType.pdoFieldLineWidthMedium, False, Nothing, "", Nothing, FontType.pdoHelvetica, 20, "Button Field", FieldTriggerType.pdoMouseUp, "this.calculateNow();", RotationType.pdo__0)
 
                 vNewField(0) = "G"
                 vNewField(1) = 1
@@ -390,7 +390,7 @@ Partial Friend Class Form1
                 sList(0) = "Add"
                 sList(1) = "Subtract"
 
-                oDoc.CreateTextField("Label4", 1, rArray, AlignType.pdoAlignRight, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.fontArial, 24, "", "+", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Label4", 1, rArray, AlignType.pdoAlignRight, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "+", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(0) = rArray(0) + 40
                 rArray(2) = rArray(2) + 40
@@ -403,7 +403,7 @@ Partial Friend Class Form1
                 rArray(0) = rArray(0) + 40
                 rArray(2) = rArray(2) + 40
 
-                oDoc.CreateTextField("Label5", 1, rArray, AlignType.pdoAlignRight, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.fontArial, 24, "", "-", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Label5", 1, rArray, AlignType.pdoAlignRight, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "-", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(0) = rArray(0) + 40
                 rArray(2) = rArray(2) + 40
