@@ -47,7 +47,7 @@ Partial Friend Class Form1
                 doc1.SetPageRotations(8, 10, RotationType.pdo270)
 
                 'Save and close PDF
-                doc1.Save(SaveDoc)
+                doc1.Save(SaveType.pdoSaveChangesOnly)
                 ' The document is saved and closed before OpenPDF, so the viewer shows the saved
                 ' result.
                 doc1.CloseDoc()
@@ -166,7 +166,7 @@ Partial Friend Class Form1
                     j = doc1.CreateBookmarksFromArray(arr)
                     b = doc1.SetPageView(PageViewStyle.SetFitWidth)
 
-                    doc1.Save(SaveDoc)
+                    doc1.Save(SaveType.pdoSaveChangesOnly)
                     doc1.CloseDoc()
                     oPDFmaker.GarbageCollect()
                     oPDFmaker.OpenPDF(pdf, "A.2")
@@ -239,7 +239,7 @@ Partial Friend Class Form1
                 '-------------------------------------------------------------------
 
                 'Save and close PDF
-                doc1.Save(SaveDoc)
+                doc1.Save(SaveType.pdoSaveChangesOnly)
                 doc1.CloseDoc()
 
                 oPDFmaker.GarbageCollect()
@@ -291,7 +291,7 @@ Partial Friend Class Form1
                     j = doc1.CreateBookmarksFromArray(arr)
                     b = doc1.SetPageView(PageViewStyle.SetFitWidth)
 
-                    doc1.Save(SaveDoc)
+                    doc1.Save(SaveType.pdoSaveChangesOnly)
                     doc1.CloseDoc()
                     oPDFmaker.GarbageCollect()
                     oPDFmaker.OpenPDF(pdf, "A.2")
@@ -502,7 +502,7 @@ Partial Friend Class Form1
             MsgBox(s, MsgBoxStyle.OkOnly, UBound(sItem) + 1 & " fields created")
 
             '--------------------------------------------------------------
-            doc1.Save(SaveDoc)
+            doc1.Save(SaveType.pdoSaveChangesOnly)
             doc1.CloseDoc()
 
             oPDFmaker.GarbageCollect()
@@ -593,7 +593,7 @@ Partial Friend Class Form1
                     i = doc1.CreateBookmarksFromArray(arr)
                     b = doc1.SetPageView(PageViewStyle.SetFitWidth)
 
-                    doc1.Save(SaveDoc)
+                    doc1.Save(SaveType.pdoSaveChangesOnly)
                     doc1.CloseDoc()
                     oPDFmaker.GarbageCollect()
                     oPDFmaker.OpenPDF(pdf, "A.2")
@@ -657,7 +657,7 @@ Partial Friend Class Form1
                 b = doc1.SetPageView(PageViewStyle.SetFitWidth)
 
                 'Save and close PDF
-                doc1.Save(SaveDoc)
+                doc1.Save(SaveType.pdoSaveChangesOnly)
                 doc1.CloseDoc()
 
                 oPDFmaker.GarbageCollect()
