@@ -164,6 +164,14 @@ Err_CreatePDFfromWord:
     End Sub
 
     ''' <summary>
+    ''' Saves the open document as the PDF file strPDFFile, through CreatePDFfromWord with its
+    ''' defaults.
+    ''' </summary>
+    Public Sub Save(ByVal strPDFFile As String)
+        CreatePDFfromWord(strPDFFile)
+    End Sub
+
+    ''' <summary>
     ''' Blocks the caller until a creation time can be read for strTempFile. It polls once per
     ''' second and pumps window messages between tries, and it returns only once that check
     ''' succeeds.
