@@ -234,7 +234,7 @@ Partial Friend Class Form1
                 doc.Save(GardeVel.SaveType.pdoSaveChangesOnly) 'You can use GardeVel.SaveType.pdoSaveEntireFile as well
                 doc.CloseDoc() 'Release the object
                 oPDFmaker.GarbageCollect() 'Clean up the mess
-                oPDFmaker.OpenPDF(SFile, GardeVel.OpenViewType.REDUCED_TO_FIT)
+                oPDFmaker.OpenPDF(SFile)
             End If
         End If
 
@@ -285,7 +285,7 @@ Partial Friend Class Form1
                 doc.Save(GardeVel.SaveType.pdoSaveChangesOnly) 'You can use GardeVel.SaveType.pdoSaveEntireFile as well
                 doc.CloseDoc() 'Release the object
                 oPDFmaker.GarbageCollect() 'Clean up the mess
-                oPDFmaker.OpenPDF(SFile, GardeVel.OpenViewType.REDUCED_TO_FIT)
+                oPDFmaker.OpenPDF(SFile)
             End If
         End If
 

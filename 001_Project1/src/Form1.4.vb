@@ -100,7 +100,7 @@ Partial Friend Class Form1
 		
 		'Word may not be installed but direct conversion from a word document
 		'to a PDF file will still work.
-		oPDFmaker.CreatePDF(strWordfile, strResultPDFfile)
+		oPDFmaker.CreatePDFFromFile(strWordfile, strResultPDFfile)
 		oPDFmaker.GarbageCollect()
 		
 		' This single test covers both CreatePDF and GarbageCollect, because Err is not cleared
@@ -122,7 +122,7 @@ Partial Friend Class Form1
 		strCRfile = AppPath & "\chart.rpt"
 		strResultPDFfile = AppPath & "\chart.pdf"
 		
-		oPDFmaker.CreatePDFfromCrystalReport2(strResultPDFfile, strCRfile)
+		oPDFmaker.CreatePDFfromCrystalReport(strResultPDFfile, strCRfile)
 		
 		If Err.Number Then
 			' Exit Sub skips the reset at the end of the handler, so the cursor is reset here

@@ -112,7 +112,7 @@ Partial Friend Class Form1
 		infile = AppPath & "\debug.doc"
 		' In Word page-range syntax this selects pages 1, 3, 6, 7, 8 and 10.
 		pgList = "1, 3, 6-8, 10"
-		oPDFmaker.CreatePSfromWord(outfile, infile, "", "", pgList)
+		oPDFmaker.CreatePSfromWord(outfile, infile, "", "", pgList, "")
 		
 		If Err.Number Then
 			' The cursor is reset here because Exit Sub skips the reset further down.
