@@ -145,7 +145,7 @@ Partial Friend Class Form1
 
             ' The foreground colour is set only after the three labels and three input fields
             ' exist.
-            myDoc.SetColor(ColorType.eForeColor, myColor)
+            myDoc.SetColor(ColorType.pdoBlack, myColor)
 
             'Locate Button1
             myFCoordinates = myDoc.GetTextCoordinates("Button1")

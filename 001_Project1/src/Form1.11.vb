@@ -78,7 +78,7 @@ Partial Friend Class Form1
         data(2, 3) = "Software Engineer"
         data(3, 3) = "Clinical Research Nurse"
 
-        Ndocument.TwoDArrayToTable(data, GardeVel.NewDocument.TableType.HORIZONTAL_STRIPED_W_BORDER, False, "Arial", 12, 0, 0, 0, True, True, True, True, True, False, False, False, True)
+        Ndocument.TwoDArrayToTable(data, GardeVel.NewDocument.TableType.pdoTableFormatGrid1, False, "Arial", 12, 0, 0, 0, True, True, True, True, True, False, False, False, True)
 
         Ndocument.AddPageBreak()
         Ndocument.Println("AddChart Example", GardeVel.NewDocument.TextJustifyType.pdoCenter, GardeVel.NewDocument.TextStyleType.pdoNormal, RGB(255, 0, 0), 20, "MS Sans Serif")
@@ -132,7 +132,7 @@ Partial Friend Class Form1
                 'Convert DataTable object to a two dimentional array
                 RecordCount = Ndocument.DataTableToArray(Dt, tableData, True)
                 'Now create a table from the two dimentional arrary
-                Ndocument.TwoDArrayToTable(tableData, GardeVel.NewDocument.TableType.HORIZONTAL_STRIPED_W_BORDER, False, "Arial", 12, 0, 0, 0, True, True, True, True, True, False, False, False, True)
+                Ndocument.TwoDArrayToTable(tableData, GardeVel.NewDocument.TableType.pdoTableFormatGrid1, False, "Arial", 12, 0, 0, 0, True, True, True, True, True, False, False, False, True)
 
             Catch ex As System.Exception
                 MsgBox(ex.Message)
@@ -161,7 +161,7 @@ Partial Friend Class Form1
         ' A return value of 1 means the table was filled. Any other value prints a message in
         ' place of the table.
         If Ndocument.ExcelToTwoDArray(AppPath & "\sample.xls", 1, 6, 1, 20, 5, excelData, False, "", "") = 1 Then 'Success
-            Ndocument.TwoDArrayToTable(excelData, GardeVel.NewDocument.TableType.VERTICAL_LIGHT_STRIPED_NO_BORDER, False, "Arial", 12, 0, 0, 0, True, True, True, True, True, False, False, False, True)
+            Ndocument.TwoDArrayToTable(excelData, GardeVel.NewDocument.TableType.pdoTableFormatColumns1, False, "Arial", 12, 0, 0, 0, True, True, True, True, True, False, False, False, True)
         Else
             Ndocument.Println("Unable to create table.")
         End If
@@ -170,7 +170,7 @@ Partial Friend Class Form1
         Ndocument.Println("Add XML File Example", GardeVel.NewDocument.TextJustifyType.pdoCenter, GardeVel.NewDocument.TextStyleType.pdoNormal, RGB(255, 0, 0), 20, "MS Sans Serif")
         Ndocument.NewLine(3)
         If Ndocument.XMLFileToArray(AppPath & "\portfolio.xml", dxml, False) = 1 Then 'Success
-            Ndocument.TwoDArrayToTable(dxml, GardeVel.NewDocument.TableType.RTF_W_BORDER_AND_SHADED_ODD_ROWS, False, "Arial", 12, 0, 0, 0, True, True, True, True, False, False, False, False, True)
+            Ndocument.TwoDArrayToTable(dxml, GardeVel.NewDocument.TableType.pdoTableFormatList1, False, "Arial", 12, 0, 0, 0, True, True, True, True, False, False, False, False, True)
         Else
             Ndocument.Println("Unable to create table.")
         End If

@@ -313,7 +313,7 @@ Partial Friend Class Form1
 			varWatermarkColor(2) = 0
 			varWatermarkColor(3) = 0
 			
-			oDoc.AddWatermarkFromText("This header created with AddWatermarkFromText()    Page ", True, 0, GardeVel.AlignType.eTopCenter, GardeVel.FontType.pdoHelvetica, 14, varWatermarkColor, 1, 0, True, True, True, 1, 1, -100, 360, False, 1, False, 0, 1)
+			oDoc.AddWatermarkFromText("This header created with AddWatermarkFromText()    Page ", True, 0, GardeVel.AlignType.pdoAlignCenter, GardeVel.FontType.pdoHelvetica, 14, varWatermarkColor, 1, 0, True, True, True, 1, 1, -100, 360, False, 1, False, 0, 1)
 			
 			oPDFmaker.GarbageCollect()
 			
@@ -485,14 +485,14 @@ Partial Friend Class Form1
 				i = oDoc.CreateBookmarksFromArray(vntBookmark)
 				
 				'set the view to fit-to-page
-				bSuccess = oDoc.SetPageView(GardeVel.PageViewStyle.eFitWindow)
+				bSuccess = oDoc.SetPageView(GardeVel.PageViewStyle.pdoPageViewBookmarks)
 				
 				oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
 				oDoc.CloseDoc()
 				
 				' This call takes the file path rather than oDoc, and it runs after the document
 				' has been saved and closed.
-				oPDFmaker.SetPageZoom(strPDFFile, GardeVel.ZoomType.ePercent, 200)
+				oPDFmaker.SetPageZoom(strPDFFile, GardeVel.ZoomType.pdoNoVary, 200)
 				oPDFmaker.GarbageCollect()
 				
 				'Open the PDF file so that you can see the results
@@ -595,7 +595,7 @@ Partial Friend Class Form1
 				i = oDoc.CreateBookmarksFromArray2(vntBookmark, True)
 				
 				'set the view to fit-to-page
-				bSuccess = oDoc.SetPageView(GardeVel.PageViewStyle.eFitWindow)
+				bSuccess = oDoc.SetPageView(GardeVel.PageViewStyle.pdoPageViewBookmarks)
 				
 				oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
 				oDoc.CloseDoc()
@@ -689,7 +689,7 @@ Partial Friend Class Form1
 				intResult = oDoc.SetBookmarkColor(rgb, "b", False, False, True)
 				
 				'set the view to fit-to-page
-				bSuccess = oDoc.SetPageView(GardeVel.PageViewStyle.eFitWindow)
+				bSuccess = oDoc.SetPageView(GardeVel.PageViewStyle.pdoPageViewBookmarks)
 				
 				oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
 				oDoc.CloseDoc()
@@ -770,7 +770,7 @@ Partial Friend Class Form1
 				intResult = oDoc.SetBookmarkStyle(GardeVel.BookmarkStyleType.pdoBookmarkItalic, "b", False, False, True)
 				
 				'set the view to fit-to-page
-				bSuccess = oDoc.SetPageView(GardeVel.PageViewStyle.eFitWindow)
+				bSuccess = oDoc.SetPageView(GardeVel.PageViewStyle.pdoPageViewBookmarks)
 				
 				oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
 				oDoc.CloseDoc()
@@ -852,7 +852,7 @@ Partial Friend Class Form1
 				intResult = oDoc.SetBookmarkName("Bookmark B.1", "b.1", False, True, False)
 				
 				'set the view to fit-to-page
-				bSuccess = oDoc.SetPageView(GardeVel.PageViewStyle.eFitWindow)
+				bSuccess = oDoc.SetPageView(GardeVel.PageViewStyle.pdoPageViewBookmarks)
 				
 				oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
 				oDoc.CloseDoc()

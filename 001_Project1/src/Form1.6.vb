@@ -215,11 +215,11 @@ Partial Friend Class Form1
                 MsgBox("Unable to create object. You must have Adobe Acrobat Standard or Professional installed.")
             Else
                 RGB(0) = "RGB" : RGB(1) = 1 : RGB(2) = 0 : RGB(3) = 0
-                AnnotDoc.CreateTextAnnot(1, "Popup Text Annotation.", RGB, "Sample Vendor", "Message", 50, 50, NoteIconType.pdoNoteIconComment, "Comment1", False, False, True, NoteStateType.Open, 0, 0.5)
+                AnnotDoc.CreateTextAnnot(1, "Popup Text Annotation.", RGB, "Sample Vendor", "Message", 50, 50, NoteIconType.pdoNoteIconComment, "Comment1", False, False, True, NoteStateType.pdoNoteStateNone, 0, 0.5)
                 RGB(1) = 0 : RGB(2) = 1 : RGB(3) = 0
                 AnnotDoc.CreateTextAnnot(2, "Read-only Text Annotation.", RGB, "Sample Vendor", "Message", 50, 50, NoteIconType.pdoNoteIconInsert, "Comment2", True, True, False)
                 RGB(1) = 1 : RGB(2) = 1 : RGB(3) = 0.8
-                AnnotDoc.CreateTextAnnot(3, "Text Annotation.", RGB, "Sample Vendor", "Message", 50, 50, NoteIconType.pdoNoteIconParagraph, "Comment3", False, False, False, NoteStateType.Open, 5)
+                AnnotDoc.CreateTextAnnot(3, "Text Annotation.", RGB, "Sample Vendor", "Message", 50, 50, NoteIconType.pdoNoteIconParagraph, "Comment3", False, False, False, NoteStateType.pdoNoteStateNone, 5)
 
                 ' The name and page must match the CreateTextAnnot call for Comment1 on page 1.
                 ' The edits are written back by SetTextAnnotProperties.
@@ -268,14 +268,14 @@ Partial Friend Class Form1
 				'Create a text field at bottom of page
 				Rect(0) = 10 : Rect(1) = 765 : Rect(2) = 570 : Rect(3) = 715
 				FormDoc.CreateTextField("Field1", 1, Rect, AlignType.pdoAlignLeft, FieldBorderType.pdoFieldBorderSolid, 10, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, True, Nothing, 2, False, False, False, False, Nothing, "", Nothing, FontType.pdoTimesRoman, 24, "")
-				FormDoc.SetColor(ColorType.Fill, RGB)
+				FormDoc.SetColor(ColorType.pdoLightGray, RGB)
 				Dim fld As Field
 				fld = FormDoc.GetField("Field1")
 				fld.FillColor = RGB
 				fld.TextFont = FormDoc.GetFont(FontType.pdoCourier)
 				fld.BorderStyle = fld.GetBorderStyle(BorderStyleType.pdoBeveled)
 				fld.ReadOnly = True
-				FormDoc.SetColor(ColorType.Text, RGB)
+				FormDoc.SetColor(ColorType.pdoBlack, RGB)
 				
 				'Create a push button that opens a file dialog
 				'when clicked
@@ -301,13 +301,13 @@ Partial Friend Class Form1
 				RGB(0) = "G" : RGB(1) = 1 : RGB(2) = 0 : RGB(3) = 0
 				' Label1 occupies [10, 645, 270, 595]. Each later 50-point step equals the row
 				' height, so Field2, Label2 and Field3 stack directly below with no gap.
-				FormDoc.CreateTextField("Label1", 1, Rect, AlignType.pdoAlignLeft, FieldBorderType.None, 0, False, 0, "7 Digit Phone Number", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, 0, False, False, True, False, RGB, "", Nothing, FontType.pdoTimesRoman, 24, "Enter phone number (7 or 10 digits)")
+				FormDoc.CreateTextField("Label1", 1, Rect, AlignType.pdoAlignLeft, FieldBorderType.pdoFieldBorderSolid, 0, False, 0, "7 Digit Phone Number", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, 0, False, False, True, False, RGB, "", Nothing, FontType.pdoTimesRoman, 24, "Enter phone number (7 or 10 digits)")
 				Rect(1) = Rect(1) - 50 : Rect(3) = Rect(3) - 50
 				FormDoc.CreateTextField("Field2", 1, Rect, AlignType.pdoAlignLeft, FieldBorderType.pdoFieldBorderSolid, 12, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, 2, False, False, False, False, Nothing, "", Nothing, FontType.pdoTimesRoman, 24, "")
 
 				' 10 digit phone field title and entry box.
 				Rect(1) = Rect(1) - 50 : Rect(3) = Rect(3) - 50
-				FormDoc.CreateTextField("Label2", 1, Rect, AlignType.pdoAlignLeft, FieldBorderType.None, 0, False, 0, "10 Digit Phone Number", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, 0, False, False, True, False, RGB, "", Nothing, FontType.pdoTimesRoman, 24, "Enter phone number (7 or 10 digits)")
+				FormDoc.CreateTextField("Label2", 1, Rect, AlignType.pdoAlignLeft, FieldBorderType.pdoFieldBorderSolid, 0, False, 0, "10 Digit Phone Number", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, 0, False, False, True, False, RGB, "", Nothing, FontType.pdoTimesRoman, 24, "Enter phone number (7 or 10 digits)")
 				Rect(1) = Rect(1) - 50 : Rect(3) = Rect(3) - 50
 				FormDoc.CreateTextField("Field3", 1, Rect, AlignType.pdoAlignLeft, FieldBorderType.pdoFieldBorderSolid, 12, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, 2, False, False, False, False, Nothing, "", Nothing, FontType.pdoTimesRoman, 24, "Enter phone number (7 or 10 digits)")
 				
@@ -320,7 +320,7 @@ Partial Friend Class Form1
 				FormDoc.GetField("Field3").SetFieldAction(FieldTriggerType.pdoKeystroke, PhoneJS)
 				
 				'Create a digital signature field
-				FormDoc.NewPage(AfterText.Bottom)
+				FormDoc.NewPage(0)
 				Rect(0) = 10 : Rect(1) = 365 : Rect(2) = 270 : Rect(3) = 315
 				' The signature field is 260 by 50 points and is visible on screen but not
 				' printed.

@@ -65,19 +65,19 @@ Partial Friend Class Form1
                 vNewField(1) = 1
                 vNewField(2) = 0
                 vNewField(3) = 0
-                oDoc.CreateTextField("Label1", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "Enter Number", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Label1", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.pdoFieldBorderSolid, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "Enter Number", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 ' The second row spans 695 to 645, and the third, for the result, spans 625 to
                 ' 575.
                 rArray(1) = rArray(1) - 70
                 rArray(3) = rArray(3) - 70
 
-                oDoc.CreateTextField("Label2", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "Enter Number", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Label2", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.pdoFieldBorderSolid, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "Enter Number", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(1) = rArray(1) - 70
                 rArray(3) = rArray(3) - 70
 
-                oDoc.CreateTextField("Label3", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "Result", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Label3", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.pdoFieldBorderSolid, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "Result", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 ' This starts the input column at 200 to 370, placed level with the three label
                 ' rows.
@@ -107,7 +107,7 @@ Partial Friend Class Form1
 
                 ' The border colour is set just before the button is created, and the same array
                 ' is also passed to CreateButtonField.
-                oDoc.SetColor(ColorType.typeBorder, vNewField)
+                oDoc.SetColor(ColorType.pdoBlack, vNewField)
                 ' After the Field3 row and the extra step of 70, the button sits at 555 to 505.
                 ' Its mouse-up script calls this.calculateNow().
                 oDoc.CreateButtonField("Button1", 1, rArray, "Calculate", FieldBorderType.pdoFieldBorderSolid, 50, 50, True, FieldDisplayType.pdoFieldDisplayVisible, vNewField, FieldLineWidthType.pdoFieldLineWidthMedium, False, Nothing, "", Nothing, FontType.pdoHelvetica, 20, "Button Field", FieldTriggerType.pdoMouseUp, "this.calculateNow();", RotationType.pdo__0)
@@ -127,7 +127,7 @@ Partial Friend Class Form1
                 sList(0) = "Add"
                 sList(1) = "Subtract"
 
-                oDoc.CreateTextField("Label4", 1, rArray, AlignType.pdoAlignRight, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "+", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Label4", 1, rArray, AlignType.pdoAlignRight, FieldBorderType.pdoFieldBorderSolid, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "+", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(0) = rArray(0) + 40
                 rArray(2) = rArray(2) + 40
@@ -142,7 +142,7 @@ Partial Friend Class Form1
                 rArray(0) = rArray(0) + 40
                 rArray(2) = rArray(2) + 40
 
-                oDoc.CreateTextField("Label5", 1, rArray, AlignType.pdoAlignRight, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "-", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Label5", 1, rArray, AlignType.pdoAlignRight, FieldBorderType.pdoFieldBorderSolid, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "-", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(0) = rArray(0) + 40
                 rArray(2) = rArray(2) + 40
@@ -217,17 +217,17 @@ Partial Friend Class Form1
                 vNewField(1) = 1
                 vNewField(2) = 0
                 vNewField(3) = 0
-                oDoc.CreateTextField("Label1", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "Enter Number", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Label1", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.pdoFieldBorderSolid, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "Enter Number", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(1) = rArray(1) - 70
                 rArray(3) = rArray(3) - 70
 
-                oDoc.CreateTextField("Label2", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "Enter Number", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Label2", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.pdoFieldBorderSolid, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "Enter Number", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(1) = rArray(1) - 70
                 rArray(3) = rArray(3) - 70
 
-                oDoc.CreateTextField("Label3", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "Result", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Label3", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.pdoFieldBorderSolid, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "Result", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(0) = 200
                 rArray(1) = 765
@@ -248,7 +248,7 @@ Partial Friend Class Form1
                 rArray(1) = rArray(1) - 70
                 rArray(3) = rArray(3) - 70
 
-                oDoc.SetColor(ColorType.typeBorder, vNewField)
+                oDoc.SetColor(ColorType.pdoBlack, vNewField)
                 oDoc.CreateButtonField("Button1", 1, rArray, "Calculate", FieldBorderType.pdoFieldBorderSolid, 50, 50, True, FieldDisplayType.pdoFieldDisplayVisible, vNewField, FieldLineWidthType.pdoFieldLineWidthMedium, False, Nothing, "", Nothing, FontType.pdoHelvetica, 20, "Button Field", FieldTriggerType.pdoMouseUp, "this.calculateNow();", RotationType.pdo__0)
 
                 vNewField(0) = "G"
@@ -261,7 +261,7 @@ Partial Friend Class Form1
                 sList(0) = "Add"
                 sList(1) = "Subtract"
 
-                oDoc.CreateTextField("Label4", 1, rArray, AlignType.pdoAlignRight, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "+", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Label4", 1, rArray, AlignType.pdoAlignRight, FieldBorderType.pdoFieldBorderSolid, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "+", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(0) = rArray(0) + 40
                 rArray(2) = rArray(2) + 40
@@ -274,7 +274,7 @@ Partial Friend Class Form1
                 rArray(0) = rArray(0) + 40
                 rArray(2) = rArray(2) + 40
 
-                oDoc.CreateTextField("Label5", 1, rArray, AlignType.pdoAlignRight, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "-", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Label5", 1, rArray, AlignType.pdoAlignRight, FieldBorderType.pdoFieldBorderSolid, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "-", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(0) = rArray(0) + 40
                 rArray(2) = rArray(2) + 40
@@ -346,17 +346,17 @@ Partial Friend Class Form1
                 vNewField(1) = 1
                 vNewField(2) = 0
                 vNewField(3) = 0
-                oDoc.CreateTextField("Label1", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "Enter Number", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Label1", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.pdoFieldBorderSolid, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "Enter Number", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(1) = rArray(1) - 70
                 rArray(3) = rArray(3) - 70
 
-                oDoc.CreateTextField("Label2", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "Enter Number", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Label2", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.pdoFieldBorderSolid, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "Enter Number", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(1) = rArray(1) - 70
                 rArray(3) = rArray(3) - 70
 
-                oDoc.CreateTextField("Label3", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "Result", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Label3", 1, rArray, AlignType.pdoAlignCenter, FieldBorderType.pdoFieldBorderSolid, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "Result", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(0) = 200
                 rArray(1) = 765
@@ -377,7 +377,7 @@ Partial Friend Class Form1
                 rArray(1) = rArray(1) - 70
                 rArray(3) = rArray(3) - 70
 
-                oDoc.SetColor(ColorType.typeBorder, vNewField)
+                oDoc.SetColor(ColorType.pdoBlack, vNewField)
                 oDoc.CreateButtonField("Button1", 1, rArray, "Calculate", FieldBorderType.pdoFieldBorderSolid, 50, 50, True, FieldDisplayType.pdoFieldDisplayVisible, vNewField, FieldLineWidthType.pdoFieldLineWidthMedium, False, Nothing, "", Nothing, FontType.pdoHelvetica, 20, "Button Field", FieldTriggerType.pdoMouseUp, "this.calculateNow();", RotationType.pdo__0)
 
                 vNewField(0) = "G"
@@ -390,7 +390,7 @@ Partial Friend Class Form1
                 sList(0) = "Add"
                 sList(1) = "Subtract"
 
-                oDoc.CreateTextField("Label4", 1, rArray, AlignType.pdoAlignRight, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "+", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Label4", 1, rArray, AlignType.pdoAlignRight, FieldBorderType.pdoFieldBorderSolid, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "+", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(0) = rArray(0) + 40
                 rArray(2) = rArray(2) + 40
@@ -403,7 +403,7 @@ Partial Friend Class Form1
                 rArray(0) = rArray(0) + 40
                 rArray(2) = rArray(2) + 40
 
-                oDoc.CreateTextField("Label5", 1, rArray, AlignType.pdoAlignRight, FieldBorderType.borderInvisible, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "-", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
+                oDoc.CreateTextField("Label5", 1, rArray, AlignType.pdoAlignRight, FieldBorderType.pdoFieldBorderSolid, 0, False, 0, "", FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, vNewField, "", Nothing, FontType.pdoHelvetica, 24, "", "-", FieldTriggerType.pdoNone, "", RotationType.pdo__0)
 
                 rArray(0) = rArray(0) + 40
                 rArray(2) = rArray(2) + 40
@@ -459,7 +459,7 @@ Partial Friend Class Form1
         strHTMname = AppPath & "\debug.htm"
 
         ' debug.htm is written next to the PDF and replaces any earlier copy.
-        docX.SaveAs(strHTMname, PDFFileType.tohtml)
+        docX.SaveAs(strHTMname, PDFFileType.pdoHTML4)
 
         ' The document is closed before the browser is launched on the HTML file.
         docX.CloseDoc()

@@ -164,7 +164,7 @@ Partial Friend Class Form1
                 If j = 1 Then
                     'Create bookmarks
                     j = doc1.CreateBookmarksFromArray(arr)
-                    b = doc1.SetPageView(PageViewStyle.SetFitWidth)
+                    b = doc1.SetPageView(PageViewStyle.pdoPageViewBookmarks)
 
                     doc1.Save(SaveType.pdoSaveChangesOnly)
                     doc1.CloseDoc()
@@ -289,7 +289,7 @@ Partial Friend Class Form1
                 If j = 1 Then
                     'Create bookmarks
                     j = doc1.CreateBookmarksFromArray(arr)
-                    b = doc1.SetPageView(PageViewStyle.SetFitWidth)
+                    b = doc1.SetPageView(PageViewStyle.pdoPageViewBookmarks)
 
                     doc1.Save(SaveType.pdoSaveChangesOnly)
                     doc1.CloseDoc()
@@ -424,7 +424,7 @@ Partial Friend Class Form1
             rect(1) = rect(1) - 70 : rect(3) = rect(3) - 70
 
             'Set the color that will be used by our button field
-            doc1.SetColor(ColorType.AlternateForegroundColor, color)
+            doc1.SetColor(ColorType.pdoGray, color)
 
             ' After a further 70 step, Button1 sits at y 555–505. calculateNow makes Field3's
             ' calculate script run.
@@ -591,7 +591,7 @@ Partial Friend Class Form1
                 If i = 1 Then
                     'Create bookmarks
                     i = doc1.CreateBookmarksFromArray(arr)
-                    b = doc1.SetPageView(PageViewStyle.SetFitWidth)
+                    b = doc1.SetPageView(PageViewStyle.pdoPageViewBookmarks)
 
                     doc1.Save(SaveType.pdoSaveChangesOnly)
                     doc1.CloseDoc()
@@ -654,7 +654,7 @@ Partial Friend Class Form1
                 j = doc1.SetBookmarkProperty(rgb, BookmarkStyleType.pdoBookmarkItalic, 2)
                 rgb(1) = 0 : rgb(2) = 0.5 : rgb(3) = 0.3
                 j = doc1.SetBookmarkProperty(rgb, BookmarkStyleType.pdoBookmarkNormal, 3)
-                b = doc1.SetPageView(PageViewStyle.SetFitWidth)
+                b = doc1.SetPageView(PageViewStyle.pdoPageViewBookmarks)
 
                 'Save and close PDF
                 doc1.Save(SaveType.pdoSaveChangesOnly)

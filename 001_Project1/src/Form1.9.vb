@@ -135,7 +135,7 @@ Partial Friend Class Form1
 				'' 'New Word Processor Methods
 				
 				' Insert the comment
-				lNumInserted = oDOCfile.FindAndCommentText("the debugger", "replace this text", 3, 3, False, NoteIconType.NoteIconNone, Nothing, "John Doe", "Subject", 0, False, False, AlignType.pdoAlignLeft, NoteStateType.pdoNoteStateNone, True)
+				lNumInserted = oDOCfile.FindAndCommentText("the debugger", "replace this text", 3, 3, False, NoteIconType.pdoNoteIconNote, Nothing, "John Doe", "Subject", 0, False, False, AlignType.pdoAlignLeft, NoteStateType.pdoNoteStateNone, True)
 				
 				' Save the document
 				oDOCfile.Save(SaveType.pdoSaveChangesOnly)
@@ -374,7 +374,7 @@ Partial Friend Class Form1
 				
 				' Add a signature field
 				'' 'New Form Methods
-				oDOCfile.CreateSignatureField("MyField", 1, New Object(){10, 765, 270, 715}, FieldBorderType.pdoFieldBorderSolid, FieldDisplayType.pdoFieldDisplayVisible, Nothing, 2, False, False, Nothing, "", Nothing, 10, "Signature Field", "Lemon", FieldTriggerType.OpenOrClose, "app.alert('I was clicked.', 1, 0);", 0)
+				oDOCfile.CreateSignatureField("MyField", 1, New Object(){10, 765, 270, 715}, FieldBorderType.pdoFieldBorderSolid, FieldDisplayType.pdoFieldDisplayVisible, Nothing, 2, False, False, Nothing, "", Nothing, 10, "Signature Field", "Lemon", FieldTriggerType.pdoMouseUp, "app.alert('I was clicked.', 1, 0);", 0)
 				
 				' Save the document
 				oDOCfile.Save(SaveType.pdoSaveChangesOnly)
