@@ -301,10 +301,7 @@ Partial Friend Class Form1
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
     End Sub
 
-    ''' <summary>
-    ''' There is no Handles clause, so this runs only if attached with AddHandler.
-    ''' </summary>
-    Private Sub Command8_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub Command8_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command8.Click
         On Error Resume Next
 
         'Change to hourglass cursor
@@ -349,10 +346,7 @@ Partial Friend Class Form1
 		oPDFmaker.OpenPDF(FileName,4)
 	End Sub
 	
-	''' <summary>
-	''' There is no Handles clause, so this runs only if attached with AddHandler.
-	''' </summary>
-	Private Sub Command9_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub Command9_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command9.Click
 		On Error Resume Next
 
 		'Change to hourglass cursor

@@ -8,7 +8,7 @@ Partial Friend Class Form1
     ''' Builds report.pdf with one example per page, then opens it. Each section starts with
     ''' AddPageBreak, a red title and three blank lines.
     ''' </summary>
-    Private Sub Button1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim RecordCount As Integer
         Dim Ndocument As GardeVel.NewDocument
         Dim data(,) As Object
@@ -186,7 +186,7 @@ Partial Friend Class Form1
     End Sub
 
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
 
         ' With On Error Resume Next, failures don't throw. The Err.Number checks below are the
         ' only place a failed conversion shows up.
@@ -244,7 +244,7 @@ Partial Friend Class Form1
     End Sub
 
 
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
 
         ' Same flow as Button2_Click, but the matched text is underlined instead of highlighted.
         On Error Resume Next
@@ -293,7 +293,7 @@ Partial Friend Class Form1
 
     End Sub
 
-    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
 
         ' Same flow as Button2_Click, but the matched text is struck out instead of highlighted.
         On Error Resume Next
@@ -378,7 +378,7 @@ Partial Friend Class Form1
         End If
     End Sub
 
-    Private Sub Button5_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button5_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
         Dim ImageFile As String
         ImageFile = AppPath & "\file.jpg"
         oPDFmaker.CreateThumbnailImage(AppPath & "\pdfmcls.pdf", ImageFile, 20, 1, 4)
@@ -389,7 +389,7 @@ Partial Friend Class Form1
     ''' Fills two form fields and writes the result to new.pdf. fields.pdf stays unchanged because
     ''' only its copy is read.
     ''' </summary>
-    Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
         Dim newpdffile As String
         Dim udoc As GardeVel.Document
         Dim ufield As GardeVel.Field
@@ -416,7 +416,7 @@ Partial Friend Class Form1
     ''' Builds one letter per row of the query. Each letter goes to report&lt;c&gt;.pdf, and c
     ''' starts at 0. nd has three slots, indices 0 to 2, and each row read takes the next one.
     ''' </summary>
-    Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button7.Click
         'Create a series of personalized form letters from database queries
         Dim i, c As Integer
         Dim Cn As OleDb.OleDbConnection

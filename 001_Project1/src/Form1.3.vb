@@ -55,7 +55,7 @@ Partial Friend Class Form1
 
 #Region "Methods"
 
-    Private Sub Command1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Command1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Command1.Click
 
         'Creates a PDF from an Excel sheet using COM Interop
 
@@ -115,7 +115,7 @@ Partial Friend Class Form1
 
     End Sub
 
-    Private Sub Command10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Command10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Command10.Click
 
         'Creates a PDF from a PowerPoint presentaion using COM Interop
 
@@ -168,7 +168,7 @@ Partial Friend Class Form1
 
     End Sub
 
-    Private Sub Command11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Command11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Command11.Click
 
         'Creates a PDF from a Publisher file using COM Interop
 
@@ -221,7 +221,7 @@ Partial Friend Class Form1
 
     End Sub
 
-    Private Sub Command12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Command12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Command12.Click
 
         'Creates multiple PDF's from multiple Excel sheets
 
@@ -378,7 +378,7 @@ Partial Friend Class Form1
 
     End Sub
 
-    Private Sub Command14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Command14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Command14.Click
 
         'Create a PDF file from multiple PS files
 
@@ -471,7 +471,7 @@ Partial Friend Class Form1
 
     End Sub
 
-    Private Sub Command15_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Command15_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Command15.Click
 
         'Creates a PDF file from a visio file
 
@@ -525,7 +525,7 @@ Partial Friend Class Form1
 
     End Sub
 
-    Private Sub Command16_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Command16_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Command16.Click
 
         'Creates a PDF file from an image file type
 
@@ -570,7 +570,7 @@ Partial Friend Class Form1
 
     End Sub
 
-    Private Sub Command17_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Command17_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Command17.Click
 
         'Create a multiple PDF file from a different image file types and other file formats
 
@@ -653,7 +653,7 @@ Partial Friend Class Form1
 
     End Sub
 
-    Private Sub Command18_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Command18_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Command18.Click
 
         'Create a multiple PDF file from a multiple PDF files
 
@@ -706,7 +706,7 @@ Partial Friend Class Form1
 
     End Sub
 
-    Private Sub Command19_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Command19_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Command19.Click
 
         'Creates a multiple PDF file from a multiple image files
 
@@ -757,7 +757,7 @@ Partial Friend Class Form1
 
     End Sub
 
-    Private Sub Command2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Command2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Command2.Click
 
         'Creates a PDF from a Microsoft Word document using COM Interop
 
@@ -818,7 +818,7 @@ Partial Friend Class Form1
     ''' also matches all.pdf; after one run, the earlier all.pdf is among the files found by the
     ''' next merge, along with every other sample output.
     ''' </summary>
-    Private Sub Command20_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Command20_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Command20.Click
 
         'Merges all PDF files in this directory into one file
 
@@ -860,7 +860,7 @@ Partial Friend Class Form1
 
     End Sub
 
-    Private Sub Command21_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Command21_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Command21.Click
 
         'Prints a PDF file using the CreatePDF object
 
@@ -901,7 +901,7 @@ Partial Friend Class Form1
 
     End Sub
 
-    Private Sub Command22_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Command22_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Command22.Click
 
         'Create a Word document from an Excel file by first converting it to a PDF file
 
@@ -963,7 +963,7 @@ Partial Friend Class Form1
 
     End Sub
 
-    Private Sub Command23_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Command23_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Command23.Click
 
         'Create PDF file from multiple Access Reports
 

@@ -88,7 +88,7 @@ Partial Friend Class Form1
 		Cursor.Current = Cursors.Default
 	End Sub
 	
-	Private Sub Command25_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub Command25_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command25.Click
 		Dim strResultPDFfile, strWordfile As String
 		
 		On Error Resume Next
@@ -112,7 +112,7 @@ Partial Friend Class Form1
 		End If
 	End Sub
 	
-	Private Sub Command26_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub Command26_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command26.Click
 		Dim strResultPDFfile, strCRfile As String
 		
 		On Error Resume Next
@@ -144,7 +144,7 @@ Partial Friend Class Form1
 		End If
 	End Sub
 	
-	Private Sub Command27_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub Command27_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command27.Click
 		Dim strResultPDFfile, strAutoCad As String
 		' Three elements, indexes 0 to 2.
 		Dim intPageNumbers(2) As Short
@@ -192,7 +192,7 @@ Partial Friend Class Form1
 		End If
 	End Sub
 	
-	Private Sub Command28_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub Command28_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command28.Click
 		Dim strResultPDFfile, strWebAddress As String
 		
 		On Error Resume Next
@@ -213,7 +213,7 @@ Partial Friend Class Form1
 		End If
 	End Sub
 	
-	Private Sub Command29_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub Command29_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command29.Click
 		Dim strURL As String
 		
 		strURL = "http://www.pdfvendor.example"
@@ -222,7 +222,7 @@ Partial Friend Class Form1
 		Process.Start(strURL)
 	End Sub
 	
-	Private Sub Command3_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub Command3_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command3.Click
 		Dim strWebAddress As String
 		Dim intAnswer As MsgBoxResult
 		
@@ -239,7 +239,7 @@ Partial Friend Class Form1
 		Process.Start(strWebAddress)
 	End Sub
 	
-	Private Sub Command30_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub Command30_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command30.Click
 		Dim strResultPDFfile, strImageFile As String
 		
 		On Error Resume Next
@@ -272,7 +272,7 @@ Partial Friend Class Form1
 		End If
 	End Sub
 	
-	Private Sub Command31_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub Command31_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command31.Click
 		Dim oDoc As GardeVel.Document
 		
 		Dim strResultPDFfile, strText As String
@@ -384,7 +384,7 @@ Partial Friend Class Form1
 		MsgBox(strBookmarks, MsgBoxStyle.OkOnly, CStr(intBookmarks) & " bookmarks")
 	End Sub
 	
-	Private Sub Command33_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub Command33_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command33.Click
 		Dim oDoc As GardeVel.Document
 		
 		Dim vntBookmark(,) As Object
@@ -506,7 +506,7 @@ Partial Friend Class Form1
 		Cursor.Current = Cursors.Default
 	End Sub
 	
-	Private Sub Command34_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub Command34_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command34.Click
 		Dim oDoc As GardeVel.Document
 		
 		Dim vntBookmark(,) As Object
@@ -612,7 +612,7 @@ Partial Friend Class Form1
 		Cursor.Current = Cursors.Default
 	End Sub
 	
-	Private Sub Command35_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub Command35_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command35.Click
 		Dim oDoc As GardeVel.Document
 		
 		' Two columns only: title and page.
@@ -706,7 +706,7 @@ Partial Friend Class Form1
 		Cursor.Current = Cursors.Default
 	End Sub
 	
-	Private Sub Command36_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub Command36_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command36.Click
 		Dim oDoc As GardeVel.Document
 		
 		Dim bookmark(9, 1) As Object
@@ -787,7 +787,7 @@ Partial Friend Class Form1
 		Cursor.Current = Cursors.Default
 	End Sub
 	
-	Private Sub Command37_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub Command37_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command37.Click
 		Dim oDoc As GardeVel.Document
 		
 		Dim bookmark(9, 1) As Object

@@ -4,7 +4,7 @@ Imports GardeVel
 Partial Friend Class Form1
     Inherits System.Windows.Forms.Form
 
-    Private Sub Command38_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub Command38_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command38.Click
         ' Create bookmarks in Acrobat from array of values.
 
         On Error Resume Next
@@ -97,7 +97,7 @@ Partial Friend Class Form1
 
     End Sub
 
-    Private Sub Command39_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub Command39_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command39.Click
         ' Create bookmarks in Acrobat from array of values.
 
         On Error Resume Next
@@ -178,7 +178,7 @@ Partial Friend Class Form1
 
     End Sub
 
-    Private Sub Command4_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub Command4_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command4.Click
         ' Create PostScript from Excel
         On Error Resume Next
 
@@ -212,7 +212,7 @@ Partial Friend Class Form1
 
     End Sub
 
-    Private Sub Command40_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub Command40_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command40.Click
         ' Remove a bookmark from a PDF file that has been opened.
         On Error Resume Next
         Cursor.Current = Cursors.WaitCursor
@@ -294,7 +294,7 @@ Partial Friend Class Form1
 
     End Sub
 
-    Private Sub Command41_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub Command41_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command41.Click
         ' Add bookmark to PDF file.
         On Error Resume Next
 

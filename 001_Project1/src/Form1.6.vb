@@ -100,7 +100,7 @@ Partial Friend Class Form1
         System.Windows.Forms.Cursor.Current = Cursors.Default
     End Sub
 	
-	Private Sub Command5_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub Command5_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command5.Click
 		On Error Resume Next
 		
 		Dim outfile As String

@@ -62,7 +62,7 @@ Partial Friend Class Form1
         Cursor.Current = Cursors.Default
     End Sub
 
-    Private Sub Command6_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub Command6_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command6.Click
         On Error Resume Next
 
         Dim pdf As String

@@ -212,7 +212,7 @@ Partial Friend Class Form1
 		
 	End Sub
 	
-	Private Sub Command7_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub Command7_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command7.Click
 		''' Combining File Types
 		Dim sPostScriptFiles(3) As String
         On Error Resume Next
