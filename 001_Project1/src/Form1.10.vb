@@ -382,14 +382,14 @@ Partial Friend Class Form1
         oPDFmaker = New GardeVel.CreatePDF
         ' This is set before the title is built, so the title shows this path rather than the
         ' default.
-        oPDFmaker.TempFilePath = "c:\temp"
+        oPDFmaker.TempFilePath = My.Settings.TempFilePath
 
 
 		AppName = "PDF Maker Class .NET Demo"
 		Me.Text = AppName & " - Acrobat Version: " & oPDFmaker.AcrobatVersion & ", Print Driver: " & oPDFmaker.PrinterName & ", Temporary File Path: " & oPDFmaker.TempFilePath
 
         ' The handlers append "\name" to this path, so it must not end with a backslash.
-        AppPath = "C:\Program Files\GardeVel Software Inc\PDF Maker Class .NET"
+        AppPath = My.Settings.AppPath
 	End Sub
 	
 	Private Sub Form1_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Closed
