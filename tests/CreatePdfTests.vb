@@ -10,3 +10,40 @@ Public Class AuthoringTests
     End Sub
 
 End Class
+
+Public Class MergeTests
+
+    <Fact>
+    Public Sub MultiPdfHoldsEveryPageOfEachFileInOrder()
+        Dim pdf = OutFile("merged.pdf")
+        Maker().CreatePDFfromMultiPDF(pdf, New String() {PagesPdf("first", 2), PagesPdf("second", 1)})
+        Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
+            Assert.Equal(New String() {"first page 1", "first page 2", "second page 1"}, doc.GetPages().Select(Function(p) String.Join(" ", p.GetWords().Select(Function(w) w.Text))).ToArray())
+        End Using
+    End Sub
+
+End Class
+
+Public Class BookmarkTests
+
+    ' The tree of titles, each as "title>page", children in brackets.
+    Private Shared Function Tree(ByVal nodes As IEnumerable(Of UglyToad.PdfPig.Outline.BookmarkNode)) As String
+        Return String.Join(",", nodes.Select(Function(n) n.Title & ">" & CType(n, UglyToad.PdfPig.Outline.DocumentBookmarkNode).PageNumber & If(n.Children.Count > 0, "[" & Tree(n.Children) & "]", "")))
+    End Function
+
+    <Fact>
+    Public Sub ArrayBecomesNestedBookmarksGoingToTheirPages()
+        Dim pdf = PagesPdf("bookmarks", 5)
+        Dim rows(,) As Object = {{"A", 1, 1, 30, 500}, {"A.1", 2, 2, 30, 500}, {"A.1.1", 3, 3, 30, 500}, {"B", 1, 4, 30, 500}, {"B.1", 2, 5, 30, 500}}
+        Dim oDoc = Maker().OpenDocument(pdf)
+        Assert.Equal(5, oDoc.CreateBookmarksFromArray(rows))
+        oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
+        oDoc.CloseDoc()
+        Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
+            Dim marks As UglyToad.PdfPig.Outline.Bookmarks = Nothing
+            Assert.True(doc.TryGetBookmarks(marks))
+            Assert.Equal("A>1[A.1>2[A.1.1>3]],B>4[B.1>5]", Tree(marks.Roots))
+        End Using
+    End Sub
+
+End Class

@@ -8,7 +8,13 @@ Public Module Jobs
             Dim strTemp = Path.Combine(Path.GetTempPath(), "gardevel-tests")
             ' A fresh folder each run: Mono's MkDir reports an existing folder with another error than 75.
             If Directory.Exists(strTemp) Then Directory.Delete(strTemp, True)
+            ' The trial prompt shown while it is made is answered No, as a user who does not buy
+            ' yet; the use still counts.
+            Dim answer As New System.Windows.Forms.Timer With {.Interval = 300}
+            AddHandler answer.Tick, Sub() System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().ToList().ForEach(Sub(f) f.Close())
+            answer.Start()
             m_maker = New GardeVel.CreatePDF
+            answer.Stop()
             m_maker.TempFilePath = strTemp
         End If
         Return m_maker
@@ -16,6 +22,15 @@ Public Module Jobs
 
     Public Function OutFile(ByVal strName As String) As String
         Return Path.Combine(Maker().TempFilePath, strName)
+    End Function
+
+    ' A PDF of the given pages, each holding its own "Page n" line, made through the text-file job.
+    Public Function PagesPdf(ByVal strName As String, ByVal intPages As Integer) As String
+        Dim txt = OutFile(strName & ".txt")
+        File.WriteAllLines(txt, Enumerable.Range(1, intPages * 60).Select(Function(i) If(i Mod 60 = 1, strName & " page " & (i \ 60 + 1), "")))
+        Dim pdf = OutFile(strName & ".pdf")
+        Maker().CreatePDFfromTextFile(pdf, txt, False)
+        Return pdf
     End Function
 
     Public Function PdfText(ByVal strPDF As String) As String

@@ -202,13 +202,13 @@ ErrorHandler:
 			' is not cut off.
 			WaitForFileCreation(strTempPS)
 			objExcel.DisplayAlerts = True
-			System.Runtime.InteropServices.Marshal.ReleaseComObject(objExcelWorksheet)
+			Marshal.ReleaseComObject(objExcelWorksheet)
 			objExcelWorksheet = Nothing
 			objExcelWorkbook.Close(False)
-			System.Runtime.InteropServices.Marshal.ReleaseComObject(objExcelWorkbook)
+			Marshal.ReleaseComObject(objExcelWorkbook)
 			objExcelWorkbook = Nothing
 			objExcel.Quit()
-			System.Runtime.InteropServices.Marshal.ReleaseComObject(objExcel)
+			Marshal.ReleaseComObject(objExcel)
 			objExcel = Nothing
 			' This runs after every Excel reference is set to Nothing, so on success the Finally
 			' block does no second close or quit.
@@ -221,15 +221,15 @@ ErrorHandler:
 			If objExcelWorkbook IsNot Nothing Then
 				objExcelWorkbook.Close(False)
 				If objExcelWorksheet IsNot Nothing Then
-					System.Runtime.InteropServices.Marshal.ReleaseComObject(objExcelWorksheet)
+					Marshal.ReleaseComObject(objExcelWorksheet)
 				End If
 				objExcelWorksheet = Nothing
-				System.Runtime.InteropServices.Marshal.ReleaseComObject(objExcelWorkbook)
+				Marshal.ReleaseComObject(objExcelWorkbook)
 				objExcelWorkbook = Nothing
 			End If
 			If objExcel IsNot Nothing Then
 				objExcel.Quit()
-				System.Runtime.InteropServices.Marshal.ReleaseComObject(objExcel)
+				Marshal.ReleaseComObject(objExcel)
 				objExcel = Nothing
 			End If
 		End Try

@@ -112,13 +112,13 @@ Partial Public NotInheritable Class CreatePDF
         Finally
             ' The report is released before the application that opened it.
             If Not objReport Is Nothing Then
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(objReport)
+                Marshal.ReleaseComObject(objReport)
                 objReport = Nothing
             End If
             If Not objCrystalApp Is Nothing Then
                 'Shut down the OLE server (EXE). (VERY important!)
                 CallByName(objCrystalApp, BduSX.TextCodec.DecodeBase64Unicode("QwBhAG4AQwBsAG8AcwBlAA=="), CallType.Method)
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(objCrystalApp)
+                Marshal.ReleaseComObject(objCrystalApp)
                 objCrystalApp = Nothing
             End If
         End Try
@@ -181,14 +181,14 @@ Partial Public NotInheritable Class CreatePDF
             ' 8 Jan 2004: Added to shutdown
             ' run-away instance of Crystal
             If Not objReport Is Nothing Then
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(objReport)
+                Marshal.ReleaseComObject(objReport)
                 objReport = Nothing
             End If
             If Not objCrystalApp Is Nothing Then
                 'Shut down the OLE server (EXE). (VERY important!)
 
                 CallByName(objCrystalApp, BduSX.TextCodec.DecodeBase64Unicode("QwBhAG4AQwBsAG8AcwBlAA=="), CallType.Method)
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(objCrystalApp)
+                Marshal.ReleaseComObject(objCrystalApp)
                 objCrystalApp = Nothing
             End If
         End Try
@@ -253,14 +253,14 @@ ByVal strCrystalReport As String, ByVal lngStartPage As Integer)
             ' 8 Jan 2004: Added to shutdown
             ' run-away instance of Crystal
             If Not objReport Is Nothing Then
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(objReport)
+                Marshal.ReleaseComObject(objReport)
                 objReport = Nothing
             End If
             If Not objCrystalApp Is Nothing Then
                 'Shut down the OLE server (EXE). (VERY important!)
 
                 CallByName(objCrystalApp, BduSX.TextCodec.DecodeBase64Unicode("QwBhAG4AQwBsAG8AcwBlAA=="), CallType.Method)
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(objCrystalApp)
+                Marshal.ReleaseComObject(objCrystalApp)
                 objCrystalApp = Nothing
             End If
         End Try

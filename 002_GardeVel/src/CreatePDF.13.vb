@@ -110,13 +110,13 @@ Partial Public NotInheritable Class CreatePDF
             ' Release order is worksheet, then the workbook closed with False (no save), then the
             ' application quit. Each variable is set to Nothing so Finally does not close or
             ' release it a second time.
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(xlWorksheet)
+            Marshal.ReleaseComObject(xlWorksheet)
             xlWorksheet = Nothing
             xlWorkbook.Close(False)
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(xlWorkbook)
+            Marshal.ReleaseComObject(xlWorkbook)
             xlWorkbook = Nothing
             xlApp.Quit()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(xlApp)
+            Marshal.ReleaseComObject(xlApp)
             xlApp = Nothing
 
             ' Called only after Excel is fully released. This overload passes an empty job-options
@@ -134,9 +134,9 @@ Partial Public NotInheritable Class CreatePDF
             If xlWorkbook Is Nothing = False Then
                 ' Clean up Excel and close file 
                 xlWorkbook.Close(False)
-                If xlWorksheet Is Nothing = False Then System.Runtime.InteropServices.Marshal.ReleaseComObject(xlWorksheet)
+                If xlWorksheet Is Nothing = False Then Marshal.ReleaseComObject(xlWorksheet)
                 xlWorksheet = Nothing
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(xlWorkbook)
+                Marshal.ReleaseComObject(xlWorkbook)
                 xlWorkbook = Nothing
             End If
 
@@ -145,7 +145,7 @@ Partial Public NotInheritable Class CreatePDF
             If xlApp Is Nothing = False Then
                 ' Clean up Excel and close file 
                 xlApp.Quit()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(xlApp)
+                Marshal.ReleaseComObject(xlApp)
                 xlApp = Nothing
             End If
 
@@ -215,13 +215,13 @@ Partial Public NotInheritable Class CreatePDF
 
             ' Clean up Excel and close file 
             xlApp.DisplayAlerts = True
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(xlWorksheet)
+            Marshal.ReleaseComObject(xlWorksheet)
             xlWorksheet = Nothing
             xlWorkbook.Close(False)
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(xlWorkbook)
+            Marshal.ReleaseComObject(xlWorkbook)
             xlWorkbook = Nothing
             xlApp.Quit()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(xlApp)
+            Marshal.ReleaseComObject(xlApp)
             xlApp = Nothing
 
             ' blnApplySecurity goes in the fourth argument, where the other overloads pass False,
@@ -237,9 +237,9 @@ Partial Public NotInheritable Class CreatePDF
             If xlWorkbook Is Nothing = False Then
                 ' Clean up Excel and close file 
                 xlWorkbook.Close(False)
-                If xlWorksheet Is Nothing = False Then System.Runtime.InteropServices.Marshal.ReleaseComObject(xlWorksheet)
+                If xlWorksheet Is Nothing = False Then Marshal.ReleaseComObject(xlWorksheet)
                 xlWorksheet = Nothing
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(xlWorkbook)
+                Marshal.ReleaseComObject(xlWorkbook)
                 xlWorkbook = Nothing
             End If
 
@@ -247,7 +247,7 @@ Partial Public NotInheritable Class CreatePDF
             If xlApp Is Nothing = False Then
                 ' Clean up Excel and close file 
                 xlApp.Quit()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(xlApp)
+                Marshal.ReleaseComObject(xlApp)
                 xlApp = Nothing
             End If
 

@@ -88,20 +88,20 @@ Partial Public NotInheritable Class CreatePDF
             ' Release order is worksheet, workbook, then application. Each variable is set to
             ' Nothing so the Finally block, which also runs on success, does not close or quit a
             ' second time.
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(objExcelWS)
+            Marshal.ReleaseComObject(objExcelWS)
             objExcelWS = Nothing
 
             'Release the Document object.
             objDocument.Close(False)
             ' Close(False) discards changes such as the gridline setting, so the source workbook
             ' is left unchanged on disk.
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(objDocument)
+            Marshal.ReleaseComObject(objDocument)
             objDocument = Nothing
 
             'Release the Application object.
             objExcelApp.Quit()
             ' Quit comes before the release so the Excel process can end before BuildPDF runs.
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(objExcelApp)
+            Marshal.ReleaseComObject(objExcelApp)
             objExcelApp = Nothing
 
             ' Create the PDF.
@@ -119,17 +119,17 @@ Partial Public NotInheritable Class CreatePDF
                 ' The worksheet may still be Nothing if the failure came from Open or from the
                 ' Worksheets lookup.
                 If Not objExcelWS Is Nothing Then
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(objExcelWS)
+                    Marshal.ReleaseComObject(objExcelWS)
                     objExcelWS = Nothing
                 End If
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(objDocument)
+                Marshal.ReleaseComObject(objDocument)
                 objDocument = Nothing
             End If
             ' Quitting here keeps a failed conversion from leaving a hidden Excel process running.
             If Not objExcelApp Is Nothing Then
                 'Release the Application object.
                 objExcelApp.Quit()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(objExcelApp)
+                Marshal.ReleaseComObject(objExcelApp)
                 objExcelApp = Nothing
             End If
         End Try
@@ -192,17 +192,17 @@ Partial Public NotInheritable Class CreatePDF
             'Release the Excel object.
             objExcelApp.DisplayAlerts = True
             ' Set to Nothing after release so Finally treats the worksheet as already handled.
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(objExcelWS)
+            Marshal.ReleaseComObject(objExcelWS)
             objExcelWS = Nothing
 
             'Release the Document object.
             objDocument.Close(False)
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(objDocument)
+            Marshal.ReleaseComObject(objDocument)
             objDocument = Nothing
 
             'Release the Application object.
             objExcelApp.Quit()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(objExcelApp)
+            Marshal.ReleaseComObject(objExcelApp)
             objExcelApp = Nothing
 
             ' Create the PDF.
@@ -217,17 +217,17 @@ Partial Public NotInheritable Class CreatePDF
                 'Release the Document object.
                 objDocument.Close(False)
                 If Not objExcelWS Is Nothing Then
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(objExcelWS)
+                    Marshal.ReleaseComObject(objExcelWS)
                     objExcelWS = Nothing
                 End If
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(objDocument)
+                Marshal.ReleaseComObject(objDocument)
                 objDocument = Nothing
             End If
             ' Ensures the Excel instance started by CreateObject is quit even after a failure.
             If Not objExcelApp Is Nothing Then
                 'Release the Application object.
                 objExcelApp.Quit()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(objExcelApp)
+                Marshal.ReleaseComObject(objExcelApp)
                 objExcelApp = Nothing
             End If
         End Try
@@ -293,17 +293,17 @@ Partial Public NotInheritable Class CreatePDF
             'Release the Excel object.
             objExcelApp.DisplayAlerts = True
             ' The worksheet must be released before the workbook that owns it.
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(objExcelWS)
+            Marshal.ReleaseComObject(objExcelWS)
             objExcelWS = Nothing
 
             'Release the Document object.
             objDocument.Close(False)
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(objDocument)
+            Marshal.ReleaseComObject(objDocument)
             objDocument = Nothing
 
             'Release the Application object.
             objExcelApp.Quit()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(objExcelApp)
+            Marshal.ReleaseComObject(objExcelApp)
             objExcelApp = Nothing
 
             ' Create the PDF.
@@ -317,10 +317,10 @@ Partial Public NotInheritable Class CreatePDF
                 'Release the Document object.
                 objDocument.Close(False)
                 If Not objExcelWS Is Nothing Then
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(objExcelWS)
+                    Marshal.ReleaseComObject(objExcelWS)
                     objExcelWS = Nothing
                 End If
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(objDocument)
+                Marshal.ReleaseComObject(objDocument)
                 objDocument = Nothing
             End If
             ' Quitting and releasing the application here ends the Excel process that CreateObject
@@ -328,7 +328,7 @@ Partial Public NotInheritable Class CreatePDF
             If Not objExcelApp Is Nothing Then
                 'Release the Application object.
                 objExcelApp.Quit()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(objExcelApp)
+                Marshal.ReleaseComObject(objExcelApp)
                 objExcelApp = Nothing
             End If
         End Try

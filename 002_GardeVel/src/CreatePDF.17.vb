@@ -93,10 +93,10 @@ Partial Public NotInheritable Class CreatePDF
             objXL.DisplayAlerts = True
             ' Closing with False discards the page setup changes made above.
             wks.Close(False)
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(wks)
+            Marshal.ReleaseComObject(wks)
             wks = Nothing
             objXL.Quit()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(objXL)
+            Marshal.ReleaseComObject(objXL)
             objXL = Nothing
 
             ' The PostScript files are combined only after Excel has quit and all files have been
@@ -118,15 +118,15 @@ Partial Public NotInheritable Class CreatePDF
             If Not wks Is Nothing Then
                 wks.Close(False)
                 If Not rngItem Is Nothing Then
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(rngItem)
+                    Marshal.ReleaseComObject(rngItem)
                 End If
                 rngItem = Nothing
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(wks)
+                Marshal.ReleaseComObject(wks)
                 wks = Nothing
             End If
             If Not objXL Is Nothing Then
                 objXL.Quit()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(objXL)
+                Marshal.ReleaseComObject(objXL)
                 objXL = Nothing
             End If
         End Try
@@ -216,10 +216,10 @@ Partial Public NotInheritable Class CreatePDF
 
             objXL.DisplayAlerts = True
             wks.Close(False)
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(wks)
+            Marshal.ReleaseComObject(wks)
             wks = Nothing
             objXL.Quit()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(objXL)
+            Marshal.ReleaseComObject(objXL)
             objXL = Nothing
 
             ' As in the first overload, the PDF is built from the paths in sheet order after Excel
@@ -237,15 +237,15 @@ Partial Public NotInheritable Class CreatePDF
             If Not wks Is Nothing Then
                 wks.Close(False)
                 If Not rngItem Is Nothing Then
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(rngItem)
+                    Marshal.ReleaseComObject(rngItem)
                 End If
                 rngItem = Nothing
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(wks)
+                Marshal.ReleaseComObject(wks)
                 wks = Nothing
             End If
             If Not objXL Is Nothing Then
                 objXL.Quit()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(objXL)
+                Marshal.ReleaseComObject(objXL)
                 objXL = Nothing
             End If
         End Try

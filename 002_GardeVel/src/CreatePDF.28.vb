@@ -69,7 +69,7 @@ Partial Public NotInheritable Class CreatePDF
         Else
             objAcrDoc = Nothing
             objAcrBookmark = Nothing
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(objAcr)
+            Marshal.ReleaseComObject(objAcr)
             objAcr = Nothing
             ' With the handler active, this raise jumps to the error label. There the window is
             ' closed and the error is raised again with the assembly name as its source. Exit is
@@ -81,7 +81,7 @@ Partial Public NotInheritable Class CreatePDF
         objAcrAVDoc = Nothing
         objAcrDoc = Nothing
         objAcrBookmark = Nothing
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(objAcr)
+        Marshal.ReleaseComObject(objAcr)
         objAcr = Nothing
         Exit Sub
 CreateBookmarksInPDF_Error:
@@ -99,7 +99,7 @@ CreateBookmarksInPDF_Error:
         objAcrBookmark = Nothing
         If Not objAcr Is Nothing Then
             objAcr.Exit()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(objAcr)
+            Marshal.ReleaseComObject(objAcr)
             objAcr = Nothing
         End If
         ' Passes the original error number and description on to the caller, with the source set
@@ -153,14 +153,14 @@ CreateBookmarksInPDF_Error:
         Else
             objAcrDoc = Nothing
             objAcrBookmark = Nothing
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(objAcr)
+            Marshal.ReleaseComObject(objAcr)
             objAcr = Nothing
             Err.Raise(APP_ERROR, , "Can't open file " & strPDFFile & ".")
         End If
         objAcrAVDoc = Nothing
         objAcrDoc = Nothing
         objAcrBookmark = Nothing
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(objAcr)
+        Marshal.ReleaseComObject(objAcr)
         objAcr = Nothing
         Exit Sub
 CreateBookmarksInPDF_Error:
@@ -176,7 +176,7 @@ CreateBookmarksInPDF_Error:
         objAcrBookmark = Nothing
         If Not objAcr Is Nothing Then
             objAcr.Exit()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(objAcr)
+            Marshal.ReleaseComObject(objAcr)
             objAcr = Nothing
         End If
         Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description)

@@ -103,7 +103,7 @@ Partial Public NotInheritable Class CreatePDF
         Else
             objAvPDDoc = Nothing
             objAvPDBm = Nothing
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(objAvPDFApp)
+            Marshal.ReleaseComObject(objAvPDFApp)
             objAvPDFApp = Nothing
 
             Err.Raise(APP_ERROR, , "Can't open file " & strPDFFile & ".")
@@ -113,7 +113,7 @@ Partial Public NotInheritable Class CreatePDF
         objAvAVDoc = Nothing
         objAvPDDoc = Nothing
         objAvPDBm = Nothing
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(objAvPDFApp)
+        Marshal.ReleaseComObject(objAvPDFApp)
         objAvPDFApp = Nothing
 
         Exit Sub
@@ -135,7 +135,7 @@ CreatePDFError:
 
         If Not objAvPDFApp Is Nothing Then
             objAvPDFApp.Exit()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(objAvPDFApp)
+            Marshal.ReleaseComObject(objAvPDFApp)
             objAvPDFApp = Nothing
         End If
 
@@ -188,7 +188,7 @@ CreatePDFError:
         Else
             objAvPDDoc = Nothing
             objAvPDBm = Nothing
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(objAvPDFApp)
+            Marshal.ReleaseComObject(objAvPDFApp)
             objAvPDFApp = Nothing
 
             Err.Raise(APP_ERROR, , "Can't open file" & strPDFFile & ".")
@@ -196,7 +196,7 @@ CreatePDFError:
         objAvAVDoc = Nothing
         objAvPDDoc = Nothing
         objAvPDBm = Nothing
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(objAvPDFApp)
+        Marshal.ReleaseComObject(objAvPDFApp)
         objAvPDFApp = Nothing
 
         Exit Sub
@@ -217,7 +217,7 @@ CreatePDFError:
 
         If Not objAvPDFApp Is Nothing Then
             objAvPDFApp.Exit()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(objAvPDFApp)
+            Marshal.ReleaseComObject(objAvPDFApp)
             objAvPDFApp = Nothing
         End If
 

@@ -80,7 +80,7 @@ Partial Public NotInheritable Class CreatePDF
     Else
       objPDDoc = Nothing
       objPDBook = Nothing
-      System.Runtime.InteropServices.Marshal.ReleaseComObject(objApp)
+      Marshal.ReleaseComObject(objApp)
       'Release Acrobat Object from memory
       objApp = Nothing
       Err.Raise(APP_ERROR, , "Can't open file" & strPDFFile & ".")
@@ -91,7 +91,7 @@ Partial Public NotInheritable Class CreatePDF
     objPDBook = Nothing
     ' Frees the .NET wrapper's reference to the App object; setting the variable to Nothing alone
     ' would leave the reference until garbage collection.
-    System.Runtime.InteropServices.Marshal.ReleaseComObject(objApp)
+    Marshal.ReleaseComObject(objApp)
     'Release Acrobat Object from memory
     objApp = Nothing
     Exit Sub
@@ -110,7 +110,7 @@ AC:
     objPDBook = Nothing
     If Not objApp Is Nothing Then
       objApp.Exit()
-      System.Runtime.InteropServices.Marshal.ReleaseComObject(objApp)
+      Marshal.ReleaseComObject(objApp)
       objApp = Nothing
     End If
     ' Raises the error again to the caller under this assembly's name, after all Acrobat objects
@@ -169,7 +169,7 @@ AC:
     Else
       objPDDoc = Nothing
       objPDBook = Nothing
-      System.Runtime.InteropServices.Marshal.ReleaseComObject(objApp)
+      Marshal.ReleaseComObject(objApp)
       'Release Acrobat Object from memory
       objApp = Nothing
       Err.Raise(APP_ERROR, , "Can't open file" & strPDFFile & ".")
@@ -179,7 +179,7 @@ AC:
     objPDDoc = Nothing
     objPDBook = Nothing
     ' Frees the App wrapper after Exit, in the same order as the first overload.
-    System.Runtime.InteropServices.Marshal.ReleaseComObject(objApp)
+    Marshal.ReleaseComObject(objApp)
     'Release Acrobat Object from memory
     objApp = Nothing
     Exit Sub
@@ -196,7 +196,7 @@ AC:
     objPDBook = Nothing
     If Not objApp Is Nothing Then
       objApp.Exit()
-      System.Runtime.InteropServices.Marshal.ReleaseComObject(objApp)
+      Marshal.ReleaseComObject(objApp)
       objApp = Nothing
     End If
     ' Raises the error again with the assembly name as source once cleanup has finished.
@@ -256,7 +256,7 @@ AC:
     Else
       objPDDoc = Nothing
       objPDBook = Nothing
-      System.Runtime.InteropServices.Marshal.ReleaseComObject(objApp)
+      Marshal.ReleaseComObject(objApp)
       'Release Acrobat Object from memory
       objApp = Nothing
       Err.Raise(APP_ERROR, , "Can't open file" & strPDFFile & ".")
@@ -266,7 +266,7 @@ AC:
     objPDDoc = Nothing
     objPDBook = Nothing
     ' Frees the App wrapper on the normal path after the application has exited.
-    System.Runtime.InteropServices.Marshal.ReleaseComObject(objApp)
+    Marshal.ReleaseComObject(objApp)
     'Release Acrobat Object from memory
     objApp = Nothing
     Exit Sub
@@ -284,7 +284,7 @@ AC:
     If Not objApp Is Nothing Then
       ' Exit runs before the wrapper is freed, because the COM call needs the live reference.
       objApp.Exit()
-      System.Runtime.InteropServices.Marshal.ReleaseComObject(objApp)
+      Marshal.ReleaseComObject(objApp)
       objApp = Nothing
     End If
     ' Raises the error again to the caller after cleanup, as the other two overloads do.

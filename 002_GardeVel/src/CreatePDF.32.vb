@@ -100,7 +100,7 @@ Partial Public NotInheritable Class CreatePDF
         Else
             PDFDoc = Nothing
             PDFBookmark = Nothing
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(AcroApp)
+            Marshal.ReleaseComObject(AcroApp)
             AcroApp = Nothing
             Err.Raise(APP_ERROR, Nothing, "Can't open file" & strPDFFile & ".", Nothing, Nothing)
         End If
@@ -108,7 +108,7 @@ Partial Public NotInheritable Class CreatePDF
         avDoc = Nothing
         PDFDoc = Nothing
         PDFBookmark = Nothing
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(AcroApp)
+        Marshal.ReleaseComObject(AcroApp)
         AcroApp = Nothing
 
         Exit Sub
@@ -129,7 +129,7 @@ TheEnd:
 
         If AcroApp IsNot Nothing Then
             AcroApp.Exit()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(AcroApp)
+            Marshal.ReleaseComObject(AcroApp)
             AcroApp = Nothing
         End If
 
@@ -211,7 +211,7 @@ TheEnd:
         Else
             PDFDoc = Nothing
             PDFBookmark = Nothing
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(AcroApp)
+            Marshal.ReleaseComObject(AcroApp)
             AcroApp = Nothing
             Err.Raise(APP_ERROR, Nothing, "Can't open file" & strPDFFile & ".", Nothing, Nothing)
         End If
@@ -219,7 +219,7 @@ TheEnd:
         avDoc = Nothing
         PDFDoc = Nothing
         PDFBookmark = Nothing
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(AcroApp)
+        Marshal.ReleaseComObject(AcroApp)
         AcroApp = Nothing
 
         Exit Sub
@@ -241,7 +241,7 @@ TheEnd:
 
         If AcroApp IsNot Nothing Then
             Call AcroApp.Exit()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(AcroApp)
+            Marshal.ReleaseComObject(AcroApp)
             AcroApp = Nothing
         End If
 

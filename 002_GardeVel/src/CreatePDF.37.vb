@@ -109,7 +109,7 @@ Partial Public NotInheritable Class CreatePDF
 
             PDDoc = Nothing
             AVDoc = Nothing
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(letApp)
+            Marshal.ReleaseComObject(letApp)
             letApp = Nothing
         Else
             Err.Raise(APP_ERROR, , "Can't open file " & strPDFFile & ".")
@@ -132,7 +132,7 @@ ErrHandler:
 
         If Not letApp Is Nothing Then
             letApp.Exit()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(letApp)
+            Marshal.ReleaseComObject(letApp)
             letApp = Nothing
         End If
 
@@ -189,7 +189,7 @@ ErrHandler:
 
             PDDoc = Nothing
             AVDoc = Nothing
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(letApp)
+            Marshal.ReleaseComObject(letApp)
             letApp = Nothing
         Else
             Err.Raise(APP_ERROR, , "Can't open file " & strPDFFile & ".")
@@ -211,7 +211,7 @@ ErrHandler:
 
         If Not letApp Is Nothing Then
             letApp.Exit()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(letApp)
+            Marshal.ReleaseComObject(letApp)
             letApp = Nothing
         End If
 

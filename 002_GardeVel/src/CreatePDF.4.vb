@@ -307,7 +307,7 @@ ErrorHandler:
 		If VarType(varArray).ToString <> "Object" Then
 			'---varArray is not an array---
 			oExcel.Quit()
-			System.Runtime.InteropServices.Marshal.ReleaseComObject(oExcel)
+			Marshal.ReleaseComObject(oExcel)
 			oExcel = Nothing
 			ExcelToOneDArray = -2
 			Exit Function
@@ -320,7 +320,7 @@ ErrorHandler:
 			'---workbook does not exist---
 			
 			oExcel.Quit()
-			System.Runtime.InteropServices.Marshal.ReleaseComObject(oExcel)
+			Marshal.ReleaseComObject(oExcel)
 			oExcel = Nothing
 			ExcelToOneDArray = -3
 			Exit Function
@@ -360,10 +360,10 @@ ErrorHandler:
 			If Err.Number Then
 				'---error occured---
 				oBook.Close()
-				System.Runtime.InteropServices.Marshal.ReleaseComObject(oBook)
+				Marshal.ReleaseComObject(oBook)
 				oBook = Nothing
 				oExcel.Quit()
-				System.Runtime.InteropServices.Marshal.ReleaseComObject(oExcel)
+				Marshal.ReleaseComObject(oExcel)
 				oExcel = Nothing
 				ExcelToOneDArray = -4
 				Exit Function
@@ -372,10 +372,10 @@ ErrorHandler:
 		Else
 			'---No worksheet found, so close---
 			oBook.Close()
-			System.Runtime.InteropServices.Marshal.ReleaseComObject(oBook)
+			Marshal.ReleaseComObject(oBook)
 			oBook = Nothing
 			oExcel.Quit()
-			System.Runtime.InteropServices.Marshal.ReleaseComObject(oExcel)
+			Marshal.ReleaseComObject(oExcel)
 			oExcel = Nothing
 			ExcelToOneDArray = -4
 			Exit Function
@@ -409,10 +409,10 @@ ErrorHandler:
 		
 		'---close the workbook and Excel---
 		oBook.Close(False)
-		System.Runtime.InteropServices.Marshal.ReleaseComObject(oBook)
+		Marshal.ReleaseComObject(oBook)
 		oBook = Nothing
 		oExcel.Quit()
-		System.Runtime.InteropServices.Marshal.ReleaseComObject(oExcel)
+		Marshal.ReleaseComObject(oExcel)
 		oExcel = Nothing
 		ExcelToOneDArray = 1
 		Exit Function
@@ -421,10 +421,10 @@ ErrorHandler:
 		' Closes the workbook without saving, quits Excel and releases both COM objects, as the
 		' success path does.
 		oBook.Close(False)
-		System.Runtime.InteropServices.Marshal.ReleaseComObject(oBook)
+		Marshal.ReleaseComObject(oBook)
 		oBook = Nothing
 		oExcel.Quit()
-		System.Runtime.InteropServices.Marshal.ReleaseComObject(oExcel)
+		Marshal.ReleaseComObject(oExcel)
 		oExcel = Nothing
 		ExcelToOneDArray = -5
 	End Function

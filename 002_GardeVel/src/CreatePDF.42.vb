@@ -72,7 +72,7 @@ Partial Public NotInheritable Class CreatePDF
             If Not myApp Is Nothing Then
                 myApp.CloseCurrentDatabase()
                 myApp.Quit()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(myApp)
+                Marshal.ReleaseComObject(myApp)
                 myApp = Nothing
             End If
 

@@ -134,7 +134,7 @@ Partial Public NotInheritable Class CreatePDF
                 ' Close(False) discards any changes to the drawing; each reference is set to
                 ' Nothing after release, so the checks that follow skip objects already released.
                 objDocument.Close(False)
-                Call System.Runtime.InteropServices.Marshal.ReleaseComObject(objDocument)
+                Call Marshal.ReleaseComObject(objDocument)
                 objDocument = Nothing
             End If
 
@@ -143,7 +143,7 @@ Partial Public NotInheritable Class CreatePDF
                 ' Quit ends the AutoCAD instance this method created, and ReleaseComObject then
                 ' drops this method's reference to it.
                 objAutoCAD.Quit()
-                Call System.Runtime.InteropServices.Marshal.ReleaseComObject(objAutoCAD)
+                Call Marshal.ReleaseComObject(objAutoCAD)
                 objAutoCAD = Nothing
             End If
         End Try
@@ -151,14 +151,14 @@ Partial Public NotInheritable Class CreatePDF
         'Clean-up time ;-)
         If Not (objDocument Is Nothing) Then
             objDocument.Close()
-            Call System.Runtime.InteropServices.Marshal.ReleaseComObject(objDocument)
+            Call Marshal.ReleaseComObject(objDocument)
             objDocument = Nothing
         End If
 
         'Quit and release AutoCAD
         If Not (objAutoCAD Is Nothing) Then
             objAutoCAD.Quit()
-            Call System.Runtime.InteropServices.Marshal.ReleaseComObject(objAutoCAD)
+            Call Marshal.ReleaseComObject(objAutoCAD)
             objAutoCAD = Nothing
         End If
 
@@ -263,14 +263,14 @@ Partial Public NotInheritable Class CreatePDF
             'Clean-up time ;-)
             If Not (objDocument Is Nothing) Then
                 objDocument.Close(False)
-                Call System.Runtime.InteropServices.Marshal.ReleaseComObject(objDocument)
+                Call Marshal.ReleaseComObject(objDocument)
                 objDocument = Nothing
             End If
 
             'Quit and release AutoCAD
             If Not (objAutoCAD Is Nothing) Then
                 objAutoCAD.Quit()
-                Call System.Runtime.InteropServices.Marshal.ReleaseComObject(objAutoCAD)
+                Call Marshal.ReleaseComObject(objAutoCAD)
                 objAutoCAD = Nothing
             End If
         End Try
@@ -278,14 +278,14 @@ Partial Public NotInheritable Class CreatePDF
         'Clean-up time ;-)
         If Not (objDocument Is Nothing) Then
             objDocument.Close()
-            Call System.Runtime.InteropServices.Marshal.ReleaseComObject(objDocument)
+            Call Marshal.ReleaseComObject(objDocument)
             objDocument = Nothing
         End If
 
         'Quit and release AutoCAD
         If Not (objAutoCAD Is Nothing) Then
             objAutoCAD.Quit()
-            Call System.Runtime.InteropServices.Marshal.ReleaseComObject(objAutoCAD)
+            Call Marshal.ReleaseComObject(objAutoCAD)
             objAutoCAD = Nothing
         End If
 
@@ -393,14 +393,14 @@ Partial Public NotInheritable Class CreatePDF
                 ' The drawing is closed without saving before AutoCAD quits, so Quit is not held
                 ' up by unsaved changes.
                 objDocument.Close(False)
-                Call System.Runtime.InteropServices.Marshal.ReleaseComObject(objDocument)
+                Call Marshal.ReleaseComObject(objDocument)
                 objDocument = Nothing
             End If
 
             'Quit and release AutoCAD
             If Not (objAutoCAD Is Nothing) Then
                 objAutoCAD.Quit()
-                Call System.Runtime.InteropServices.Marshal.ReleaseComObject(objAutoCAD)
+                Call Marshal.ReleaseComObject(objAutoCAD)
                 objAutoCAD = Nothing
             End If
         End Try
@@ -408,14 +408,14 @@ Partial Public NotInheritable Class CreatePDF
         'Clean-up time ;-)
         If Not (objDocument Is Nothing) Then
             objDocument.Close()
-            Call System.Runtime.InteropServices.Marshal.ReleaseComObject(objDocument)
+            Call Marshal.ReleaseComObject(objDocument)
             objDocument = Nothing
         End If
 
         'Quit and release AutoCAD
         If Not (objAutoCAD Is Nothing) Then
             objAutoCAD.Quit()
-            Call System.Runtime.InteropServices.Marshal.ReleaseComObject(objAutoCAD)
+            Call Marshal.ReleaseComObject(objAutoCAD)
             objAutoCAD = Nothing
         End If
 
@@ -509,7 +509,7 @@ Partial Public NotInheritable Class CreatePDF
                 ' AutoCAD stays open through the Ghostscript step and is closed only here, after
                 ' BuildPDF returns or throws.
                 objDocument.Close(False)
-                Call System.Runtime.InteropServices.Marshal.ReleaseComObject(objDocument)
+                Call Marshal.ReleaseComObject(objDocument)
                 objDocument = Nothing
             End If
 
@@ -518,7 +518,7 @@ Partial Public NotInheritable Class CreatePDF
                 ' Quits and releases the instance created by this call; there is no cleanup code
                 ' after the Try in this method.
                 objAutoCAD.Quit()
-                Call System.Runtime.InteropServices.Marshal.ReleaseComObject(objAutoCAD)
+                Call Marshal.ReleaseComObject(objAutoCAD)
                 objAutoCAD = Nothing
             End If
         End Try

@@ -118,13 +118,13 @@ Partial Public NotInheritable Class CreatePDF
             ' released so the AutoCAD process is not held open.
             If Not varDoc Is Nothing Then
                 varDoc.Close(False)
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(varDoc)
+                Marshal.ReleaseComObject(varDoc)
                 varDoc = Nothing
             End If
 
             If Not objAutoCAD Is Nothing Then
                 objAutoCAD.Quit()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(objAutoCAD)
+                Marshal.ReleaseComObject(objAutoCAD)
                 objAutoCAD = Nothing
             End If
         End Try
@@ -169,13 +169,13 @@ Partial Public NotInheritable Class CreatePDF
                 ' Close is called with no argument here, unlike the PDF method, which passes
                 ' False.
                 varDoc.Close()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(varDoc)
+                Marshal.ReleaseComObject(varDoc)
                 varDoc = Nothing
             End If
 
             If Not objAutoCAD Is Nothing Then
                 objAutoCAD.Quit()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(objAutoCAD)
+                Marshal.ReleaseComObject(objAutoCAD)
                 objAutoCAD = Nothing
             End If
         End Try
@@ -220,13 +220,13 @@ Partial Public NotInheritable Class CreatePDF
         Finally
             If Not varDoc Is Nothing Then
                 varDoc.Close()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(varDoc)
+                Marshal.ReleaseComObject(varDoc)
                 varDoc = Nothing
             End If
 
             If Not objAutoCAD Is Nothing Then
                 objAutoCAD.Quit()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(objAutoCAD)
+                Marshal.ReleaseComObject(objAutoCAD)
                 objAutoCAD = Nothing
             End If
         End Try
@@ -278,13 +278,13 @@ Partial Public NotInheritable Class CreatePDF
             ' that created it.
             If Not varDoc Is Nothing Then
                 varDoc.Close()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(varDoc)
+                Marshal.ReleaseComObject(varDoc)
                 varDoc = Nothing
             End If
 
             If Not objAutoCAD Is Nothing Then
                 objAutoCAD.Quit()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(objAutoCAD)
+                Marshal.ReleaseComObject(objAutoCAD)
                 objAutoCAD = Nothing
             End If
         End Try

@@ -84,7 +84,7 @@ Partial Public NotInheritable Class CreatePDF
 
                 objAccess.Quit()
 
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(objAccess)
+                Marshal.ReleaseComObject(objAccess)
 
                 objAccess = Nothing
 

@@ -119,14 +119,14 @@ Partial Public NotInheritable Class CreatePDF
             If oCrReport IsNot Nothing Then
                 ' The report is released before the application that opened it. Both variables
                 ' start as Nothing, so an early failure skips whichever object was never created.
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(oCrReport)
+                Marshal.ReleaseComObject(oCrReport)
                 oCrReport = Nothing
             End If
             If oCRApp IsNot Nothing Then
                 ' CanClose is called on the runtime application before its COM reference is
                 ' released.
                 oCRApp.CanClose()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(oCRApp)
+                Marshal.ReleaseComObject(oCRApp)
                 oCRApp = Nothing
             End If
 
@@ -225,12 +225,12 @@ Partial Public NotInheritable Class CreatePDF
 
             'clean up code here
             If oCrReport IsNot Nothing Then
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(oCrReport)
+                Marshal.ReleaseComObject(oCrReport)
                 oCrReport = Nothing
             End If
             If oCRApp IsNot Nothing Then
                 oCRApp.CanClose()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(oCRApp)
+                Marshal.ReleaseComObject(oCRApp)
                 oCRApp = Nothing
             End If
 
@@ -317,12 +317,12 @@ Partial Public NotInheritable Class CreatePDF
 
             'clean up code here
             If oCrReport IsNot Nothing Then
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(oCrReport)
+                Marshal.ReleaseComObject(oCrReport)
                 oCrReport = Nothing
             End If
             If oCRApp IsNot Nothing Then
                 oCRApp.CanClose()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(oCRApp)
+                Marshal.ReleaseComObject(oCRApp)
                 oCRApp = Nothing
             End If
 
@@ -401,12 +401,12 @@ Partial Public NotInheritable Class CreatePDF
 
             'clean up code here
             If oCrReport IsNot Nothing Then
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(oCrReport)
+                Marshal.ReleaseComObject(oCrReport)
                 oCrReport = Nothing
             End If
             If oCRApp IsNot Nothing Then
                 oCRApp.CanClose()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(oCRApp)
+                Marshal.ReleaseComObject(oCRApp)
                 oCRApp = Nothing
             End If
 
@@ -493,12 +493,12 @@ Partial Public NotInheritable Class CreatePDF
 
             'clean up code here
             If oCrReport IsNot Nothing Then
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(oCrReport)
+                Marshal.ReleaseComObject(oCrReport)
                 oCrReport = Nothing
             End If
             If oCRApp IsNot Nothing Then
                 oCRApp.CanClose()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(oCRApp)
+                Marshal.ReleaseComObject(oCRApp)
                 oCRApp = Nothing
             End If
 

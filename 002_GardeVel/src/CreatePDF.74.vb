@@ -82,7 +82,7 @@ Partial Public NotInheritable Class CreatePDF
             ' The printer is put back before the document closes, because the restore goes through
             ' ActiveDocument and needs the document still open.
             objPB.Quit()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(objPB)
+            Marshal.ReleaseComObject(objPB)
             ' Clearing the reference on success means the Finally block finds Nothing and does no
             ' second shutdown. If BuildPDF fails after this point, there is no application left to
             ' clean up.
@@ -102,7 +102,7 @@ Partial Public NotInheritable Class CreatePDF
                 'close Publisher
                 objPB.ActiveDocument.Close()
                 objPB.Quit()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(objPB)
+                Marshal.ReleaseComObject(objPB)
                 objPB = Nothing
             End If
         End Try
@@ -153,7 +153,7 @@ Partial Public NotInheritable Class CreatePDF
             'close Publisher
             objPB.ActiveDocument.Close()
             objPB.Quit()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(objPB)
+            Marshal.ReleaseComObject(objPB)
             objPB = Nothing
             'Convert PostScript to PDF
 
@@ -166,7 +166,7 @@ Partial Public NotInheritable Class CreatePDF
                 'close Publisher
                 objPB.ActiveDocument.Close()
                 objPB.Quit()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(objPB)
+                Marshal.ReleaseComObject(objPB)
                 objPB = Nothing
             End If
         End Try
@@ -215,7 +215,7 @@ Partial Public NotInheritable Class CreatePDF
             If Not objPub Is Nothing Then
                 objPub.ActiveDocument.Close()
                 objPub.Quit()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(objPub)
+                Marshal.ReleaseComObject(objPub)
                 objPub = Nothing
             End If
         End Try
@@ -263,7 +263,7 @@ Partial Public NotInheritable Class CreatePDF
             If Not objPub Is Nothing Then
                 objPub.ActiveDocument.Close()
                 objPub.Quit()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(objPub)
+                Marshal.ReleaseComObject(objPub)
                 objPub = Nothing
             End If
         End Try
@@ -315,7 +315,7 @@ Partial Public NotInheritable Class CreatePDF
                 'close Publisher
                 objPB.ActiveDocument.Close()
                 objPB.Quit()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(objPB)
+                Marshal.ReleaseComObject(objPB)
                 objPB = Nothing
             End If
         End Try

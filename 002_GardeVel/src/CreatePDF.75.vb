@@ -80,7 +80,7 @@ Partial Public NotInheritable Class CreatePDF
 				' this wrapper's reference to the COM object.
 				objPub.ActiveDocument.Close()
 				objPub.Quit()
-				System.Runtime.InteropServices.Marshal.ReleaseComObject(objPub)
+				Marshal.ReleaseComObject(objPub)
 				objPub = Nothing
 			End If
 		End Try
@@ -143,13 +143,13 @@ Partial Public NotInheritable Class CreatePDF
 				' The presentation is closed and released before the application quits, in the
 				' reverse of the order they were created.
 				objPresentation.Close()
-				System.Runtime.InteropServices.Marshal.ReleaseComObject(objPresentation)
+				Marshal.ReleaseComObject(objPresentation)
 				objPresentation = Nothing
 			End If
 
 			If Not objApp Is Nothing Then
 				objApp.Quit()
-				System.Runtime.InteropServices.Marshal.ReleaseComObject(objApp)
+				Marshal.ReleaseComObject(objApp)
 				objApp = Nothing
 			End If
 		End Try
@@ -215,13 +215,13 @@ Partial Public NotInheritable Class CreatePDF
 		Finally
 			If Not objPresentation Is Nothing Then
 				objPresentation.Close()
-				System.Runtime.InteropServices.Marshal.ReleaseComObject(objPresentation)
+				Marshal.ReleaseComObject(objPresentation)
 				objPresentation = Nothing
 			End If
 
 			If Not objApp Is Nothing Then
 				objApp.Quit()
-				System.Runtime.InteropServices.Marshal.ReleaseComObject(objApp)
+				Marshal.ReleaseComObject(objApp)
 				objApp = Nothing
 			End If
 		End Try
@@ -293,13 +293,13 @@ Partial Public NotInheritable Class CreatePDF
 		Finally
 			If Not objPresentation Is Nothing Then
 				objPresentation.Close()
-				System.Runtime.InteropServices.Marshal.ReleaseComObject(objPresentation)
+				Marshal.ReleaseComObject(objPresentation)
 				objPresentation = Nothing
 			End If
 
 			If Not objApp Is Nothing Then
 				objApp.Quit()
-				System.Runtime.InteropServices.Marshal.ReleaseComObject(objApp)
+				Marshal.ReleaseComObject(objApp)
 				objApp = Nothing
 			End If
 		End Try

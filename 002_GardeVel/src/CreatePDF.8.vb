@@ -202,7 +202,7 @@ ErrorHandler:
         AcroApp.Exit()
         AcroAVDoc = Nothing
         AcroPDDoc = Nothing
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(AcroApp)
+        Marshal.ReleaseComObject(AcroApp)
         AcroApp = Nothing
         Exit Sub
 ErrorHandler:
@@ -220,7 +220,7 @@ ErrorHandler:
         ' Exits Acrobat only if it was created, since the error may come from CreateObject itself.
         If Not (AcroApp Is Nothing) Then
             AcroApp.Exit()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(AcroApp)
+            Marshal.ReleaseComObject(AcroApp)
             AcroApp = Nothing
         End If
         Err.Raise(Err.Number, Assembly.GetExecutingAssembly.GetName.Name, Err.Description)
@@ -251,7 +251,7 @@ ErrorHandler:
         lngJSObj = Nothing
         AcroAVDoc = Nothing
         AcroPDDoc = Nothing
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(AcroApp)
+        Marshal.ReleaseComObject(AcroApp)
         AcroApp = Nothing
         Exit Sub
 ErrorHandler:
@@ -259,7 +259,7 @@ ErrorHandler:
         AcroAVDoc = Nothing
         AcroPDDoc = Nothing
         If Not (AcroApp Is Nothing) Then
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(AcroApp)
+            Marshal.ReleaseComObject(AcroApp)
         End If
         AcroApp = Nothing
         Err.Raise(Err.Number, Assembly.GetExecutingAssembly.GetName.Name, Err.Description)
@@ -304,7 +304,7 @@ ErrorHandler:
         lngJSObj = Nothing
         AcroAVDoc = Nothing
         AcroPDDoc = Nothing
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(AcroApp)
+        Marshal.ReleaseComObject(AcroApp)
         AcroApp = Nothing
         Exit Sub
 ErrorHandler:
@@ -312,7 +312,7 @@ ErrorHandler:
         AcroAVDoc = Nothing
         AcroPDDoc = Nothing
         If Not (AcroApp Is Nothing) Then
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(AcroApp)
+            Marshal.ReleaseComObject(AcroApp)
         End If
         AcroApp = Nothing
         Err.Raise(Err.Number, Assembly.GetExecutingAssembly.GetName.Name, Err.Description)

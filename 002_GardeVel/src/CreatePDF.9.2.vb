@@ -70,7 +70,7 @@ Partial Public NotInheritable Class CreatePDF
 			Next intReport
 			objAccess.CloseCurrentDatabase()
 			objAccess.Quit()
-			System.Runtime.InteropServices.Marshal.ReleaseComObject(objAccess)
+			Marshal.ReleaseComObject(objAccess)
 			objAccess = Nothing
 			' Any existing output is deleted before merging.
 			If System.IO.File.Exists(strPDFFile) Then VB.FileSystem.Kill(strPDFFile)
@@ -94,7 +94,7 @@ Partial Public NotInheritable Class CreatePDF
 			If Not objAccess Is Nothing Then
 				objAccess.CloseCurrentDatabase()
 				objAccess.Quit()
-				System.Runtime.InteropServices.Marshal.ReleaseComObject(objAccess)
+				Marshal.ReleaseComObject(objAccess)
 				objAccess = Nothing
 			End If
 		End Try

@@ -138,7 +138,7 @@ Partial Public NotInheritable Class CreatePDF
                 objAcrobatApp.Exit()
                 ' Drops the runtime's COM reference so the Acrobat object is not kept alive by
                 ' .NET after Exit.
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(objAcrobatApp)
+                Marshal.ReleaseComObject(objAcrobatApp)
                 objAcrobatApp = Nothing
             End If
 
@@ -216,7 +216,7 @@ Partial Public NotInheritable Class CreatePDF
         Else
             objAcroPDDoc = Nothing
             objBookmark = Nothing
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(objAcroExchApp)
+            Marshal.ReleaseComObject(objAcroExchApp)
             objAcroExchApp = Nothing
             Err.Raise(APP_ERROR, , "Can't open file " & strPDFFile & ".")
         End If
@@ -225,7 +225,7 @@ Partial Public NotInheritable Class CreatePDF
         objAcroPDDoc = Nothing
         objBookmark = Nothing
 
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(objAcroExchApp)
+        Marshal.ReleaseComObject(objAcroExchApp)
         objAcroExchApp = Nothing
         Exit Sub
 
@@ -246,7 +246,7 @@ ErrorHandler:
 
         If objAcroExchApp IsNot Nothing Then
             objAcroExchApp.Exit()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(objAcroExchApp)
+            Marshal.ReleaseComObject(objAcroExchApp)
             objAcroExchApp = Nothing
         End If
 
@@ -313,7 +313,7 @@ ErrorHandler:
         Else
             objAcroPDDoc = Nothing
             objBookmark = Nothing
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(objAcroExchApp)
+            Marshal.ReleaseComObject(objAcroExchApp)
             objAcroExchApp = Nothing
             Err.Raise(APP_ERROR, , "Can't open file " & strPDFFile & ".")
         End If
@@ -322,7 +322,7 @@ ErrorHandler:
         objAcroPDDoc = Nothing
         objBookmark = Nothing
 
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(objAcroExchApp)
+        Marshal.ReleaseComObject(objAcroExchApp)
         objAcroExchApp = Nothing
         Exit Sub
 
@@ -343,7 +343,7 @@ ErrorHandler:
 
         If objAcroExchApp IsNot Nothing Then
             objAcroExchApp.Exit()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(objAcroExchApp)
+            Marshal.ReleaseComObject(objAcroExchApp)
             objAcroExchApp = Nothing
         End If
 

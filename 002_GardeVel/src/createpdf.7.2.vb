@@ -77,10 +77,10 @@ Partial Public NotInheritable Class CreatePDF
             ' Changes are discarded, and the references are set to Nothing so Finally does not
             ' close or quit a second time.
             objAutoCADObj.Close(False)
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(objAutoCADObj)
+            Marshal.ReleaseComObject(objAutoCADObj)
             objAutoCADObj = Nothing
             objAutoCADApp.Quit()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(objAutoCADApp)
+            Marshal.ReleaseComObject(objAutoCADApp)
             objAutoCADApp = Nothing
 
             ' Deletes any existing PDF before the merge writes a new one.
@@ -104,12 +104,12 @@ Partial Public NotInheritable Class CreatePDF
             ' Only reached with live objects when the normal cleanup above did not run.
             If Not (objAutoCADObj Is Nothing) Then
                 objAutoCADObj.Close()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(objAutoCADObj)
+                Marshal.ReleaseComObject(objAutoCADObj)
                 objAutoCADObj = Nothing
             End If
             If Not (objAutoCADApp Is Nothing) Then
                 objAutoCADApp.Quit()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(objAutoCADApp)
+                Marshal.ReleaseComObject(objAutoCADApp)
                 objAutoCADApp = Nothing
             End If
         End Try
@@ -175,10 +175,10 @@ Partial Public NotInheritable Class CreatePDF
             Next
 
             objAutoCADObj.Close(False)
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(objAutoCADObj)
+            Marshal.ReleaseComObject(objAutoCADObj)
             objAutoCADObj = Nothing
             objAutoCADApp.Quit()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(objAutoCADApp)
+            Marshal.ReleaseComObject(objAutoCADApp)
             objAutoCADApp = Nothing
 
             If System.IO.File.Exists(strPDFFile) Then
@@ -196,12 +196,12 @@ Partial Public NotInheritable Class CreatePDF
         Finally
             If Not (objAutoCADObj Is Nothing) Then
                 objAutoCADObj.Close()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(objAutoCADObj)
+                Marshal.ReleaseComObject(objAutoCADObj)
                 objAutoCADObj = Nothing
             End If
             If Not (objAutoCADApp Is Nothing) Then
                 objAutoCADApp.Quit()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(objAutoCADApp)
+                Marshal.ReleaseComObject(objAutoCADApp)
                 objAutoCADApp = Nothing
             End If
 

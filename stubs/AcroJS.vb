@@ -1,0 +1,248 @@
+' Stand-in for the JavaScript object of a document (AcroExch.PDDoc.GetJSObject): the members
+' the library calls, working on the PDFsharp document of the stand-in PDDoc (stubs/Acrobat.vb).
+Imports System.IO
+Imports System.Linq
+Imports System.Text.RegularExpressions
+Imports PdfSharp.Pdf
+Imports PdfSharp.Pdf.IO
+
+Public Class AcroJSObject
+    Private ReadOnly m_doc As AcroPDDoc
+
+    Friend Sub New(ByVal doc As AcroPDDoc)
+        m_doc = doc
+    End Sub
+
+    Private ReadOnly Property Doc() As PdfDocument
+        Get
+            Return m_doc.Document
+        End Get
+    End Property
+
+    Public ReadOnly Property App() As Object
+        Get
+            Return New AcroJSApp
+        End Get
+    End Property
+    Public ReadOnly Property NumPages() As Integer
+        Get
+            Return Doc.PageCount
+        End Get
+    End Property
+    Public Property PageNum() As Integer
+        Get
+            Return m_doc.CurrentPage
+        End Get
+        Set(ByVal value As Integer)
+            m_doc.CurrentPage = value
+        End Set
+    End Property
+    Public ReadOnly Property Path() As String
+        Get
+            Return m_doc.FileName
+        End Get
+    End Property
+    Public ReadOnly Property DocumentFilename() As String
+        Get
+            Return System.IO.Path.GetFileName(m_doc.FileName)
+        End Get
+    End Property
+    Public ReadOnly Property FileSize() As Long
+        Get
+            Return New FileInfo(m_doc.FileName).Length
+        End Get
+    End Property
+    Public ReadOnly Property BookMarkRoot() As Object
+        Get
+            Return New AcroJSBookmark(m_doc, Nothing)
+        End Get
+    End Property
+
+    Public Property Title() As String
+        Get
+            Return Doc.Info.Title
+        End Get
+        Set(ByVal value As String)
+            Doc.Info.Title = value
+        End Set
+    End Property
+    Public Property Author() As String
+        Get
+            Return Doc.Info.Author
+        End Get
+        Set(ByVal value As String)
+            Doc.Info.Author = value
+        End Set
+    End Property
+    Public Property Subject() As String
+        Get
+            Return Doc.Info.Subject
+        End Get
+        Set(ByVal value As String)
+            Doc.Info.Subject = value
+        End Set
+    End Property
+    Public Property Keywords() As String
+        Get
+            Return Doc.Info.Keywords
+        End Get
+        Set(ByVal value As String)
+            Doc.Info.Keywords = value
+        End Set
+    End Property
+    Public Property Creator() As String
+        Get
+            Return Doc.Info.Creator
+        End Get
+        Set(ByVal value As String)
+            Doc.Info.Creator = value
+        End Set
+    End Property
+    Public ReadOnly Property Producer() As String
+        Get
+            Return Doc.Info.Producer
+        End Get
+    End Property
+
+    Public Sub SaveAs(ByVal cPath As String, Optional ByVal cConvID As String = "")
+        m_doc.Save(1, cPath)
+    End Sub
+    ' Closes the document; its changes stay unsaved, as the viewer does when asked not to save.
+    Public Sub CloseDoc(Optional ByVal bNoSave As Boolean = False)
+        m_doc.Close()
+    End Sub
+    Public Sub DeletePages(Optional ByVal nStart As Integer = 0, Optional ByVal nEnd As Integer = -1)
+        If nEnd < 0 Then nEnd = nStart
+        If Not m_doc.DeletePages(nStart, nEnd) Then Throw New ArgumentException("Invalid page range.")
+    End Sub
+    ' Inserts pages nStart..nEnd of the file cPath after page nPage (-1 puts them first).
+    Public Sub InsertPages(ByVal nPage As Integer, ByVal cPath As String, Optional ByVal nStart As Integer = 0, Optional ByVal nEnd As Integer = -1)
+        Dim src As New AcroPDDoc
+        If Not src.Open(cPath) Then Throw New FileNotFoundException("Cannot open " & cPath)
+        If nEnd < 0 Then nEnd = src.GetNumPages() - 1
+        m_doc.InsertPages(nPage, src, nStart, nEnd - nStart + 1, 0)
+    End Sub
+    ' Writes pages nStart..nEnd to a new file cPath.
+    Public Sub ExtractPages(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal cPath As String)
+        Dim target As New AcroPDDoc
+        target.Create()
+        target.InsertPages(-1, m_doc, nStart, nEnd - nStart + 1, 0)
+        target.Save(1, cPath)
+    End Sub
+    Public Sub SetPageRotations(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nRotate As Integer)
+        For i As Integer = nStart To nEnd
+            Doc.Pages(i).Rotate = nRotate
+        Next
+    End Sub
+    Public Function GetPageRotation(ByVal nPage As Integer) As Integer
+        Return Doc.Pages(nPage).Rotate
+    End Function
+    Public Function getPageNumWords(ByVal nPage As Integer) As Integer
+        Return m_doc.PageWords(nPage).Count
+    End Function
+    Public Function getPageNthWord(ByVal nPage As Integer, ByVal nWord As Integer, Optional ByVal bStrip As Boolean = True) As String
+        Dim w = m_doc.PageWords(nPage)(nWord).Text
+        Return If(bStrip, w.Trim(".,;:!?""'()".ToCharArray()), w)
+    End Function
+End Class
+
+' The JavaScript app object: what answers is this stand-in and the machine it runs on.
+Public Class AcroJSApp
+    Public ReadOnly Property viewerVersion() As String
+        Get
+            Return GetType(PdfDocument).Assembly.GetName().Version.ToString()
+        End Get
+    End Property
+    Public ReadOnly Property formsVersion() As String
+        Get
+            Return viewerVersion
+        End Get
+    End Property
+    Public ReadOnly Property viewerType() As String
+        Get
+            Return GetType(PdfDocument).Assembly.GetName().Name
+        End Get
+    End Property
+    Public ReadOnly Property viewerVariation() As String
+        Get
+            Return GetType(AcroJSApp).Assembly.GetName().Name
+        End Get
+    End Property
+    Public ReadOnly Property language() As String
+        Get
+            Return Globalization.CultureInfo.CurrentUICulture.ThreeLetterWindowsLanguageName
+        End Get
+    End Property
+    Public ReadOnly Property platform() As String
+        Get
+            Return Environment.OSVersion.Platform.ToString()
+        End Get
+    End Property
+End Class
+
+' A bookmark of the JavaScript object; the root has no outline item of its own.
+Public Class AcroJSBookmark
+    Private ReadOnly m_doc As AcroPDDoc
+    Private ReadOnly m_item As PdfOutline
+
+    Friend Sub New(ByVal doc As AcroPDDoc, ByVal item As PdfOutline)
+        m_doc = doc
+        m_item = item
+    End Sub
+
+    Private ReadOnly Property Items() As PdfOutlineCollection
+        Get
+            Return If(m_item Is Nothing, m_doc.Document.Outlines, m_item.Outlines)
+        End Get
+    End Property
+
+    Public Property Name() As String
+        Get
+            Return If(m_item Is Nothing, "", m_item.Title)
+        End Get
+        Set(ByVal value As String)
+            m_item.Title = value
+        End Set
+    End Property
+    Public Property Open() As Boolean
+        Get
+            Return m_item IsNot Nothing AndAlso m_item.Opened
+        End Get
+        Set(ByVal value As Boolean)
+            If m_item IsNot Nothing Then m_item.Opened = value
+        End Set
+    End Property
+    ' The children in order, or Nothing when there are none.
+    Public ReadOnly Property Children() As Object
+        Get
+            If Items.Count = 0 Then Return Nothing
+            Return Items.Cast(Of PdfOutline)().Select(Function(o) CObj(New AcroJSBookmark(m_doc, o))).ToArray()
+        End Get
+    End Property
+    Public ReadOnly Property Parent() As Object
+        Get
+            If m_item Is Nothing Then Return Nothing
+            Return New AcroJSBookmark(m_doc, m_item.Parent)
+        End Get
+    End Property
+
+    Public Sub createChild(ByVal cName As String, Optional ByVal cExpr As String = "", Optional ByVal nIndex As Integer = 0)
+        Dim o As New PdfOutline With {.Title = cName}
+        If nIndex >= Items.Count Then Items.Add(o) Else Items.Insert(Math.Max(nIndex, 0), o)
+        SetDestination(o, cExpr)
+    End Sub
+    Public Sub setAction(ByVal cScript As String)
+        SetDestination(m_item, cScript)
+    End Sub
+    Public Sub remove()
+        If m_item.Parent IsNot Nothing Then m_item.Parent.Outlines.Remove(m_item) Else m_doc.Document.Outlines.Remove(m_item)
+    End Sub
+
+    ' Of the script, "this.pageNum = n" (zero-based) gives the page the bookmark goes to.
+    Private Sub SetDestination(ByVal o As PdfOutline, ByVal cExpr As String)
+        Dim m = Regex.Match(If(cExpr, ""), "pageNum\s*=\s*(-?\d+)")
+        If Not m.Success Then Return
+        Dim n = CInt(m.Groups(1).Value)
+        If n >= 0 AndAlso n < m_doc.Document.PageCount Then o.DestinationPage = m_doc.Document.Pages(n)
+    End Sub
+End Class

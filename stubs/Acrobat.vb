@@ -1,0 +1,320 @@
+' Stand-in for the PDF viewer/editor's automation objects (AcroExch.App, AcroExch.AVDoc,
+' AcroExch.PDDoc, AcroExch.PDBookmark, AcroExch.Rect and a document's JavaScript object).
+' Documents are opened, edited and saved with PDFsharp; text is read back with PdfPig.
+Imports System.IO
+Imports System.Linq
+Imports System.Runtime.InteropServices
+Imports PdfSharp.Pdf
+Imports PdfSharp.Pdf.IO
+
+<ProgId("AcroExch.App")>
+Public Class AcroApp
+    Friend Shared Docs As New List(Of AcroAVDoc)
+    Public Function Show() As Boolean
+        Return True
+    End Function
+    Public Function Hide() As Boolean
+        Return True
+    End Function
+    Public Function [Exit]() As Boolean
+        Return CloseAllDocs()
+    End Function
+    Public Function CloseAllDocs() As Boolean
+        For Each d In Docs.ToArray()
+            d.Close(True)
+        Next
+        Return True
+    End Function
+    Public Function GetNumAVDocs() As Integer
+        Return Docs.Count
+    End Function
+    Public Function GetActiveDoc() As Object
+        Return Docs.LastOrDefault()
+    End Function
+    ' Menu commands are the viewer's own; none is carried out here.
+    Public Function MenuItemExecute(ByVal strMenuItem As String) As Boolean
+        Return False
+    End Function
+End Class
+
+<ProgId("AcroExch.AVDoc")>
+Public Class AcroAVDoc
+    Friend PDDoc As AcroPDDoc
+    Public Function Open(ByVal strFile As String, ByVal strTitle As String) As Boolean
+        Dim d As New AcroPDDoc
+        If Not d.Open(strFile) Then Return False
+        Return Attach(d)
+    End Function
+    Friend Function Attach(ByVal d As AcroPDDoc) As Boolean
+        PDDoc = d
+        AcroApp.Docs.Add(Me)
+        Return True
+    End Function
+    Public Function IsValid() As Boolean
+        Return PDDoc IsNot Nothing AndAlso PDDoc.Document IsNot Nothing
+    End Function
+    Public Function GetPDDoc() As Object
+        Return PDDoc
+    End Function
+    Public Function BringToFront() As Boolean
+        Return IsValid()
+    End Function
+    Public Function GetAVPageView() As Object
+        Return New AcroAVPageView With {.Doc = PDDoc}
+    End Function
+    ' Closes the view; with bNoSave False the document is saved to its file first.
+    Public Function Close(ByVal bNoSave As Boolean) As Boolean
+        If PDDoc Is Nothing Then Return False
+        If Not bNoSave AndAlso PDDoc.FileName <> "" Then PDDoc.Save(1, PDDoc.FileName)
+        PDDoc.Close()
+        PDDoc = Nothing
+        AcroApp.Docs.Remove(Me)
+        Return True
+    End Function
+    ' Finds the text on any page at or after the current one and makes that page current.
+    Public Function FindText(ByVal strText As String, ByVal bCaseSensitive As Boolean, ByVal bWholeWordsOnly As Boolean, ByVal bReset As Boolean) As Boolean
+        If Not IsValid() Then Return False
+        Dim view = GetAVPageView()
+        Dim pages = PDDoc.PageTexts()
+        Dim cmp = If(bCaseSensitive, StringComparison.Ordinal, StringComparison.OrdinalIgnoreCase)
+        For i As Integer = If(bReset, 0, PDDoc.CurrentPage) To pages.Count - 1
+            If pages(i).IndexOf(strText, cmp) >= 0 Then
+                PDDoc.CurrentPage = i
+                Return True
+            End If
+        Next
+        Return False
+    End Function
+    Public Function PrintPages(ByVal nFirstPage As Integer, ByVal nLastPage As Integer, ByVal nPSLevel As Integer, ByVal bBinaryOk As Integer, ByVal bShrinkToFit As Integer) As Boolean
+        Return PrintPagesSilent(nFirstPage, nLastPage, nPSLevel, bBinaryOk, bShrinkToFit)
+    End Function
+    ' There is no printer here: the pages' text is spooled as PostScript to <temp>/<name>.print.ps.
+    Public Function PrintPagesSilent(ByVal nFirstPage As Integer, ByVal nLastPage As Integer, ByVal nPSLevel As Integer, ByVal bBinaryOk As Integer, ByVal bShrinkToFit As Integer) As Boolean
+        If Not IsValid() Then Return False
+        Dim pages = PDDoc.PageTexts()
+        Dim lines As New List(Of String)
+        For i As Integer = Math.Max(nFirstPage, 0) To Math.Min(nLastPage, pages.Count - 1)
+            lines.AddRange(pages(i).Split(ControlChars.Lf))
+        Next
+        PostScript.WriteText(Path.Combine(Path.GetTempPath(), Path.GetFileNameWithoutExtension(PDDoc.FileName) & ".print.ps"), Path.GetFileName(PDDoc.FileName), lines)
+        Return True
+    End Function
+End Class
+
+Public Class AcroAVPageView
+    Friend Doc As AcroPDDoc
+    Public Function GetPageNum() As Integer
+        Return Doc.CurrentPage
+    End Function
+    Public Function [GoTo](ByVal nPage As Integer) As Boolean
+        If nPage < 0 OrElse nPage >= Doc.GetNumPages() Then Return False
+        Doc.CurrentPage = nPage
+        Return True
+    End Function
+End Class
+
+<ProgId("AcroExch.PDDoc")>
+Public Class AcroPDDoc
+    Friend Document As PdfDocument
+    Friend FileName As String = ""
+    Friend CurrentPage As Integer
+    Private m_flags As Integer
+
+    Public Function Create() As Boolean
+        Document = New PdfDocument
+        FileName = ""
+        Return True
+    End Function
+    Public Function Open(ByVal strFile As String) As Boolean
+        Try
+            Document = PdfReader.Open(strFile, PdfDocumentOpenMode.Modify)
+            FileName = strFile
+            CurrentPage = 0
+            Return True
+        Catch
+            Return False
+        End Try
+    End Function
+    Public Function Close() As Boolean
+        Document = Nothing
+        Return True
+    End Function
+    Public Function GetNumPages() As Integer
+        If Document Is Nothing Then Return -1
+        Return Document.PageCount
+    End Function
+    Public Function GetFileName() As String
+        Return FileName
+    End Function
+    Public Function GetFlags() As Integer
+        Return m_flags
+    End Function
+    Public Function SetFlags(ByVal nFlags As Integer) As Boolean
+        m_flags = nFlags
+        Return True
+    End Function
+    ' PDPageMode: 1 none, 2 thumbnails, 3 bookmarks, 4 full screen.
+    Public Function SetPageMode(ByVal nPageMode As Integer) As Boolean
+        Select Case nPageMode
+            Case 2 : Document.PageMode = PdfPageMode.UseThumbs
+            Case 3 : Document.PageMode = PdfPageMode.UseOutlines
+            Case 4 : Document.PageMode = PdfPageMode.FullScreen
+            Case Else : Document.PageMode = PdfPageMode.UseNone
+        End Select
+        Return True
+    End Function
+    ' Inserts pages nStartPage .. nStartPage+nNumPages-1 of the source after page nInsertPageAfter
+    ' (-1 puts them first).
+    Public Function InsertPages(ByVal nInsertPageAfter As Integer, ByVal iPDDocSource As Object, ByVal nStartPage As Integer, ByVal nNumPages As Integer, ByVal bBookmarks As Integer) As Boolean
+        Dim src As PdfDocument = CType(iPDDocSource, AcroPDDoc).ForImport()
+        Dim at As Integer = nInsertPageAfter + 1
+        For i As Integer = nStartPage To Math.Min(nStartPage + nNumPages, src.PageCount) - 1
+            Document.InsertPage(at, src.Pages(i))
+            at += 1
+        Next
+        Return True
+    End Function
+    Public Function DeletePages(ByVal nStartPage As Integer, ByVal nEndPage As Integer) As Boolean
+        If nStartPage < 0 OrElse nEndPage >= Document.PageCount OrElse nStartPage > nEndPage Then Return False
+        For i As Integer = nEndPage To nStartPage Step -1
+            Document.Pages.RemoveAt(i)
+        Next
+        Return True
+    End Function
+    Public Function Save(ByVal nType As Integer, ByVal strFullPath As String) As Boolean
+        If Document Is Nothing OrElse Document.PageCount = 0 Then Return False
+        Dim ms As New MemoryStream
+        Document.Save(ms, False)
+        File.WriteAllBytes(strFullPath, ms.ToArray())
+        Return True
+    End Function
+    Public Function GetJSObject() As Object
+        Return New AcroJSObject(Me)
+    End Function
+    Public Function OpenAVDoc(ByVal strTitle As String) As Object
+        Dim av As New AcroAVDoc
+        av.Attach(Me)
+        Return av
+    End Function
+    Public Function AcquirePage(ByVal nPage As Integer) As Object
+        If nPage < 0 OrElse nPage >= GetNumPages() Then Return Nothing
+        Return New AcroPDPage With {.Doc = Me, .Number = nPage}
+    End Function
+    ' The words of a page that lie in the rectangle (PDF units, origin bottom left).
+    Public Function CreateTextSelect(ByVal nPage As Integer, ByVal iAcroRect As Object) As Object
+        Dim r = CType(iAcroRect, AcroRect)
+        Dim words = PageWords(nPage).Where(Function(w) w.BoundingBox.Left >= Math.Min(r.Left, r.Right) AndAlso w.BoundingBox.Right <= Math.Max(r.Left, r.Right) AndAlso
+                                               w.BoundingBox.Bottom >= Math.Min(r.Top, r.bottom) AndAlso w.BoundingBox.Top <= Math.Max(r.Top, r.bottom))
+        Return New AcroTextSelect With {.Words = words.Select(Function(w) w.Text).ToList()}
+    End Function
+
+    Friend Function ForImport() As PdfDocument
+        Dim ms As New MemoryStream
+        Document.Save(ms, False)
+        Return PdfReader.Open(ms, PdfDocumentOpenMode.Import)
+    End Function
+    Friend Function ReadBack() As UglyToad.PdfPig.PdfDocument
+        Dim ms As New MemoryStream
+        Document.Save(ms, False)
+        Return UglyToad.PdfPig.PdfDocument.Open(ms.ToArray())
+    End Function
+    Friend Function PageWords(ByVal nPage As Integer) As List(Of UglyToad.PdfPig.Content.Word)
+        Using pig = ReadBack()
+            Return pig.GetPage(nPage + 1).GetWords().ToList()
+        End Using
+    End Function
+    Friend Function PageTexts() As List(Of String)
+        Using pig = ReadBack()
+            Return pig.GetPages().Select(Function(p) String.Join(vbLf, p.GetWords().Select(Function(w) w.Text))).ToList()
+        End Using
+    End Function
+End Class
+
+Public Class AcroPDPage
+    Friend Doc As AcroPDDoc
+    Friend Number As Integer
+    Public Function GetNumber() As Integer
+        Return Number
+    End Function
+    Public Function GetRotate() As Integer
+        Return Doc.Document.Pages(Number).Rotate
+    End Function
+    Public Function SetRotate(ByVal nRotate As Integer) As Boolean
+        Doc.Document.Pages(Number).Rotate = nRotate
+        Return True
+    End Function
+    Public Function GetSize() As Object
+        Dim p = Doc.Document.Pages(Number)
+        Return New AcroPoint With {.x = CInt(p.Width.Point), .y = CInt(p.Height.Point)}
+    End Function
+End Class
+
+Public Class AcroPoint
+    Public x As Integer
+    Public y As Integer
+End Class
+
+Public Class AcroTextSelect
+    Friend Words As List(Of String)
+    Public Function GetNumText() As Integer
+        Return Words.Count
+    End Function
+    Public Function GetText(ByVal nTextIndex As Integer) As String
+        Return Words(nTextIndex) & " "
+    End Function
+    Public Function Destroy() As Boolean
+        Return True
+    End Function
+End Class
+
+<ProgId("AcroExch.Rect")>
+Public Class AcroRect
+    Public Left As Short
+    Public Right As Short
+    Public Top As Short
+    Public bottom As Short
+End Class
+
+<ProgId("AcroExch.PDBookmark")>
+Public Class AcroPDBookmark
+    Private m_item As PdfOutline
+    Private m_doc As AcroPDDoc
+    ' Finds the first bookmark, at any depth, with this title.
+    Public Function GetByTitle(ByVal iPDDoc As Object, ByVal strTitle As String) As Boolean
+        m_doc = CType(iPDDoc, AcroPDDoc)
+        m_item = FindOutline(m_doc.Document.Outlines, strTitle)
+        Return m_item IsNot Nothing
+    End Function
+    Private Shared Function FindOutline(ByVal items As PdfOutlineCollection, ByVal strTitle As String) As PdfOutline
+        For Each o As PdfOutline In items
+            If o.Title = strTitle Then Return o
+            Dim found = FindOutline(o.Outlines, strTitle)
+            If found IsNot Nothing Then Return found
+        Next
+        Return Nothing
+    End Function
+    Public Function IsValid() As Boolean
+        Return m_item IsNot Nothing
+    End Function
+    Public Function GetTitle() As String
+        Return m_item.Title
+    End Function
+    Public Function SetTitle(ByVal strTitle As String) As Boolean
+        If m_item Is Nothing Then Return False
+        m_item.Title = strTitle
+        Return True
+    End Function
+    Public Function Destroy() As Boolean
+        If m_item Is Nothing Then Return False
+        If m_item.Parent IsNot Nothing Then m_item.Parent.Outlines.Remove(m_item) Else m_doc.Document.Outlines.Remove(m_item)
+        m_item = Nothing
+        Return True
+    End Function
+    ' Goes to the bookmark's page in the view.
+    Public Function Perform(ByVal iAVDoc As Object) As Boolean
+        If m_item Is Nothing OrElse m_item.DestinationPage Is Nothing Then Return False
+        Dim av = CType(iAVDoc, AcroAVDoc)
+        av.PDDoc.CurrentPage = Array.IndexOf(av.PDDoc.Document.Pages.Cast(Of PdfPage)().ToArray(), m_item.DestinationPage)
+        Return True
+    End Function
+End Class
