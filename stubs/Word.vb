@@ -1,6 +1,7 @@
 ' Stand-in for the word processor (Word.Application): opens a text file, holds typed text and
 ' prints it to a PostScript file that the Distiller stand-in turns into a PDF.
 Imports System.IO
+Imports System.Linq
 Imports System.Runtime.InteropServices
 
 <ProgId("Word.Application")>
@@ -35,8 +36,16 @@ Public Class WordDocument
         FullName = strName
     End Sub
 
-    Public Sub PrintOut(Optional ByVal Background As Object = Nothing, Optional ByVal Outputfilename As String = "")
-        PostScript.WriteText(Outputfilename, FullName, Lines)
+    ' Range 4 with Pages such as "2" or "1-3" prints those pages of 60 lines.
+    Public Sub PrintOut(Optional ByVal Background As Object = Nothing, Optional ByVal Outputfilename As String = "", Optional ByVal Range As Integer = 0,
+                        Optional ByVal Pages As String = "", Optional ByVal PrintToFile As Object = Nothing)
+        Dim printed As IList(Of String) = Lines
+        If Range = 4 AndAlso Pages <> "" Then
+            Dim bounds = Pages.Split("-"c)
+            Dim first = CInt(bounds(0)), last = CInt(bounds(bounds.Length - 1))
+            printed = Lines.Skip((first - 1) * PostScript.LinesPerPage).Take((last - first + 1) * PostScript.LinesPerPage).ToList()
+        End If
+        PostScript.WriteText(Outputfilename, FullName, printed)
     End Sub
 
     Public Sub Close(Optional ByVal SaveChanges As Object = Nothing)

@@ -9,6 +9,38 @@ Public Class AuthoringTests
         Assert.Contains("Sample text file", PdfText(pdf))
     End Sub
 
+    <Fact>
+    Public Sub ExcelNamedRangeBecomesPdfHoldingThatSheetsCells()
+        Dim pdf = OutFile("sample.pdf")
+        Maker().CreatePDFfromExcel(pdf, Path.Combine(Samples, "sample.xls"), 1, "October", False)
+        Dim text = PdfText(pdf)
+        Assert.Contains("9030", text)
+        Assert.DoesNotContain("12876", text)
+    End Sub
+
+    <Fact>
+    Public Sub ExcelSheetByNumberPrintsToPostScriptItsOwnRange()
+        Dim ps = OutFile("sheet2.ps")
+        Maker().CreatePSfromExcel(ps, Path.Combine(Samples, "sample.xls"), 2, "November")
+        Assert.Contains("12876", File.ReadAllText(ps))
+    End Sub
+
+    <Fact>
+    Public Sub PowerPointAndPublisherFilesBecomePdfsHoldingTheirText()
+        Dim ppt = OutFile("file-ppt.pdf"), pub = OutFile("file-pub.pdf")
+        Maker().CreatePDFfromPowerPoint(ppt, Path.Combine(Samples, "file.ppt"), False)
+        Maker().CreatePDFfromPub(pub, Path.Combine(Samples, "file.pub"), False)
+        Assert.Contains("Quarterly review", PdfText(ppt))
+        Assert.Contains("Company newsletter", PdfText(pub))
+    End Sub
+
+    <Fact>
+    Public Sub WordDocumentBecomesPdfHoldingItsText()
+        Dim pdf = OutFile("debug.pdf")
+        Maker().CreatePDFfromWord(pdf, Path.Combine(Samples, "debug.doc"))
+        Assert.Contains("Debug document", PdfText(pdf))
+    End Sub
+
 End Class
 
 Public Class MergeTests
