@@ -1,5 +1,7 @@
 ' Stand-in for ADO's Connection and Recordset, which are COM objects not available here: only
-' the members that GardeVel and Form1 call, reading through System.Data.OleDb into a DataTable.
+' the members that GardeVel and Form1 call, reading through System.Data.OleDb into a DataTable,
+' or, for the XML provider (MSDAOSP), reading the XML file's rows: each child of the root is a
+' row, each child element of a row a field, and the field "$Text" holds the row's whole text.
 Imports System.Data
 Imports System.Data.OleDb
 Imports System.Runtime.InteropServices
@@ -9,10 +11,15 @@ Namespace ADODB
     <ProgId("ADODB.Connection")>
     Public Class Connection
         Public CursorLocation As Integer
-        Friend Inner As OleDbConnection
+        Friend Inner As Common.DbConnection
 
+        ' A "DSN=" string goes to the ODBC data source of that name (unixODBC here), any other to OLE DB.
         Public Sub Open(ByVal ConnectionString As String, Optional ByVal UserID As String = "", Optional ByVal Password As String = "", Optional ByVal Options As Integer = -1)
-            Inner = New OleDbConnection(ConnectionString)
+            If ConnectionString.TrimStart().StartsWith("DSN=", StringComparison.OrdinalIgnoreCase) Then
+                Inner = New Odbc.OdbcConnection(ConnectionString)
+            Else
+                Inner = New OleDbConnection(ConnectionString)
+            End If
             Inner.Open()
         End Sub
 
@@ -40,15 +47,47 @@ Namespace ADODB
             If Source IsNot Nothing Then Me.Source = CStr(Source)
             If ActiveConnection IsNot Nothing Then Me.ActiveConnection = ActiveConnection
             m_table = New DataTable()
-            Using adapter As New OleDbDataAdapter(Me.Source, CType(Me.ActiveConnection, Connection).Inner)
-                adapter.Fill(m_table)
+            m_row = 0
+            If TypeOf Me.ActiveConnection Is String AndAlso CStr(Me.ActiveConnection).Contains("MSDAOSP") Then
+                ReadXml(Me.Source)
+                Return
+            End If
+            Using command = CType(Me.ActiveConnection, Connection).Inner.CreateCommand()
+                command.CommandText = Me.Source
+                Using reader = command.ExecuteReader()
+                    m_table.Load(reader)
+                End Using
             End Using
             m_row = 0
+        End Sub
+
+        Private Sub ReadXml(ByVal strFile As String)
+            Dim root = System.Xml.Linq.XDocument.Load(strFile).Root
+            For Each row In root.Elements()
+                For Each cell In row.Elements()
+                    If Not m_table.Columns.Contains(cell.Name.LocalName) Then m_table.Columns.Add(cell.Name.LocalName)
+                Next
+            Next
+            m_table.Columns.Add("$Text")
+            For Each row In root.Elements()
+                Dim values = m_table.NewRow()
+                For Each cell In row.Elements()
+                    values(cell.Name.LocalName) = cell.Value
+                Next
+                values("$Text") = row.Value
+                m_table.Rows.Add(values)
+            Next
         End Sub
 
         Public Sub Close()
             m_table = Nothing
         End Sub
+
+        Default Public ReadOnly Property Item(ByVal Index As Object) As Field
+            Get
+                Return Fields(Index)
+            End Get
+        End Property
 
         Public ReadOnly Property EOF() As Boolean
             Get
@@ -96,6 +135,7 @@ Namespace ADODB
     End Class
 
     Public Class Fields
+        Implements IEnumerable
         Private ReadOnly m_table As DataTable
         Private ReadOnly m_row As Integer
 
@@ -117,7 +157,7 @@ Namespace ADODB
             End Get
         End Property
 
-        Public Function GetEnumerator() As IEnumerator
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Dim list As New List(Of Field)
             For Each column As DataColumn In m_table.Columns
                 list.Add(New Field(m_table, m_row, column))

@@ -79,3 +79,27 @@ Public Class BookmarkTests
     End Sub
 
 End Class
+
+Public Class DataTests
+
+    <Fact>
+    Public Sub XmlFileBecomesArrayOfItsRowsWithHeadings()
+        Dim arr As Object = New Object(0, 0) {}
+        Assert.Equal(1S, Maker().XMLFileToArray(Path.Combine(Samples, "portfolio.xml"), arr, True))
+        Assert.Equal(New Object() {"symbol", "name", "shares", "price"}, Enumerable.Range(0, 4).Select(Function(c) arr(0, c)).ToArray())
+        Assert.Equal(New Object() {"CORK", "Cork Supplies", "300", "6.80"}, Enumerable.Range(0, 4).Select(Function(c) arr(3, c)).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub DsnTableBecomesDelimitedTextFile()
+        Dim txt = OutFile("authors.txt")
+        Assert.Equal(1S, Maker().DatabaseTableToTextFile("GardeVel", "Select Author, [Year Born] From Authors Order By Au_ID", txt, "", "", True, ";", True))
+        Assert.Equal(New String() {"""Author"";""Year Born""", """Jacobs, Russell"";""1950""", """Metzger, Philip W."";""1947""", """Boddie, John"";""1958"""}, File.ReadAllLines(txt))
+    End Sub
+
+    <Fact>
+    Public Sub MissingDsnReportsMinusOne()
+        Assert.Equal(-1S, Maker().DatabaseTableToTextFile("NoSuchSource", "Select 1", OutFile("none.txt")))
+    End Sub
+
+End Class
