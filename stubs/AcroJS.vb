@@ -98,6 +98,16 @@ Public Class AcroJSObject
             Doc.Info.Creator = value
         End Set
     End Property
+    Public ReadOnly Property CreationDate() As Date
+        Get
+            Return Doc.Info.CreationDate
+        End Get
+    End Property
+    Public ReadOnly Property ModDate() As Date
+        Get
+            Return Doc.Info.ModificationDate
+        End Get
+    End Property
     Public ReadOnly Property Producer() As String
         Get
             Return Doc.Info.Producer

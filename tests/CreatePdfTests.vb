@@ -56,6 +56,36 @@ Public Class MergeTests
 
 End Class
 
+Public Class PageTests
+
+    <Fact>
+    Public Sub RotationsTakeOneBasedPagesAndAreSaved()
+        Dim pdf = PagesPdf("rotate", 4)
+        Dim oDoc = Maker().OpenDocument(pdf)
+        oDoc.SetPageRotations(1, 2, GardeVel.RotationType.pdo_90)
+        oDoc.SetPageRotations(4, 4, GardeVel.RotationType.pdo180)
+        oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
+        oDoc.CloseDoc()
+        Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
+            Assert.Equal(New Integer() {90, 90, 0, 180}, doc.GetPages().Select(Function(p) p.Rotation.Value).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PropertiesSetOnTheDocumentAreReadBackAfterSaving()
+        Dim pdf = PagesPdf("properties", 1)
+        Dim oDoc = Maker().OpenDocument(pdf)
+        oDoc.Author = "Jane Sample"
+        oDoc.Title = "Quarterly report"
+        oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
+        oDoc.CloseDoc()
+        oDoc = Maker().OpenDocument(pdf)
+        Assert.Equal("Jane Sample|Quarterly report|1", oDoc.Author & "|" & oDoc.Title & "|" & oDoc.NumPages)
+        oDoc.CloseDoc()
+    End Sub
+
+End Class
+
 Public Class BookmarkTests
 
     ' The tree of titles, each as "title>page", children in brackets.
