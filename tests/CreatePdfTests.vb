@@ -133,3 +133,29 @@ Public Class DataTests
     End Sub
 
 End Class
+
+Public Class NewDocumentTests
+
+    ' Built as Form1's report button builds its first pages.
+    <Fact>
+    Public Sub ReportHoldsPrintedTextTableAndPageNumbersOnItsPages()
+        Dim pdf = OutFile("report.pdf")
+        Maker()
+        Dim nd As New GardeVel.NewDocument(False, 1, 1, 1, 1)
+        nd.AddPageNumber(False, GardeVel.NewDocument.PageNoAlignmentType.pdoRight, True)
+        nd.Println("Print Example", GardeVel.NewDocument.TextJustifyType.pdoCenter, GardeVel.NewDocument.TextStyleType.pdoNormal, RGB(255, 0, 0), 20, "MS Sans Serif")
+        nd.Print("This ", GardeVel.NewDocument.TextStyleType.pdoBold, RGB(150, 30, 100), 12, "Courier New")
+        nd.Print("is text.")
+        nd.NewLine()
+        nd.AddPageBreak()
+        Dim data(,) As Object = {{"Employee", "Age"}, {"John Stevens", 28}}
+        nd.TwoDArrayToTable(data, GardeVel.NewDocument.TableType.pdoTableFormatGrid1, False, "Arial", 12, 0, 0, 0, True, True, True, True, True, False, False, False, True)
+        nd.Save(pdf)
+        nd.Close()
+        Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
+            Dim pages = doc.GetPages().Select(Function(p) String.Join(" ", p.GetWords().Select(Function(w) w.Text))).ToArray()
+            Assert.Equal(New String() {"Page 1 Print Example This is text.", "Page 2 Employee Age John Stevens 28"}, pages)
+        End Using
+    End Sub
+
+End Class
