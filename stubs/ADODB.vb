@@ -13,10 +13,16 @@ Namespace ADODB
         Public CursorLocation As Integer
         Friend Inner As Common.DbConnection
 
-        ' A "DSN=" string goes to the ODBC data source of that name (unixODBC here), any other to OLE DB.
+        ' A "DSN=" string goes to the ODBC data source of that name (unixODBC here), a Jet one to the
+        ' Jet stand-in (stubs/JetOleDb.vb), any other to OLE DB.
         Public Sub Open(ByVal ConnectionString As String, Optional ByVal UserID As String = "", Optional ByVal Password As String = "", Optional ByVal Options As Integer = -1)
             If ConnectionString.TrimStart().StartsWith("DSN=", StringComparison.OrdinalIgnoreCase) Then
                 Inner = New Odbc.OdbcConnection(ConnectionString)
+            ElseIf ConnectionString.IndexOf("Microsoft.Jet.OLEDB", StringComparison.OrdinalIgnoreCase) >= 0 Then
+                Dim jet As New Project1.OleDb.OleDbConnection(ConnectionString)
+                jet.Open()
+                Inner = jet.Inner
+                Return
             Else
                 Inner = New OleDbConnection(ConnectionString)
             End If

@@ -127,6 +127,26 @@ Public Class DataTests
         Assert.Equal(New String() {"""Author"";""Year Born""", """Jacobs, Russell"";""1950""", """Metzger, Philip W."";""1947""", """Boddie, John"";""1958"""}, File.ReadAllLines(txt))
     End Sub
 
+    ' As Form1's "Create bookmarks from ADO" button: an ADO recordset of a Jet database becomes bookmarks.
+    <Fact>
+    Public Sub JetRecordsetBecomesBookmarks()
+        Dim pdf = PagesPdf("adobookmarks", 4)
+        Dim cn As New ADODB.Connection
+        cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & Path.Combine(Samples, "bmarks.mdb") & ";Persist Security Info=False", "", "", -1)
+        Dim rs As New ADODB.Recordset With {.Source = "Select * From Bookmarks", .ActiveConnection = cn}
+        rs.Open()
+        Dim arr As Object = Nothing
+        Assert.Equal(1S, Maker().RecordsetToArray(rs, arr, False))
+        rs.Close()
+        cn.Close()
+        Dim oDoc = Maker().OpenDocument(pdf)
+        Assert.Equal(4, oDoc.CreateBookmarksFromArray(arr))
+        Dim names As Array = Nothing
+        Assert.Equal(4, oDoc.GetBookmarks(names))
+        Assert.Equal(New String() {"Introduction", "Background", "Results", "Summary"}, names)
+        oDoc.CloseDoc()
+    End Sub
+
     <Fact>
     Public Sub MissingDsnReportsMinusOne()
         Assert.Equal(-1S, Maker().DatabaseTableToTextFile("NoSuchSource", "Select 1", OutFile("none.txt")))

@@ -510,7 +510,7 @@ Partial Friend Class Form1
         On Error Resume Next
         Dim oDOCfile As GardeVel.Document
         Dim sPDFfile As String, iCounter As Integer, iNum As Integer, sSql As String
-        Dim oCmd As System.Data.OleDb.OleDbCommand, oConn As System.Data.OleDb.OleDbConnection, oRs As System.Data.OleDb.OleDbDataReader, avExport() As String, iCount As Integer, iRow As Integer
+        Dim oCmd As OleDb.OleDbCommand, oConn As OleDb.OleDbConnection, oRs As OleDb.OleDbDataReader, avExport() As String, iCount As Integer, iRow As Integer
 		
 		
 		' Close Acrobat if it is running
@@ -542,10 +542,10 @@ Partial Friend Class Form1
 				
 				' Create connection to database
 				sSql = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & AppPath & "\Author.mdb" & ";Persist Security Info=False"
-				oConn = New System.Data.OleDb.OleDbConnection(sSql)
+				oConn = New OleDb.OleDbConnection(sSql)
 				oConn.Open()
 				sSql = "select count(*) from Authors"
-				oCmd = New System.Data.OleDb.OleDbCommand(sSql, oConn)
+				oCmd = New OleDb.OleDbCommand(sSql, oConn)
 				iNum = CInt(oCmd.ExecuteScalar())
 				
 				' Get data values for export names
