@@ -3,6 +3,8 @@
 Imports System.IO
 Imports System.Linq
 Imports System.Text.RegularExpressions
+Imports PdfSharp.Drawing
+Imports PdfSharp.Fonts
 Imports PdfSharp.Pdf
 Imports PdfSharp.Pdf.IO
 
@@ -147,6 +149,70 @@ Public Class AcroJSObject
     Public Function GetPageRotation(ByVal nPage As Integer) As Integer
         Return Doc.Pages(nPage).Rotate
     End Function
+    ' Colours are JavaScript colour arrays: {"RGB", r, g, b} with parts from 0 to 1, {"G", grey}.
+    Public ReadOnly Property Color() As Object
+        Get
+            Return New AcroJSColor
+        End Get
+    End Property
+
+    ' Stamps the text on pages nStart..nEnd. Alignments: 0 left, 1 centre, 2 right, 3 top,
+    ' 4 bottom; the values shift it right and up in points; nScale sizes the font.
+    Public Sub AddWatermarkFromText(ByVal cText As String, Optional ByVal nTextAlign As Integer = 1, Optional ByVal cFont As String = "Helvetica",
+                                    Optional ByVal nFontSize As Double = 24, Optional ByVal aColor As Object = Nothing, Optional ByVal nStart As Integer = 0,
+                                    Optional ByVal nEnd As Integer = -1, Optional ByVal bOnTop As Boolean = True, Optional ByVal bOnScreen As Boolean = True,
+                                    Optional ByVal bOnPrint As Boolean = True, Optional ByVal nHorizAlign As Integer = 1, Optional ByVal nVertAlign As Integer = 1,
+                                    Optional ByVal nHorizValue As Double = 0, Optional ByVal nVertValue As Double = 0, Optional ByVal bPercentage As Boolean = False,
+                                    Optional ByVal nScale As Double = 1, Optional ByVal bFixedPrint As Boolean = False, Optional ByVal nRotation As Double = 0,
+                                    Optional ByVal nOpacity As Double = 1)
+        DejaVuFonts.Use()
+        Dim bold = cFont.Contains("Bold"), italic = cFont.Contains("Italic") OrElse cFont.Contains("Oblique")
+        Dim font As New XFont(cFont.Split("-"c)(0), nFontSize * If(nScale > 0, nScale, 1), If(bold, If(italic, XFontStyleEx.BoldItalic, XFontStyleEx.Bold), If(italic, XFontStyleEx.Italic, XFontStyleEx.Regular)))
+        Dim brush As New XSolidBrush(XColor.FromArgb(CInt(255 * nOpacity), ToColor(aColor)))
+        Stamp(nStart, nEnd, bOnTop, nHorizAlign, nVertAlign, nHorizValue, nVertValue, nRotation,
+              Function(g) g.MeasureString(cText, font), Sub(g, x, y) g.DrawString(cText, font, brush, x, y, XStringFormats.TopLeft))
+    End Sub
+
+    ' Stamps page nSourcePage of the PDF cDIPath on pages nStart..nEnd, placed as the text is.
+    Public Sub AddWatermarkFromFile(ByVal cDIPath As String, Optional ByVal nSourcePage As Integer = 0, Optional ByVal nStart As Integer = 0,
+                                    Optional ByVal nEnd As Integer = -1, Optional ByVal bOnTop As Boolean = True, Optional ByVal bOnScreen As Boolean = True,
+                                    Optional ByVal bOnPrint As Boolean = True, Optional ByVal nHorizAlign As Integer = 1, Optional ByVal nVertAlign As Integer = 1,
+                                    Optional ByVal nHorizValue As Double = 0, Optional ByVal nVertValue As Double = 0, Optional ByVal bPercentage As Boolean = False,
+                                    Optional ByVal nScale As Double = 1, Optional ByVal bFixedPrint As Boolean = False, Optional ByVal nRotation As Double = 0,
+                                    Optional ByVal nOpacity As Double = 1)
+        Dim form = XPdfForm.FromFile(cDIPath)
+        form.PageIndex = nSourcePage
+        Dim scale = If(nScale > 0, nScale, 1)
+        Stamp(nStart, nEnd, bOnTop, nHorizAlign, nVertAlign, nHorizValue, nVertValue, nRotation,
+              Function(g) New XSize(form.PointWidth * scale, form.PointHeight * scale), Sub(g, x, y) g.DrawImage(form, x, y, form.PointWidth * scale, form.PointHeight * scale))
+    End Sub
+
+    Private Sub Stamp(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal bOnTop As Boolean, ByVal nHorizAlign As Integer, ByVal nVertAlign As Integer,
+                      ByVal nHorizValue As Double, ByVal nVertValue As Double, ByVal nRotation As Double,
+                      ByVal measure As Func(Of XGraphics, XSize), ByVal draw As Action(Of XGraphics, Double, Double))
+        If nEnd < 0 Then nEnd = nStart
+        For i As Integer = nStart To nEnd
+            Dim page = Doc.Pages(i)
+            Using g = XGraphics.FromPdfPage(page, If(bOnTop, XGraphicsPdfPageOptions.Append, XGraphicsPdfPageOptions.Prepend))
+                Dim size = measure(g)
+                Dim x = If(nHorizAlign = 0, 0R, If(nHorizAlign = 2, page.Width.Point - size.Width, (page.Width.Point - size.Width) / 2)) + nHorizValue
+                Dim y = If(nVertAlign = 3, 0R, If(nVertAlign = 4, page.Height.Point - size.Height, (page.Height.Point - size.Height) / 2)) - nVertValue
+                g.RotateAtTransform(-nRotation, New XPoint(x + size.Width / 2, y + size.Height / 2))
+                draw(g, x, y)
+            End Using
+        Next
+    End Sub
+
+    Private Shared Function ToColor(ByVal aColor As Object) As XColor
+        Dim parts = If(TryCast(aColor, Array), New Object() {"G", 0})
+        Dim c = Function(i As Integer) CInt(255 * CDbl(parts.GetValue(i)))
+        Select Case CStr(parts.GetValue(0))
+            Case "RGB" : Return XColor.FromArgb(c(1), c(2), c(3))
+            Case "G" : Return XColor.FromArgb(c(1), c(1), c(1))
+            Case Else : Return XColors.Black
+        End Select
+    End Function
+
     Public Function getPageNumWords(ByVal nPage As Integer) As Integer
         Return m_doc.PageWords(nPage).Count
     End Function
@@ -255,4 +321,35 @@ Public Class AcroJSBookmark
         Dim n = CInt(m.Groups(1).Value)
         If n >= 0 AndAlso n < m_doc.Document.PageCount Then o.DestinationPage = m_doc.Document.Pages(n)
     End Sub
+End Class
+
+Public Class AcroJSColor
+    Public ReadOnly black As Object() = {"G", 0}
+    Public ReadOnly white As Object() = {"G", 1}
+    Public ReadOnly red As Object() = {"RGB", 1, 0, 0}
+    Public ReadOnly green As Object() = {"RGB", 0, 1, 0}
+    Public ReadOnly blue As Object() = {"RGB", 0, 0, 1}
+    Public ReadOnly yellow As Object() = {"RGB", 1, 1, 0}
+End Class
+
+' Fonts for drawing come from the DejaVu TrueType fonts (Debian's fonts-dejavu-core): Times is
+' DejaVu Serif, Courier DejaVu Sans Mono, any other family DejaVu Sans.
+Public Class DejaVuFonts
+    Implements IFontResolver
+    Private Const Folder As String = "/usr/share/fonts/truetype/dejavu/"
+
+    Friend Shared Sub Use()
+        If GlobalFontSettings.FontResolver Is Nothing Then GlobalFontSettings.FontResolver = New DejaVuFonts
+    End Sub
+
+    Public Function ResolveTypeface(ByVal familyName As String, ByVal bold As Boolean, ByVal italic As Boolean) As FontResolverInfo Implements IFontResolver.ResolveTypeface
+        Dim family = If(familyName.StartsWith("Times", StringComparison.OrdinalIgnoreCase), "DejaVuSerif", If(familyName.StartsWith("Courier", StringComparison.OrdinalIgnoreCase), "DejaVuSansMono", "DejaVuSans"))
+        Dim slant = If(family = "DejaVuSerif", "Italic", "Oblique")
+        Dim style = If(bold, "Bold", "") & If(italic, slant, "")
+        Return New FontResolverInfo(family & If(style = "", "", "-" & style))
+    End Function
+
+    Public Function GetFont(ByVal faceName As String) As Byte() Implements IFontResolver.GetFont
+        Return File.ReadAllBytes(Folder & faceName & ".ttf")
+    End Function
 End Class

@@ -86,6 +86,37 @@ Public Class PageTests
 
 End Class
 
+Public Class WatermarkTests
+
+    ' As Form1's "Add watermark from text" button, on pages 1 to 2 of 3.
+    <Fact>
+    Public Sub TextWatermarkIsStampedOnTheChosenPagesOnly()
+        Dim pdf = PagesPdf("watermark", 3)
+        Dim oDoc = Maker().OpenDocument(pdf)
+        Dim rgb() As Object = {"RGB", 0, 0, 1}
+        oDoc.AddWatermarkFromText("Draft copy", False, 0, GardeVel.AlignType.pdoAlignCenter, GardeVel.FontType.pdoHelveticaBold, 20, rgb, 1, 2, True, True, True, 1, 1, 0, 0, False, 1, False, 45, 0.25)
+        oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
+        oDoc.CloseDoc()
+        Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
+            Assert.Equal(New Boolean() {True, True, False}, doc.GetPages().Select(Function(p) p.Text.Contains("Draft")).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FileWatermarkBringsTheOtherPdfsText()
+        Dim mark = PagesPdf("stamp", 1)
+        Dim pdf = PagesPdf("stamped", 2)
+        Dim oDoc = Maker().OpenDocument(pdf)
+        oDoc.AddWatermarkFromFile(mark, 1, 2, 2, True, True, True, 1, 1, 2 * 72, -72, False, 1, False, 45, 0.25)
+        oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
+        oDoc.CloseDoc()
+        Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
+            Assert.Equal(New Boolean() {False, True}, doc.GetPages().Select(Function(p) p.Text.Contains("stamp page 1")).ToArray())
+        End Using
+    End Sub
+
+End Class
+
 Public Class BookmarkTests
 
     ' The tree of titles, each as "title>page", children in brackets.
