@@ -63,7 +63,7 @@ Public Class AcroAVDoc
         Return New AcroAVPageView With {.Doc = PDDoc}
     End Function
     ' Closes the view; with bNoSave False the document is saved to its file first.
-    Public Function Close(ByVal bNoSave As Boolean) As Boolean
+    Public Function Close(Optional ByVal bNoSave As Boolean = False) As Boolean
         If PDDoc Is Nothing Then Return False
         If Not bNoSave AndAlso PDDoc.FileName <> "" Then PDDoc.Save(1, PDDoc.FileName)
         PDDoc.Close()
@@ -103,6 +103,13 @@ End Class
 
 Public Class AcroAVPageView
     Friend Doc As AcroPDDoc
+    Public Function GetDoc() As Object
+        Return Doc
+    End Function
+    ' Zoom types and scale belong to the screen, which is not kept here.
+    Public Function ZoomTo(ByVal nType As Integer, ByVal nScale As Integer) As Boolean
+        Return Doc IsNot Nothing
+    End Function
     Public Function GetPageNum() As Integer
         Return Doc.CurrentPage
     End Function
@@ -125,8 +132,22 @@ Public Class AcroPDDoc
         FileName = ""
         Return True
     End Function
+    ' A PDF opens as it is; an image file (JPEG, PNG) opens as a new one-page PDF holding it.
     Public Function Open(ByVal strFile As String) As Boolean
         Try
+            If IsImage(strFile) Then
+                Document = New PdfDocument
+                Dim image = PdfSharp.Drawing.XImage.FromFile(strFile)
+                Dim page = Document.AddPage()
+                page.Width = PdfSharp.Drawing.XUnit.FromPoint(image.PointWidth)
+                page.Height = PdfSharp.Drawing.XUnit.FromPoint(image.PointHeight)
+                Using g = PdfSharp.Drawing.XGraphics.FromPdfPage(page)
+                    g.DrawImage(image, 0, 0, image.PointWidth, image.PointHeight)
+                End Using
+                FileName = strFile
+                CurrentPage = 0
+                Return True
+            End If
             Document = PdfReader.Open(strFile, PdfDocumentOpenMode.Modify)
             FileName = strFile
             CurrentPage = 0
@@ -135,6 +156,14 @@ Public Class AcroPDDoc
             Return False
         End Try
     End Function
+    Private Shared Function IsImage(ByVal strFile As String) As Boolean
+        Dim head(3) As Byte
+        Using f = File.OpenRead(strFile)
+            f.Read(head, 0, 4)
+        End Using
+        Return (head(0) = &HFF AndAlso head(1) = &HD8) OrElse (head(0) = &H89 AndAlso head(1) = &H50)
+    End Function
+
     Public Function Close() As Boolean
         Document = Nothing
         Return True
@@ -142,6 +171,17 @@ Public Class AcroPDDoc
     Public Function GetNumPages() As Integer
         If Document Is Nothing Then Return -1
         Return Document.PageCount
+    End Function
+    ' The document information entries: Title, Author, Subject, Keywords, Creator, Producer.
+    Public Function SetInfo(ByVal szInfoKey As String, ByVal szBuffer As String) As Boolean
+        Document.Info.Elements.SetString("/" & InfoKey(szInfoKey), szBuffer)
+        Return True
+    End Function
+    Public Function GetInfo(ByVal szInfoKey As String) As String
+        Return Document.Info.Elements.GetString("/" & InfoKey(szInfoKey))
+    End Function
+    Private Shared Function InfoKey(ByVal szInfoKey As String) As String
+        Return If(String.Equals(szInfoKey, "Keywords", StringComparison.OrdinalIgnoreCase), "Keywords", szInfoKey)
     End Function
     Public Function GetFileName() As String
         Return FileName

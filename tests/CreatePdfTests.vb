@@ -26,6 +26,17 @@ Public Class AuthoringTests
     End Sub
 
     <Fact>
+    Public Sub ImageFileBecomesOnePagePdfHoldingTheImageAndProperties()
+        Dim pdf = OutFile("image.pdf")
+        Maker().CreatePDFfromImageFile(pdf, Path.Combine(Samples, "image1.jpg"), "My PDF file", "Jane Sample", "Cute girl", "keywords go here")
+        Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
+            Assert.Equal(1, doc.NumberOfPages)
+            Assert.Single(doc.GetPage(1).GetImages())
+            Assert.Equal("My PDF file|Jane Sample", doc.Information.Title & "|" & doc.Information.Author)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PowerPointAndPublisherFilesBecomePdfsHoldingTheirText()
         Dim ppt = OutFile("file-ppt.pdf"), pub = OutFile("file-pub.pdf")
         Maker().CreatePDFfromPowerPoint(ppt, Path.Combine(Samples, "file.ppt"), False)
@@ -104,14 +115,14 @@ Public Class WatermarkTests
 
     <Fact>
     Public Sub FileWatermarkBringsTheOtherPdfsText()
-        Dim mark = PagesPdf("stamp", 1)
+        Dim mark = Path.Combine(Samples, "wmark.pdf")
         Dim pdf = PagesPdf("stamped", 2)
         Dim oDoc = Maker().OpenDocument(pdf)
         oDoc.AddWatermarkFromFile(mark, 1, 2, 2, True, True, True, 1, 1, 2 * 72, -72, False, 1, False, 45, 0.25)
         oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
         oDoc.CloseDoc()
         Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
-            Assert.Equal(New Boolean() {False, True}, doc.GetPages().Select(Function(p) p.Text.Contains("stamp page 1")).ToArray())
+            Assert.Equal(New Boolean() {False, True}, doc.GetPages().Select(Function(p) p.Text.Contains("CONFIDENTIAL")).ToArray())
         End Using
     End Sub
 
