@@ -221,3 +221,21 @@ Public Class NewDocumentTests
     End Sub
 
 End Class
+
+Public Class TempPathTests
+
+    <Fact>
+    Public Sub ExistingFolderIsTakenAndUncreatableOneIsRefused()
+        Dim old = Maker().TempFilePath
+        Dim existing = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "gardevel-existing")).FullName
+        Try
+            Maker().TempFilePath = existing
+            Assert.Equal(existing & "\", Maker().TempFilePath)
+            Maker().TempFilePath = "/proc/no-such-folder/temp"
+            Assert.Equal(existing & "\", Maker().TempFilePath)
+        Finally
+            Maker().TempFilePath = old
+        End Try
+    End Sub
+
+End Class

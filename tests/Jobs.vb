@@ -6,7 +6,7 @@ Public Module Jobs
     Public Function Maker() As GardeVel.CreatePDF
         If m_maker Is Nothing Then
             Dim strTemp = Path.Combine(Path.GetTempPath(), "gardevel-tests")
-            ' A fresh folder each run: Mono's MkDir reports an existing folder with another error than 75.
+            ' A fresh folder each run, so no output of an earlier run is read.
             If Directory.Exists(strTemp) Then Directory.Delete(strTemp, True)
             ' The trial prompt shown while it is made is answered No, as a user who does not buy
             ' yet; the use still counts.

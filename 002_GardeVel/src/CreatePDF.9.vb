@@ -484,13 +484,13 @@ ErrHandler:
             Return Module1.m_strPath
         End Get
         Set(ByVal value As String)
-            ' Creates the folder, then accepts the value when MkDir succeeded or failed with error
-            ' 75, the path/file access error that an existing folder produces; any other error
-            ' leaves the stored path unchanged. The stored path always ends in a backslash, so
-            ' "C:\Temp" is kept as "C:\Temp\".
+            ' Creates the folder, then accepts the value when MkDir succeeded or the folder already
+            ' exists (error 75 on Windows, 57 under Mono); any other error leaves the stored path
+            ' unchanged. The stored path always ends in a backslash, so "C:\Temp" is kept as
+            ' "C:\Temp\".
             On Error Resume Next
             MkDir(value)
-            If Err.Number = 75 Or Err.Number = 0 Then
+            If Err.Number = 75 Or Err.Number = 0 Or IO.Directory.Exists(value) Then
                 If Right(value, 1) <> "\" Then value &= "\"
                 Module1.m_strPath = value
             End If
