@@ -191,6 +191,7 @@ Public Class AcroJSObject
                       ByVal nHorizValue As Double, ByVal nVertValue As Double, ByVal nRotation As Double,
                       ByVal measure As Func(Of XGraphics, XSize), ByVal draw As Action(Of XGraphics, Double, Double))
         If nEnd < 0 Then nEnd = nStart
+        m_doc.Changed()
         For i As Integer = nStart To nEnd
             Dim page = Doc.Pages(i)
             Using g = XGraphics.FromPdfPage(page, If(bOnTop, XGraphicsPdfPageOptions.Append, XGraphicsPdfPageOptions.Prepend))
@@ -213,12 +214,43 @@ Public Class AcroJSObject
         End Select
     End Function
 
+    ' The word's box as quads: top left, top right, bottom left, bottom right (x, y each).
+    Public Function getPageNthWordQuads(ByVal nPage As Integer, ByVal nWord As Integer) As Object
+        Dim b = m_doc.PageWords(nPage)(nWord).BoundingBox
+        Return New Object() {b.Left, b.Top, b.Right, b.Top, b.Left, b.Bottom, b.Right, b.Bottom}
+    End Function
+
+    ' A new annotation; it is written to its page when setProps is given a Type and a page.
+    Public Function addAnnot(Optional ByVal oProps As Object = Nothing) As Object
+        Dim annot As New AcroJSAnnot With {.Doc = m_doc}
+        If oProps IsNot Nothing Then annot.setProps(oProps)
+        Return annot
+    End Function
+    ' The annotations of a page, or of all pages; Nothing when there are none.
+    Public Function getAnnots(Optional ByVal nPage As Integer = -1) As Object
+        Dim found As New List(Of Object)
+        For i As Integer = If(nPage < 0, 0, nPage) To If(nPage < 0, Doc.PageCount - 1, nPage)
+            For Each a As PdfSharp.Pdf.Annotations.PdfAnnotation In Doc.Pages(i).Annotations
+                found.Add(AcroJSAnnot.FromPdf(m_doc, i, a))
+            Next
+        Next
+        Return If(found.Count = 0, Nothing, found.ToArray())
+    End Function
+    Public Function GetAnnot(ByVal nPage As Integer, ByVal cName As String) As Object
+        Dim all = TryCast(getAnnots(nPage), Object())
+        Return If(all, New Object() {}).FirstOrDefault(Function(a) CType(a, AcroJSAnnot).Name = cName)
+    End Function
+    ' The annotation list is read from the pages each time.
+    Public Sub syncAnnotScan()
+    End Sub
+
     Public Function getPageNumWords(ByVal nPage As Integer) As Integer
         Return m_doc.PageWords(nPage).Count
     End Function
     Public Function getPageNthWord(ByVal nPage As Integer, ByVal nWord As Integer, Optional ByVal bStrip As Boolean = True) As String
+        ' Unstripped, the word keeps its punctuation and the space that follows it.
         Dim w = m_doc.PageWords(nPage)(nWord).Text
-        Return If(bStrip, w.Trim(".,;:!?""'()".ToCharArray()), w)
+        Return If(bStrip, w.Trim(".,;:!?""'()".ToCharArray()), w & " ")
     End Function
 End Class
 
@@ -351,5 +383,82 @@ Public Class DejaVuFonts
 
     Public Function GetFont(ByVal faceName As String) As Byte() Implements IFontResolver.GetFont
         Return File.ReadAllBytes(Folder & faceName & ".ttf")
+    End Function
+End Class
+
+' An annotation and, through getProps/setProps, its properties. Type is the PDF subtype (Text,
+' Highlight, Underline, StrikeOut, FreeText, ...); Point, PopupRect, Rect and quads are in points.
+Public Class AcroJSAnnot
+    Friend Doc As AcroPDDoc
+    Private m_written As PdfSharp.Pdf.Annotations.PdfAnnotation
+    Private m_page As Integer = -1
+
+    Public Type, contents, author, Subject, Name, State, NoteIcon, TextFont, Alignment As String
+    Public page As Integer = -1
+    Public Point, PopupRect, Rect, quads, StrokeColor, FillColor As Object
+    Public Width, TextSize, Rotate As Double
+    Public opacity As Double = 1
+    Public Delay, Lock, Locked, [ReadOnly], PopupOpen, Hidden, noView, toggleNoView, Read As Boolean
+
+    Public Function getProps() As Object
+        Dim copy = CType(MemberwiseClone(), AcroJSAnnot)
+        copy.m_written = Nothing
+        Return copy
+    End Function
+
+    Public Sub setProps(ByVal oProps As Object)
+        Dim p = CType(oProps, AcroJSAnnot)
+        For Each f In GetType(AcroJSAnnot).GetFields(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance)
+            f.SetValue(Me, f.GetValue(p))
+        Next
+        If Not Delay Then Write()
+    End Sub
+
+    Public Sub destroy()
+        If m_written IsNot Nothing Then Doc.Document.Pages(m_page).Annotations.Remove(m_written)
+        m_written = Nothing
+    End Sub
+
+    Private Sub Write()
+        If String.IsNullOrEmpty(Type) OrElse page < 0 OrElse page >= Doc.Document.PageCount Then Return
+        destroy()
+        If String.IsNullOrEmpty(Name) Then Name = Guid.NewGuid().ToString()
+        Dim a As New PdfSharp.Pdf.Annotations.PdfTextAnnotation
+        a.Elements.SetName("/Subtype", "/" & Type)
+        If contents IsNot Nothing Then a.Elements.SetString("/Contents", contents)
+        If author IsNot Nothing Then a.Elements.SetString("/T", author)
+        If Subject IsNot Nothing Then a.Elements.SetString("/Subj", Subject)
+        a.Elements.SetString("/NM", Name)
+        If NoteIcon IsNot Nothing Then a.Elements.SetName("/Name", "/" & NoteIcon)
+        Dim box = Bounds()
+        a.Elements("/Rect") = New PdfArray(Doc.Document, box.Select(Function(v) CType(New PdfReal(v), PdfItem)).ToArray())
+        If TypeOf quads Is Array Then a.Elements("/QuadPoints") = Numbers(CType(quads, Array))
+        Dim c = TryCast(StrokeColor, Array)
+        If c IsNot Nothing AndAlso c.Length > 1 Then a.Elements("/C") = Numbers(c, 1)
+        Doc.Document.Pages(page).Annotations.Add(a)
+        m_written = a
+        m_page = page
+    End Sub
+
+    ' Left, bottom, right, top: Rect if given, else around the quads, else a 20-point box at Point.
+    Private Function Bounds() As Double()
+        If TypeOf Rect Is Array Then Return CType(Rect, Array).Cast(Of Object)().Select(Function(v) CDbl(v)).ToArray()
+        If TypeOf quads Is Array Then
+            Dim q = CType(quads, Array).Cast(Of Object)().Select(Function(v) CDbl(v)).ToArray()
+            Dim xs = q.Where(Function(v, i) i Mod 2 = 0), ys = q.Where(Function(v, i) i Mod 2 = 1)
+            Return {xs.Min(), ys.Min(), xs.Max(), ys.Max()}
+        End If
+        Dim pt = If(TypeOf Point Is Array, CType(Point, Array).Cast(Of Object)().Select(Function(v) CDbl(v)).ToArray(), New Double() {0, 0})
+        Return {pt(0), pt(1) - 20, pt(0) + 20, pt(1)}
+    End Function
+
+    Private Function Numbers(ByVal values As Array, Optional ByVal skip As Integer = 0) As PdfArray
+        Return New PdfArray(Doc.Document, values.Cast(Of Object)().Skip(skip).Select(Function(v) CType(New PdfReal(CDbl(v)), PdfItem)).ToArray())
+    End Function
+
+    Friend Shared Function FromPdf(ByVal doc As AcroPDDoc, ByVal nPage As Integer, ByVal a As PdfSharp.Pdf.Annotations.PdfAnnotation) As AcroJSAnnot
+        Return New AcroJSAnnot With {.Doc = doc, .m_written = a, .m_page = nPage, .page = nPage,
+            .Type = a.Elements.GetName("/Subtype").TrimStart("/"c), .contents = a.Elements.GetString("/Contents"),
+            .author = a.Elements.GetString("/T"), .Subject = a.Elements.GetString("/Subj"), .Name = a.Elements.GetString("/NM")}
     End Function
 End Class

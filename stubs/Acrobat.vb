@@ -128,12 +128,14 @@ Public Class AcroPDDoc
     Private m_flags As Integer
 
     Public Function Create() As Boolean
+        Changed()
         Document = New PdfDocument
         FileName = ""
         Return True
     End Function
     ' A PDF opens as it is; an image file (JPEG, PNG) opens as a new one-page PDF holding it.
     Public Function Open(ByVal strFile As String) As Boolean
+        Changed()
         Try
             If IsImage(strFile) Then
                 Document = New PdfDocument
@@ -206,6 +208,7 @@ Public Class AcroPDDoc
     ' Inserts pages nStartPage .. nStartPage+nNumPages-1 of the source after page nInsertPageAfter
     ' (-1 puts them first).
     Public Function InsertPages(ByVal nInsertPageAfter As Integer, ByVal iPDDocSource As Object, ByVal nStartPage As Integer, ByVal nNumPages As Integer, ByVal bBookmarks As Integer) As Boolean
+        Changed()
         Dim src As PdfDocument = CType(iPDDocSource, AcroPDDoc).ForImport()
         Dim at As Integer = nInsertPageAfter + 1
         For i As Integer = nStartPage To Math.Min(nStartPage + nNumPages, src.PageCount) - 1
@@ -216,6 +219,7 @@ Public Class AcroPDDoc
     End Function
     Public Function DeletePages(ByVal nStartPage As Integer, ByVal nEndPage As Integer) As Boolean
         If nStartPage < 0 OrElse nEndPage >= Document.PageCount OrElse nStartPage > nEndPage Then Return False
+        Changed()
         For i As Integer = nEndPage To nStartPage Step -1
             Document.Pages.RemoveAt(i)
         Next
@@ -223,9 +227,7 @@ Public Class AcroPDDoc
     End Function
     Public Function Save(ByVal nType As Integer, ByVal strFullPath As String) As Boolean
         If Document Is Nothing OrElse Document.PageCount = 0 Then Return False
-        Dim ms As New MemoryStream
-        Document.Save(ms, False)
-        File.WriteAllBytes(strFullPath, ms.ToArray())
+        File.WriteAllBytes(strFullPath, Snapshot())
         Return True
     End Function
     Public Function GetJSObject() As Object
@@ -248,20 +250,33 @@ Public Class AcroPDDoc
         Return New AcroTextSelect With {.Words = words.Select(Function(w) w.Text).ToList()}
     End Function
 
-    Friend Function ForImport() As PdfDocument
+    ' The document as PDF bytes. PDFsharp lets a saved document change no more, so it is opened
+    ' again from those bytes to stay editable.
+    Friend Function Snapshot() As Byte()
         Dim ms As New MemoryStream
         Document.Save(ms, False)
-        Return PdfReader.Open(ms, PdfDocumentOpenMode.Import)
+        Dim bytes = ms.ToArray()
+        Document = PdfReader.Open(New MemoryStream(bytes), PdfDocumentOpenMode.Modify)
+        Return bytes
+    End Function
+    Friend Function ForImport() As PdfDocument
+        Return PdfReader.Open(New MemoryStream(Snapshot()), PdfDocumentOpenMode.Import)
     End Function
     Friend Function ReadBack() As UglyToad.PdfPig.PdfDocument
-        Dim ms As New MemoryStream
-        Document.Save(ms, False)
-        Return UglyToad.PdfPig.PdfDocument.Open(ms.ToArray())
+        Return UglyToad.PdfPig.PdfDocument.Open(Snapshot())
     End Function
+    ' The words of each page, read once until the pages change.
+    Private m_words As New Dictionary(Of Integer, List(Of UglyToad.PdfPig.Content.Word))
+    Friend Sub Changed()
+        m_words.Clear()
+    End Sub
     Friend Function PageWords(ByVal nPage As Integer) As List(Of UglyToad.PdfPig.Content.Word)
-        Using pig = ReadBack()
-            Return pig.GetPage(nPage + 1).GetWords().ToList()
-        End Using
+        If Not m_words.ContainsKey(nPage) Then
+            Using pig = ReadBack()
+                m_words(nPage) = pig.GetPage(nPage + 1).GetWords().ToList()
+            End Using
+        End If
+        Return m_words(nPage)
     End Function
     Friend Function PageTexts() As List(Of String)
         Using pig = ReadBack()

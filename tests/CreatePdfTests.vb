@@ -128,6 +128,36 @@ Public Class WatermarkTests
 
 End Class
 
+Public Class AnnotationTests
+
+    ' As Form1's "FindAndHighlightText" button: every word of each match gets a highlight.
+    <Fact>
+    Public Sub FoundPhraseIsHighlightedWordByWordOnEveryPage()
+        Dim pdf = OutFile("highlight.pdf")
+        Maker().CreatePDFfromWord(pdf, Path.Combine(Samples, "debug.doc"))
+        Dim oDoc = Maker().OpenDocument(pdf)
+        oDoc.FindAndHighlightText("CLR debugging services", 0, 0, False, Nothing, "Elvis Presley", "Subject Here", True, True, False, "", False, "", False, False, False)
+        oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
+        oDoc.CloseDoc()
+        Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
+            Assert.All(doc.GetPages(), Sub(p) Assert.Equal(3, p.ExperimentalAccess.GetAnnotations().Count(Function(a) a.Type = UglyToad.PdfPig.Annotations.AnnotationType.Highlight)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TextAnnotationsAreListedByTheirNames()
+        Dim pdf = PagesPdf("notes", 2)
+        Dim oDoc = Maker().OpenDocument(pdf)
+        oDoc.CreateTextAnnot(1, "Popup Text Annotation.", Nothing, "Sample Vendor", "Message", 50, 50, GardeVel.NoteIconType.pdoNoteIconComment, "Comment1", False, False, True)
+        oDoc.CreateTextAnnot(2, "Text Annotation.", Nothing, "Sample Vendor", "Message", 50, 50, GardeVel.NoteIconType.pdoNoteIconInsert, "Comment2", True, True, False)
+        Dim names As Array = Nothing
+        Assert.Equal(2, oDoc.GetAnnotations(names))
+        Assert.Equal(New Object() {"Comment1", "Comment2"}, names)
+        oDoc.CloseDoc()
+    End Sub
+
+End Class
+
 Public Class BookmarkTests
 
     ' The tree of titles, each as "title>page", children in brackets.
