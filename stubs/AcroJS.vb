@@ -8,7 +8,7 @@ Imports PdfSharp.Fonts
 Imports PdfSharp.Pdf
 Imports PdfSharp.Pdf.IO
 
-Public Class AcroJSObject
+Partial Public Class AcroJSObject
     Private ReadOnly m_doc As AcroPDDoc
 
     Friend Sub New(ByVal doc As AcroPDDoc)

@@ -158,6 +158,45 @@ Public Class AnnotationTests
 
 End Class
 
+Public Class FormFieldTests
+
+    Private Shared Sub AddField(ByVal oDoc As GardeVel.Document, ByVal strName As String, ByVal intTop As Integer, ByVal varValue As Object)
+        Dim rect() As Object = {50, intTop, 150, intTop - 50}
+        oDoc.CreateTextField(strName, 1, rect, GardeVel.AlignType.pdoAlignCenter, GardeVel.FieldBorderType.pdoFieldBorderSolid, 0, False, 0, "", GardeVel.FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, GardeVel.FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, Nothing, "", Nothing, GardeVel.FontType.pdoHelvetica, 24, "", varValue, GardeVel.FieldTriggerType.pdoNone, "", GardeVel.RotationType.pdo__0)
+    End Sub
+
+    ' As Form1's "Export form fields to text file" button: fields are made, saved, then exported.
+    <Fact>
+    Public Sub TextFieldsAreSavedInThePdfAndExportedAsText()
+        Dim pdf = PagesPdf("form", 1), txt = OutFile("fields.txt")
+        Dim oDoc = Maker().OpenDocument(pdf)
+        AddField(oDoc, "Label1", 765, "Enter Number")
+        AddField(oDoc, "Result", 695, Nothing)
+        oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
+        oDoc.ExportAsText(True, Nothing, txt)
+        oDoc.CloseDoc()
+        Assert.Equal(New String() {"Label1" & vbTab & "Result", "Enter Number" & vbTab}, File.ReadAllLines(txt))
+        Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
+            Dim form As UglyToad.PdfPig.AcroForms.AcroForm = Nothing
+            Assert.True(doc.TryGetForm(form))
+            Assert.Equal(New String() {"Label1", "Result"}, form.Fields.Select(Function(f) f.Information.PartialName).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub XfdfExportHoldsOnlyTheNamedFields()
+        Dim pdf = PagesPdf("xfdf", 1), xfdf = OutFile("fields.xfdf")
+        Dim oDoc = Maker().OpenDocument(pdf)
+        AddField(oDoc, "Field1", 765, "one")
+        AddField(oDoc, "Field2", 695, "two")
+        oDoc.ExportAsXFDF(True, True, New Object() {"Field2"}, xfdf)
+        oDoc.CloseDoc()
+        Dim ns As Xml.Linq.XNamespace = "http://ns.adobe.com/xfdf/"
+        Assert.Equal(New String() {"Field2=two"}, Xml.Linq.XDocument.Load(xfdf).Descendants(ns + "field").Select(Function(f) f.Attribute("name").Value & "=" & f.Value).ToArray())
+    End Sub
+
+End Class
+
 Public Class BookmarkTests
 
     ' The tree of titles, each as "title>page", children in brackets.

@@ -1,0 +1,171 @@
+' Stand-in for the form fields of a document's JavaScript object (see AcroJS.vb): fields are
+' written as PDF form fields (AcroForm widgets) with PDFsharp, and their values are exported as
+' text, FDF or XFDF.
+Imports System.IO
+Imports System.Linq
+Imports PdfSharp.Pdf
+Imports PdfSharp.Pdf.Advanced
+
+Partial Public Class AcroJSObject
+
+    Private Function FieldList() As PdfArray
+        Dim form = Doc.Internals.Catalog.Elements.GetDictionary("/AcroForm")
+        If form Is Nothing Then
+            form = New PdfDictionary(Doc)
+            Doc.Internals.AddObject(form)
+            Doc.Internals.Catalog.Elements("/AcroForm") = form.Reference
+        End If
+        If form.Elements.GetArray("/Fields") Is Nothing Then form.Elements("/Fields") = New PdfArray(Doc)
+        Return form.Elements.GetArray("/Fields")
+    End Function
+
+    Private Function Fields() As List(Of AcroJSField)
+        Return FieldList().Elements.Select(Function(e) New AcroJSField(If(TryCast(e, PdfReference)?.Value, e))).ToList()
+    End Function
+
+    ' A field of the type text, button, checkbox, radiobutton, combobox, listbox or signature
+    ' on page nPageNum in the rectangle oCoords (left, top, right, bottom in points).
+    Public Function addField(ByVal cName As String, ByVal cFieldType As String, ByVal nPageNum As Integer, ByVal oCoords As Object) As Object
+        Dim widget As New PdfSharp.Pdf.Annotations.PdfTextAnnotation
+        widget.Elements.SetName("/Subtype", "/Widget")
+        Dim kind = LCase(cFieldType)
+        widget.Elements.SetName("/FT", If(kind = "text", "/Tx", If(kind.StartsWith("combo") OrElse kind.StartsWith("list"), "/Ch", If(kind = "signature", "/Sig", "/Btn"))))
+        If kind = "radiobutton" Then widget.Elements.SetInteger("/Ff", 1 << 15)
+        If kind = "button" Then widget.Elements.SetInteger("/Ff", 1 << 16)
+        widget.Elements.SetString("/T", cName)
+        widget.Elements("/Rect") = New PdfArray(Doc, CType(oCoords, Array).Cast(Of Object)().Select(Function(v) CType(New PdfReal(CDbl(v)), PdfItem)).ToArray())
+        Doc.Pages(nPageNum).Annotations.Add(widget)
+        FieldList().Elements.Add(widget.Reference)
+        Return New AcroJSField(widget)
+    End Function
+
+    Public Function GetField(ByVal cName As String) As Object
+        Return Fields().FirstOrDefault(Function(f) f.Name = cName)
+    End Function
+    Public ReadOnly Property NumFields() As Integer
+        Get
+            Return FieldList().Elements.Count
+        End Get
+    End Property
+    Public Function GetNthFieldName(ByVal nIndex As Integer) As String
+        Return Fields()(nIndex).Name
+    End Function
+    Public Sub RemoveField(ByVal cName As String)
+        Dim f = Fields().FirstOrDefault(Function(x) x.Name = cName)
+        If f Is Nothing Then Return
+        FieldList().Elements.Remove(If(f.Dictionary.Reference, CType(f.Dictionary, PdfItem)))
+        For Each p As PdfPage In Doc.Pages
+            Dim annots = p.Elements.GetArray("/Annots")
+            If annots IsNot Nothing Then annots.Elements.Remove(f.Dictionary.Reference)
+        Next
+    End Sub
+    ' Every field, or those named, goes back to its default value.
+    Public Sub resetForm(Optional ByVal aFields As Object = Nothing)
+        For Each f In Chosen(aFields)
+            f.Value = f.DefaultValue
+        Next
+    End Sub
+
+    Private Function Chosen(ByVal aFields As Object) As List(Of AcroJSField)
+        If Not TypeOf aFields Is Array Then Return Fields()
+        Dim names = CType(aFields, Array).Cast(Of Object)().Select(Function(n) CStr(n)).ToList()
+        Return Fields().Where(Function(f) names.Contains(f.Name)).ToList()
+    End Function
+    Private Function ExportPath(ByVal cPath As String, ByVal strExtension As String) As String
+        Return If(String.IsNullOrEmpty(cPath), System.IO.Path.ChangeExtension(m_doc.FileName, strExtension), cPath)
+    End Function
+
+    ' The field names on one line and their values on the next, apart by tabs.
+    Public Sub ExportAsText(Optional ByVal bNoPassword As Boolean = True, Optional ByVal aFields As Object = Nothing, Optional ByVal cPath As String = "")
+        Dim chosen = Me.Chosen(aFields)
+        File.WriteAllLines(ExportPath(cPath, ".txt"), {String.Join(vbTab, chosen.Select(Function(f) f.Name)), String.Join(vbTab, chosen.Select(Function(f) f.Value))})
+    End Sub
+
+    Public Sub ExportAsFDF(Optional ByVal bAllFields As Boolean = False, Optional ByVal bNoPassword As Boolean = True, Optional ByVal aFields As Object = Nothing,
+                           Optional ByVal bFlags As Boolean = False, Optional ByVal cPath As String = "", Optional ByVal bAnnotations As Boolean = False)
+        Dim esc = Function(s As String) If(s, "").Replace("\", "\\").Replace("(", "\(").Replace(")", "\)")
+        Dim entries = Chosen(aFields).Where(Function(f) bAllFields OrElse f.Value <> "").Select(Function(f) "<< /T (" & esc(f.Name) & ") /V (" & esc(f.Value) & ") >>")
+        File.WriteAllText(ExportPath(cPath, ".fdf"), "%FDF-1.2" & vbLf & "1 0 obj" & vbLf & "<< /FDF << /Fields [ " & String.Join(" ", entries) & " ] /F (" & esc(System.IO.Path.GetFileName(m_doc.FileName)) & ") >> >>" & vbLf &
+                          "endobj" & vbLf & "trailer" & vbLf & "<< /Root 1 0 R >>" & vbLf & "%%EOF" & vbLf)
+    End Sub
+
+    Public Sub ExportAsXFDF(Optional ByVal bAllFields As Boolean = False, Optional ByVal bNoPassword As Boolean = True, Optional ByVal aFields As Object = Nothing,
+                            Optional ByVal cPath As String = "", Optional ByVal bAnnotations As Boolean = False)
+        Dim ns As Xml.Linq.XNamespace = "http://ns.adobe.com/xfdf/"
+        Dim entries = Chosen(aFields).Where(Function(f) bAllFields OrElse f.Value <> "").Select(Function(f) New Xml.Linq.XElement(ns + "field", New Xml.Linq.XAttribute("name", f.Name), New Xml.Linq.XElement(ns + "value", f.Value)))
+        Dim x As New Xml.Linq.XDocument(New Xml.Linq.XElement(ns + "xfdf", New Xml.Linq.XElement(ns + "f", New Xml.Linq.XAttribute("href", System.IO.Path.GetFileName(m_doc.FileName))), New Xml.Linq.XElement(ns + "fields", entries)))
+        x.Save(ExportPath(cPath, ".xfdf"))
+    End Sub
+End Class
+
+' A form field. Value, DefaultValue, ReadOnly and Required are kept in the PDF; the other
+' properties describe its look and behaviour in the viewer and are only held.
+Public Class AcroJSField
+    Friend ReadOnly Dictionary As PdfDictionary
+
+    Friend Sub New(ByVal dict As PdfDictionary)
+        Dictionary = dict
+    End Sub
+
+    Public ReadOnly Property Name() As String
+        Get
+            Return Dictionary.Elements.GetString("/T")
+        End Get
+    End Property
+    Public Property Value() As Object
+        Get
+            Return Dictionary.Elements.GetString("/V")
+        End Get
+        Set(ByVal v As Object)
+            If v Is Nothing Then Dictionary.Elements.Remove("/V") Else Dictionary.Elements.SetString("/V", CStr(v))
+        End Set
+    End Property
+    Public Property DefaultValue() As String
+        Get
+            Return Dictionary.Elements.GetString("/DV")
+        End Get
+        Set(ByVal v As String)
+            Dictionary.Elements.SetString("/DV", v)
+        End Set
+    End Property
+    Public Property [ReadOnly]() As Boolean
+        Get
+            Return (Dictionary.Elements.GetInteger("/Ff") And 1) <> 0
+        End Get
+        Set(ByVal v As Boolean)
+            SetFlag(1, v)
+        End Set
+    End Property
+    Public Property Required() As Boolean
+        Get
+            Return (Dictionary.Elements.GetInteger("/Ff") And 2) <> 0
+        End Get
+        Set(ByVal v As Boolean)
+            SetFlag(2, v)
+        End Set
+    End Property
+    Private Sub SetFlag(ByVal bit As Integer, ByVal blnOn As Boolean)
+        Dim ff = Dictionary.Elements.GetInteger("/Ff")
+        Dictionary.Elements.SetInteger("/Ff", If(blnOn, ff Or bit, ff And Not bit))
+    End Sub
+
+    Public Delay, Comb, DoNotSpellCheck, FileSelect, MultiLine, Password, RadiosInUnison, CommitOnSelChange, Editable, MultipleSelection, ButtonFitBounds As Boolean
+    Public Alignment, BorderStyle, SubmitName, TextFont, UserName, Style, Highlight As String
+    Public CharLimit, CalcOrderIndex, Display, LineWidth, TextSize, Rotation, ButtonAlignX, ButtonAlignY, buttonPosition As Integer
+    Public FillColor, StrokeColor, TextColor, ExportValues As Object
+    Private ReadOnly m_actions As New Dictionary(Of String, String)
+    Private ReadOnly m_items As New List(Of String)
+
+    Public Sub setAction(ByVal cTrigger As String, ByVal cScript As String)
+        m_actions(cTrigger) = cScript
+    End Sub
+    Public Sub buttonSetCaption(ByVal cCaption As String, Optional ByVal nFace As Integer = 0)
+        Dictionary.Elements.SetValue("/MK", New PdfDictionary())
+        Dictionary.Elements.GetDictionary("/MK").Elements.SetString("/CA", cCaption)
+    End Sub
+    ' Items of a list or combo box, kept in the field's options.
+    Public Sub insertItemAt(ByVal cName As String, Optional ByVal cExport As String = Nothing, Optional ByVal nIdx As Integer = -1)
+        m_items.Insert(If(nIdx < 0 OrElse nIdx > m_items.Count, m_items.Count, nIdx), cName)
+        Dictionary.Elements("/Opt") = New PdfArray(Dictionary.Owner, m_items.Select(Function(i) CType(New PdfString(i), PdfItem)).ToArray())
+    End Sub
+End Class
