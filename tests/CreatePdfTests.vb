@@ -45,6 +45,13 @@ Public Class AuthoringTests
         Assert.Contains("Company newsletter", PdfText(pub))
     End Sub
 
+    ' Visio, AutoCAD, Access and Crystal print to the PDF printer, whose file the missing helper names.
+    <Fact>
+    Public Sub PrinterOnlyJobStopsWithTheLibrarysHelperMessage()
+        Dim ex = Assert.ThrowsAny(Of Exception)(Sub() Maker().CreatePDFfromVisio(OutFile("bflowcht.pdf"), Path.Combine(Samples, "bflowcht.vsd")))
+        Assert.Contains("Can't find file PDFOSEND.EXE", ex.Message)
+    End Sub
+
     <Fact>
     Public Sub WordDocumentBecomesPdfHoldingItsText()
         Dim pdf = OutFile("debug.pdf")
