@@ -63,7 +63,7 @@ Public Class AcroAVDoc
         Return New AcroAVPageView With {.Doc = PDDoc}
     End Function
     ' Closes the view; with bNoSave False the document is saved to its file first.
-    Public Function Close(Optional ByVal bNoSave As Boolean = False) As Boolean
+    Public Function Close(Optional ByVal bNoSave As Boolean = True) As Boolean
         If PDDoc Is Nothing Then Return False
         If Not bNoSave AndAlso PDDoc.FileName <> "" Then PDDoc.Save(1, PDDoc.FileName)
         PDDoc.Close()

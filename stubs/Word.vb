@@ -26,7 +26,11 @@ End Class
 Public Class WordDocuments
     Inherits List(Of WordDocument)
 
-    Public Function Open(ByVal FileName As Object, ParamArray args() As Object) As WordDocument
+    ' Documents here carry no passwords; any given is accepted.
+    Public Function Open(ByVal FileName As Object, Optional ByVal ConfirmConversions As Object = Nothing, Optional ByVal [ReadOnly] As Object = Nothing,
+                         Optional ByVal AddToRecentFiles As Object = Nothing, Optional ByVal PasswordDocument As Object = Nothing,
+                         Optional ByVal PasswordTemplate As Object = Nothing, Optional ByVal Revert As Object = Nothing,
+                         Optional ByVal WritePasswordDocument As Object = Nothing) As WordDocument
         Dim doc As New WordDocument(CStr(FileName))
         doc.Text.Append(String.Join(vbCr, File.ReadAllLines(CStr(FileName))))
         MyBase.Add(doc)
@@ -112,14 +116,18 @@ Public Class WordDocument
         File.WriteAllText(FileName, Text.ToString().Replace(vbCr, vbCrLf))
     End Sub
 
-    ' Range 4 with Pages such as "2" or "1-3" prints those pages.
+    ' Range 4 with Pages such as "2", "1-3" or "1, 3, 6" prints those pages.
     Public Sub PrintOut(Optional ByVal Background As Object = Nothing, Optional ByVal Outputfilename As String = "", Optional ByVal Range As Integer = 0,
                         Optional ByVal Pages As String = "", Optional ByVal PrintToFile As Object = Nothing)
         Dim printed As IList(Of String) = Lines
         If Range = 4 AndAlso Pages <> "" Then
-            Dim bounds = Pages.Split("-"c)
-            Dim first = CInt(bounds(0)), last = CInt(bounds(bounds.Length - 1))
-            printed = printed.Skip((first - 1) * PostScript.LinesPerPage).Take((last - first + 1) * PostScript.LinesPerPage).ToList()
+            Dim all = printed
+            printed = New List(Of String)
+            For Each part In Pages.Split(","c)
+                Dim bounds = part.Split("-"c)
+                Dim first = CInt(bounds(0)), last = CInt(bounds(bounds.Length - 1))
+                printed = printed.Concat(all.Skip((first - 1) * PostScript.LinesPerPage).Take((last - first + 1) * PostScript.LinesPerPage)).ToList()
+            Next
         End If
         PostScript.WriteText(Outputfilename, FullName, printed)
     End Sub

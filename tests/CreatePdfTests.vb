@@ -45,6 +45,15 @@ Public Class AuthoringTests
         Assert.Contains("Company newsletter", PdfText(pub))
     End Sub
 
+    <Fact>
+    Public Sub WordPageListPrintsOnlyThosePages()
+        Dim pdf = OutFile("pages.pdf")
+        Maker().CreatePDFfromWord(pdf, Path.Combine(Samples, "debug.doc"), "", "", "1, 3, 6-8, 10", False)
+        Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
+            Assert.Equal(New String() {"1", "3", "6", "7", "8", "10"}, doc.GetPages().Select(Function(p) p.GetWords().ElementAt(3).Text).ToArray())
+        End Using
+    End Sub
+
     ' Visio, AutoCAD, Access and Crystal print to the PDF printer, whose file the missing helper names.
     <Fact>
     Public Sub PrinterOnlyJobStopsWithTheLibrarysHelperMessage()

@@ -12,6 +12,8 @@ Partial Friend Class Form1
     <System.STAThread()> Public Shared Sub Main()
         ' The first access to My.Forms.Form1 creates the form. Run returns when that form closes,
         ' which ends the application.
+        ' A job that fails in a handler without an error trap shows its message, as the others do.
+        AddHandler System.Windows.Forms.Application.ThreadException, Sub(sender, e) MsgBox(e.Exception.Message, MsgBoxStyle.Exclamation, "Error")
         System.Windows.Forms.Application.Run(My.Forms.Form1)
     End Sub
 
