@@ -54,6 +54,28 @@ Partial Public Class AcroJSObject
             Return New FileInfo(m_doc.FileName).Length
         End Get
     End Property
+    ' Embeds the file cDIPath in the document as the attachment cName.
+    Public Function importDataObject(ByVal cName As String, Optional ByVal cDIPath As String = "") As Boolean
+        Doc.AddEmbeddedFile(cName, cDIPath)
+        Return True
+    End Function
+    Public ReadOnly Property URL() As String
+        Get
+            Return New Uri(System.IO.Path.GetFullPath(m_doc.FileName)).AbsoluteUri
+        End Get
+    End Property
+    ' Held for the viewer: the base of relative links, whether fields are calculated, whether the
+    ' document has unsaved changes, whether other documents may reach it.
+    Public BaseURL As String = ""
+    Public Calculate As Boolean = True
+    Public Dirty As Boolean
+    Public Disclosed As Boolean
+    ' The documents here are not encrypted.
+    Public ReadOnly Property SecurityHandler() As Object
+        Get
+            Return Nothing
+        End Get
+    End Property
     Public ReadOnly Property BookMarkRoot() As Object
         Get
             Return New AcroJSBookmark(m_doc, Nothing)

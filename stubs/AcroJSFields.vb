@@ -19,9 +19,23 @@ Partial Public Class AcroJSObject
         Return form.Elements.GetArray("/Fields")
     End Function
 
+    ' The fields that hold values, named in full ("form1[0].#subform[0].TextField1[0]").
     Private Function Fields() As List(Of AcroJSField)
-        Return FieldList().Elements.Select(Function(e) New AcroJSField(If(TryCast(e, PdfReference)?.Value, e))).ToList()
+        Dim found As New List(Of AcroJSField)
+        Collect(FieldList(), "", found)
+        Return found
     End Function
+    Private Shared Sub Collect(ByVal items As PdfArray, ByVal strParent As String, ByVal found As List(Of AcroJSField))
+        For Each item In items.Elements
+            Dim d = TryCast(If(TryCast(item, PdfReference)?.Value, item), PdfDictionary)
+            If d Is Nothing Then Continue For
+            Dim part = d.Elements.GetString("/T")
+            Dim full = If(strParent = "", part, If(part = "", strParent, strParent & "." & part))
+            Dim kids = d.Elements.GetArray("/Kids")
+            Dim named = kids IsNot Nothing AndAlso kids.Elements.Any(Function(k) TryCast(If(TryCast(k, PdfReference)?.Value, k), PdfDictionary)?.Elements.ContainsKey("/T"))
+            If named Then Collect(kids, full, found) Else found.Add(New AcroJSField(d, full))
+        Next
+    End Sub
 
     ' A field of the type text, button, checkbox, radiobutton, combobox, listbox or signature
     ' on page nPageNum in the rectangle oCoords (left, top, right, bottom in points).
@@ -36,7 +50,7 @@ Partial Public Class AcroJSObject
         widget.Elements("/Rect") = New PdfArray(Doc, CType(oCoords, Array).Cast(Of Object)().Select(Function(v) CType(New PdfReal(CDbl(v)), PdfItem)).ToArray())
         Doc.Pages(nPageNum).Annotations.Add(widget)
         FieldList().Elements.Add(widget.Reference)
-        Return New AcroJSField(widget)
+        Return New AcroJSField(widget, cName)
     End Function
 
     Public Function GetField(ByVal cName As String) As Object
@@ -44,7 +58,7 @@ Partial Public Class AcroJSObject
     End Function
     Public ReadOnly Property NumFields() As Integer
         Get
-            Return FieldList().Elements.Count
+            Return Fields().Count
         End Get
     End Property
     Public Function GetNthFieldName(ByVal nIndex As Integer) As String
@@ -102,14 +116,16 @@ End Class
 ' properties describe its look and behaviour in the viewer and are only held.
 Public Class AcroJSField
     Friend ReadOnly Dictionary As PdfDictionary
+    Private ReadOnly m_name As String
 
-    Friend Sub New(ByVal dict As PdfDictionary)
+    Friend Sub New(ByVal dict As PdfDictionary, ByVal strName As String)
         Dictionary = dict
+        m_name = strName
     End Sub
 
     Public ReadOnly Property Name() As String
         Get
-            Return Dictionary.Elements.GetString("/T")
+            Return m_name
         End Get
     End Property
     Public Property Value() As Object

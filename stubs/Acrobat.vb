@@ -195,6 +195,21 @@ Public Class AcroPDDoc
         m_flags = nFlags
         Return True
     End Function
+    ' The two parts of the file identifier (the trailer's /ID): made once, and made anew on each change.
+    Public Function GetPermanentID() As String
+        Return Document.Internals.FirstDocumentID
+    End Function
+    Public Function GetInstanceID() As String
+        Return Document.Internals.SecondDocumentID
+    End Function
+    Public Function GetPageMode() As Integer
+        Select Case Document.PageMode
+            Case PdfPageMode.UseThumbs : Return 2
+            Case PdfPageMode.UseOutlines : Return 3
+            Case PdfPageMode.FullScreen : Return 4
+            Case Else : Return 1
+        End Select
+    End Function
     ' PDPageMode: 1 none, 2 thumbnails, 3 bookmarks, 4 full screen.
     Public Function SetPageMode(ByVal nPageMode As Integer) As Boolean
         Select Case nPageMode

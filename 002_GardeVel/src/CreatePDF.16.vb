@@ -113,7 +113,7 @@ Partial Public NotInheritable Class CreatePDF
             objExcelApp.DisplayAlerts = True
 
             '//Release the Active Sheet
-            ReleaseComObject((objWorkSheet))
+            Marshal.ReleaseComObject((objWorkSheet))
 
             ' Clearing each reference after release matters because Finally tests Is Nothing; a
             ' reference left set would be closed and released a second time.
@@ -121,7 +121,7 @@ Partial Public NotInheritable Class CreatePDF
 
             '//Close the Active Workbook
             objWorkbooks.Close(False)
-            ReleaseComObject((objWorkbooks))
+            Marshal.ReleaseComObject((objWorkbooks))
 
             ' Once this is Nothing, the whole workbook branch of Finally is skipped, worksheet
             ' included.
@@ -129,7 +129,7 @@ Partial Public NotInheritable Class CreatePDF
 
             '//Quit Microsoft Excel
             objExcelApp.Quit()
-            ReleaseComObject((objExcelApp))
+            Marshal.ReleaseComObject((objExcelApp))
 
             ' Excel is fully released before BuildPDF runs, so the PDF step does not hold an Excel
             ' instance.
@@ -161,13 +161,13 @@ Partial Public NotInheritable Class CreatePDF
                 ' The worksheet is only released inside the workbook branch, since the sheet can
                 ' only exist once the workbook has opened.
                 If Not objWorkSheet Is Nothing Then
-                    ReleaseComObject(objWorkSheet)
+                    Marshal.ReleaseComObject(objWorkSheet)
                 End If
 
                 objWorkSheet = Nothing
 
                 '//Release the Workbooks object
-                ReleaseComObject(objWorkbooks)
+                Marshal.ReleaseComObject(objWorkbooks)
 
                 objWorkbooks = Nothing
             End If
@@ -177,7 +177,7 @@ Partial Public NotInheritable Class CreatePDF
                 ' Quit runs even when Open failed, so an Excel started by CreateObject is not left
                 ' running.
                 objExcelApp.Quit()
-                ReleaseComObject(objExcelApp)
+                Marshal.ReleaseComObject(objExcelApp)
                 objExcelApp = Nothing
             End If
 
@@ -325,13 +325,13 @@ Partial Public NotInheritable Class CreatePDF
 
             '//Close the Active Workbook
             objWorkbooks.Close(False)
-            ReleaseComObject((objWorkbooks))
+            Marshal.ReleaseComObject((objWorkbooks))
 
             objWorkbooks = Nothing
 
             '//Quit Microsoft Excel
             objExcelApp.Quit()
-            ReleaseComObject((objExcelApp))
+            Marshal.ReleaseComObject((objExcelApp))
 
             objExcelApp = Nothing
 
@@ -365,13 +365,13 @@ Partial Public NotInheritable Class CreatePDF
                 ' Only the worksheet from the last pass is held here; earlier sheets were replaced
                 ' in the loop without being released.
                 If Not objWorkSheet Is Nothing Then
-                    ReleaseComObject(objWorkSheet)
+                    Marshal.ReleaseComObject(objWorkSheet)
                 End If
                 ' Cleared so a later check cannot release the worksheet again.
                 objWorkSheet = Nothing
 
                 '//Release the Workbooks object
-                ReleaseComObject(objWorkbooks)
+                Marshal.ReleaseComObject(objWorkbooks)
                 ' Cleared so the application branch below runs on its own.
                 objWorkbooks = Nothing
             End If
@@ -381,7 +381,7 @@ Partial Public NotInheritable Class CreatePDF
                 ' Quitting here covers failures that happen before the normal Quit call is
                 ' reached.
                 objExcelApp.Quit()
-                ReleaseComObject(objExcelApp)
+                Marshal.ReleaseComObject(objExcelApp)
                 objExcelApp = Nothing
             End If
 

@@ -79,14 +79,14 @@ Partial Public NotInheritable Class CreatePDF
             ' the COM reference.
             If objMiscFile IsNot Nothing Then
                 objMiscFile.Close(False)
-                Runtime.InteropServices.Marshal.ReleaseComObject(objMiscFile)
+                Marshal.ReleaseComObject(objMiscFile)
                 objMiscFile = Nothing
             End If
             If objWordApp IsNot Nothing Then
                 ' Quit comes after the document is closed, so Word has no open file left when
                 ' it exits.
                 objWordApp.Quit()
-                Runtime.InteropServices.Marshal.ReleaseComObject(objWordApp)
+                Marshal.ReleaseComObject(objWordApp)
                 objWordApp = Nothing
             End If
         End Try
@@ -132,12 +132,12 @@ Partial Public NotInheritable Class CreatePDF
         Finally
             If objMiscFile IsNot Nothing Then
                 objMiscFile.Close(False)
-                Runtime.InteropServices.Marshal.ReleaseComObject(objMiscFile)
+                Marshal.ReleaseComObject(objMiscFile)
                 objMiscFile = Nothing
             End If
             If objWordApp IsNot Nothing Then
                 objWordApp.Quit()
-                Runtime.InteropServices.Marshal.ReleaseComObject(objWordApp)
+                Marshal.ReleaseComObject(objWordApp)
                 objWordApp = Nothing
             End If
         End Try
@@ -184,12 +184,12 @@ Partial Public NotInheritable Class CreatePDF
         Finally
             If objMiscFile IsNot Nothing Then
                 objMiscFile.Close(False)
-                Runtime.InteropServices.Marshal.ReleaseComObject(objMiscFile)
+                Marshal.ReleaseComObject(objMiscFile)
                 objMiscFile = Nothing
             End If
             If objWordApp IsNot Nothing Then
                 objWordApp.Quit()
-                Runtime.InteropServices.Marshal.ReleaseComObject(objWordApp)
+                Marshal.ReleaseComObject(objWordApp)
                 objWordApp = Nothing
             End If
         End Try
@@ -291,11 +291,11 @@ Partial Public NotInheritable Class CreatePDF
             ' references are just set to Nothing.
             objAcrAVDoc = Nothing
             objPDFDoc = Nothing
-            Runtime.InteropServices.Marshal.ReleaseComObject(objAcrApp)
+            Marshal.ReleaseComObject(objAcrApp)
             objAcrApp = Nothing
         Else
             objPDFDoc = Nothing
-            Runtime.InteropServices.Marshal.ReleaseComObject(objAcrApp)
+            Marshal.ReleaseComObject(objAcrApp)
             objAcrApp = Nothing
             Err.Raise(APP_ERROR, vbNullString, "Can't open file " & strPDFFile & ".")
         End If
@@ -317,7 +317,7 @@ CPDF_Error:
         ' Exit closes Acrobat before its COM reference is released.
         If Not objAcrApp Is Nothing Then
             objAcrApp.Exit()
-            Runtime.InteropServices.Marshal.ReleaseComObject(objAcrApp)
+            Marshal.ReleaseComObject(objAcrApp)
             objAcrApp = Nothing
         End If
         ' Raises again with the current Err number and description, using the assembly name as

@@ -97,7 +97,7 @@ Partial Public NotInheritable Class CreatePDF
             objAcroDoc = Nothing
             objAcroAVDoc = Nothing
 
-            Runtime.InteropServices.Marshal.ReleaseComObject(objAcroApp)
+            Marshal.ReleaseComObject(objAcroApp)
             objAcroApp = Nothing
         Else
             Err.Raise(APP_ERROR, _
@@ -119,7 +119,7 @@ PDFError:
         End If
         If Not (objAcroApp Is Nothing) Then
             objAcroApp.Exit()
-            Runtime.InteropServices.Marshal.ReleaseComObject(objAcroApp)
+            Marshal.ReleaseComObject(objAcroApp)
             objAcroApp = Nothing
         End If
         ' Re-raises with Err's current number and description, with this assembly as source.
@@ -199,7 +199,7 @@ PDFError:
             objAcroDoc = Nothing
             objAcroAVDoc = Nothing
 
-            Runtime.InteropServices.Marshal.ReleaseComObject(objAcroApp)
+            Marshal.ReleaseComObject(objAcroApp)
             objAcroApp = Nothing
         Else
             Err.Raise(APP_ERROR, _
@@ -221,7 +221,7 @@ PDFError:
         End If
         If Not (objAcroApp Is Nothing) Then
             objAcroApp.Exit()
-            Runtime.InteropServices.Marshal.ReleaseComObject(objAcroApp)
+            Marshal.ReleaseComObject(objAcroApp)
             objAcroApp = Nothing
         End If
         Err.Raise(Err.Number, Assembly.GetExecutingAssembly.GetName.Name, Err.Description)

@@ -76,14 +76,14 @@ Partial Public NotInheritable Class CreatePDF
                 ' False closes the document without saving, so printing never writes changes back
                 ' to the source file. The document is closed and released before Word quits.
                 oWordDoc.Close(False)
-                Runtime.InteropServices.Marshal.ReleaseComObject(oWordDoc)
+                Marshal.ReleaseComObject(oWordDoc)
                 oWordDoc = Nothing
             End If
             If oWordApp IsNot Nothing Then
                 ' Quitting the instance started by CreateObject stops a Word process from staying
                 ' behind after each conversion.
                 oWordApp.Quit()
-                Runtime.InteropServices.Marshal.ReleaseComObject(oWordApp)
+                Marshal.ReleaseComObject(oWordApp)
                 oWordApp = Nothing
             End If
         End Try
@@ -137,12 +137,12 @@ Partial Public NotInheritable Class CreatePDF
         Finally
             If oWordDoc IsNot Nothing Then
                 oWordDoc.Close(False)
-                Runtime.InteropServices.Marshal.ReleaseComObject(oWordDoc)
+                Marshal.ReleaseComObject(oWordDoc)
                 oWordDoc = Nothing
             End If
             If oWordApp IsNot Nothing Then
                 oWordApp.Quit()
-                Runtime.InteropServices.Marshal.ReleaseComObject(oWordApp)
+                Marshal.ReleaseComObject(oWordApp)
                 oWordApp = Nothing
             End If
         End Try
@@ -188,12 +188,12 @@ Partial Public NotInheritable Class CreatePDF
         Finally
             If oWordDoc IsNot Nothing Then
                 oWordDoc.Close(False)
-                Runtime.InteropServices.Marshal.ReleaseComObject(oWordDoc)
+                Marshal.ReleaseComObject(oWordDoc)
                 oWordDoc = Nothing
             End If
             If oWordApp IsNot Nothing Then
                 oWordApp.Quit()
-                Runtime.InteropServices.Marshal.ReleaseComObject(oWordApp)
+                Marshal.ReleaseComObject(oWordApp)
                 oWordApp = Nothing
             End If
         End Try
@@ -239,12 +239,12 @@ Partial Public NotInheritable Class CreatePDF
         Finally
             If oWordDoc IsNot Nothing Then
                 oWordDoc.Close(False)
-                Runtime.InteropServices.Marshal.ReleaseComObject(oWordDoc)
+                Marshal.ReleaseComObject(oWordDoc)
                 oWordDoc = Nothing
             End If
             If oWordApp IsNot Nothing Then
                 oWordApp.Quit()
-                Runtime.InteropServices.Marshal.ReleaseComObject(oWordApp)
+                Marshal.ReleaseComObject(oWordApp)
                 oWordApp = Nothing
             End If
         End Try

@@ -125,7 +125,7 @@ Partial Public NotInheritable Class CreatePDF
                 oAcadDoc.Close(False)
                 ' ReleaseComObject drops this process's reference through the runtime callable
                 ' wrapper at once instead of waiting for garbage collection.
-                Runtime.InteropServices.Marshal.ReleaseComObject(oAcadDoc)
+                Marshal.ReleaseComObject(oAcadDoc)
                 oAcadDoc = Nothing
             End If
 
@@ -133,7 +133,7 @@ Partial Public NotInheritable Class CreatePDF
                 ' Quit comes only after the document is closed, because the document object
                 ' belongs to this application instance.
                 oAcadApp.Quit()
-                Runtime.InteropServices.Marshal.ReleaseComObject(oAcadApp)
+                Marshal.ReleaseComObject(oAcadApp)
                 oAcadApp = Nothing
             End If
         End Try
@@ -218,7 +218,7 @@ Partial Public NotInheritable Class CreatePDF
                 ' The drawing is closed unsaved before its application quits, which keeps the
                 ' release order the same as in every overload.
                 oAcadDoc.Close(False)
-                Runtime.InteropServices.Marshal.ReleaseComObject(oAcadDoc)
+                Marshal.ReleaseComObject(oAcadDoc)
                 oAcadDoc = Nothing
             End If
 
@@ -226,7 +226,7 @@ Partial Public NotInheritable Class CreatePDF
                 ' Quits only a CAD instance this call created, since oAcadApp is set only by the
                 ' CreateObject call above.
                 oAcadApp.Quit()
-                Runtime.InteropServices.Marshal.ReleaseComObject(oAcadApp)
+                Marshal.ReleaseComObject(oAcadApp)
                 oAcadApp = Nothing
             End If
         End Try
@@ -315,7 +315,7 @@ Partial Public NotInheritable Class CreatePDF
             If Not (oAcadDoc Is Nothing) Then
                 ' Closing without saving keeps the read-only drawing untouched on disk.
                 oAcadDoc.Close(False)
-                Runtime.InteropServices.Marshal.ReleaseComObject(oAcadDoc)
+                Marshal.ReleaseComObject(oAcadDoc)
                 oAcadDoc = Nothing
             End If
 
@@ -323,7 +323,7 @@ Partial Public NotInheritable Class CreatePDF
                 ' Quit and release run even when plotting or conversion failed, because this is
                 ' inside Finally.
                 oAcadApp.Quit()
-                Runtime.InteropServices.Marshal.ReleaseComObject(oAcadApp)
+                Marshal.ReleaseComObject(oAcadApp)
                 oAcadApp = Nothing
             End If
         End Try
@@ -427,7 +427,7 @@ Partial Public NotInheritable Class CreatePDF
                 ' Runs only if Open returned a document, so a failed password open skips straight
                 ' to quitting the application.
                 oAcadDoc.Close(False)
-                Runtime.InteropServices.Marshal.ReleaseComObject(oAcadDoc)
+                Marshal.ReleaseComObject(oAcadDoc)
                 oAcadDoc = Nothing
             End If
 
@@ -435,7 +435,7 @@ Partial Public NotInheritable Class CreatePDF
                 ' The CAD instance started by this call is quit and its COM reference released,
                 ' even after an error.
                 oAcadApp.Quit()
-                Runtime.InteropServices.Marshal.ReleaseComObject(oAcadApp)
+                Marshal.ReleaseComObject(oAcadApp)
                 oAcadApp = Nothing
             End If
         End Try

@@ -159,7 +159,7 @@ Partial Public NotInheritable Class CreatePDF
                 accCurProd.Quit()
                 ' The Nothing check covers a failure in CreateObject, when there is nothing to
                 ' close; releasing only follows Quit.
-                Runtime.InteropServices.Marshal.ReleaseComObject(accCurProd)
+                Marshal.ReleaseComObject(accCurProd)
                 accCurProd = Nothing
             End If
 
@@ -277,7 +277,7 @@ Partial Public NotInheritable Class CreatePDF
             If (Not accCurProd Is Nothing) Then
                 accCurProd.CloseCurrentDatabase()
                 accCurProd.Quit()
-                Runtime.InteropServices.Marshal.ReleaseComObject(accCurProd)
+                Marshal.ReleaseComObject(accCurProd)
                 accCurProd = Nothing
             End If
 
@@ -390,7 +390,7 @@ Partial Public NotInheritable Class CreatePDF
                 accCurProd.Quit()
                 ' Releases this method's reference only after CloseCurrentDatabase and Quit have
                 ' been called.
-                Runtime.InteropServices.Marshal.ReleaseComObject(accCurProd)
+                Marshal.ReleaseComObject(accCurProd)
                 accCurProd = Nothing
             End If
 

@@ -166,7 +166,7 @@ Partial Public NotInheritable Class CreatePDF
 
             AVDoc = Nothing
 
-            Runtime.InteropServices.Marshal.ReleaseComObject(App)
+            Marshal.ReleaseComObject(App)
 
             App = Nothing
 
@@ -197,7 +197,7 @@ LabelError:
 
         If Not App Is Nothing Then
             App.Exit()
-            Runtime.InteropServices.Marshal.ReleaseComObject(App)
+            Marshal.ReleaseComObject(App)
             App = Nothing
         End If
 
@@ -322,7 +322,7 @@ LabelError:
         Page = Nothing
         crnRect = Nothing
         Selections = Nothing
-        Runtime.InteropServices.Marshal.ReleaseComObject(App)
+        Marshal.ReleaseComObject(App)
         App = Nothing
 
         Exit Sub
@@ -349,7 +349,7 @@ LabelError:
 
         If Not App Is Nothing Then
             App.Exit()
-            Runtime.InteropServices.Marshal.ReleaseComObject(App)
+            Marshal.ReleaseComObject(App)
             App = Nothing
         End If
 

@@ -82,12 +82,12 @@ Partial Public NotInheritable Class CreatePDF
             ' and failure.
             If Not objPresentation Is Nothing Then
                 objPresentation.Close()
-                Runtime.InteropServices.Marshal.ReleaseComObject(objPresentation)
+                Marshal.ReleaseComObject(objPresentation)
                 objPresentation = Nothing
             End If
             If Not objApp Is Nothing Then
                 objApp.Quit()
-                Runtime.InteropServices.Marshal.ReleaseComObject(objApp)
+                Marshal.ReleaseComObject(objApp)
                 objApp = Nothing
             End If
         End Try
@@ -157,12 +157,12 @@ Partial Public NotInheritable Class CreatePDF
         Finally
             If Not objPresentation Is Nothing Then
                 objPresentation.Close()
-                Runtime.InteropServices.Marshal.ReleaseComObject(objPresentation)
+                Marshal.ReleaseComObject(objPresentation)
                 objPresentation = Nothing
             End If
             If Not objApp Is Nothing Then
                 objApp.Quit()
-                Runtime.InteropServices.Marshal.ReleaseComObject(objApp)
+                Marshal.ReleaseComObject(objApp)
                 objApp = Nothing
             End If
         End Try
@@ -235,12 +235,12 @@ Partial Public NotInheritable Class CreatePDF
         Finally
             If Not objPresentation Is Nothing Then
                 objPresentation.Close()
-                Runtime.InteropServices.Marshal.ReleaseComObject(objPresentation)
+                Marshal.ReleaseComObject(objPresentation)
                 objPresentation = Nothing
             End If
             If Not objApp Is Nothing Then
                 objApp.Quit()
-                Runtime.InteropServices.Marshal.ReleaseComObject(objApp)
+                Marshal.ReleaseComObject(objApp)
                 objApp = Nothing
             End If
         End Try

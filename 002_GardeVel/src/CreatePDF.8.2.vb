@@ -106,7 +106,7 @@ Partial Public NotInheritable Class CreatePDF
             If Not (objPDFApp Is Nothing) Then
                 objPDFApp.CloseCurrentDatabase()
                 objPDFApp.Quit()
-                Runtime.InteropServices.Marshal.ReleaseComObject(objPDFApp)
+                Marshal.ReleaseComObject(objPDFApp)
                 objPDFApp = Nothing
             End If
         End Try
@@ -175,7 +175,7 @@ Partial Public NotInheritable Class CreatePDF
             ' twice.
             objPDFApp.CloseCurrentDatabase()
             objPDFApp.Quit()
-            Runtime.InteropServices.Marshal.ReleaseComObject(objPDFApp)
+            Marshal.ReleaseComObject(objPDFApp)
             objPDFApp = Nothing
             If System.IO.File.Exists(strPDFFile) Then
                 Call Kill(strPDFFile)
@@ -196,7 +196,7 @@ Partial Public NotInheritable Class CreatePDF
             If Not (objPDFApp Is Nothing) Then
                 objPDFApp.CloseCurrentDatabase()
                 objPDFApp.Quit()
-                Runtime.InteropServices.Marshal.ReleaseComObject(objPDFApp)
+                Marshal.ReleaseComObject(objPDFApp)
                 objPDFApp = Nothing
             End If
         End Try

@@ -121,7 +121,7 @@ Partial Public NotInheritable Class CreatePDF
             ' ReleaseComObject drops the runtime wrapper's reference so the document object is
             ' freed now rather than at garbage collection, and it runs after Close so the file is
             ' closed first.
-            Runtime.InteropServices.Marshal.ReleaseComObject(dbo)
+            Marshal.ReleaseComObject(dbo)
             dbo = Nothing
             objImgPage = Nothing
             objImgRect = Nothing
@@ -134,7 +134,7 @@ ERROR_HANDLER:
         If dbo IsNot Nothing Then
             'Close and Release memory and references
             dbo.Close()
-            Runtime.InteropServices.Marshal.ReleaseComObject(dbo)
+            Marshal.ReleaseComObject(dbo)
             dbo = Nothing
         End If
         objImgPage = Nothing
@@ -196,7 +196,7 @@ ERROR_HANDLER:
 
             'Close and Release memory and references
             dbo.Close()
-            Runtime.InteropServices.Marshal.ReleaseComObject(dbo)
+            Marshal.ReleaseComObject(dbo)
             dbo = Nothing
             objImgPage = Nothing
             objImgRect = Nothing
@@ -207,7 +207,7 @@ ERROR_HANDLER:
         If dbo IsNot Nothing Then
             'Close and Release memory and references
             dbo.Close()
-            Runtime.InteropServices.Marshal.ReleaseComObject(dbo)
+            Marshal.ReleaseComObject(dbo)
             dbo = Nothing
         End If
         objImgPage = Nothing
@@ -303,7 +303,7 @@ ERROR_HANDLER:
 
             'Close and Release memory and references
             dbo.Close()
-            Runtime.InteropServices.Marshal.ReleaseComObject(dbo)
+            Marshal.ReleaseComObject(dbo)
             dbo = Nothing
             objImgPage = Nothing
             objImgRect = Nothing
@@ -314,7 +314,7 @@ ERROR_HANDLER:
         If dbo IsNot Nothing Then
             'Close and Release memory and references
             dbo.Close()
-            Runtime.InteropServices.Marshal.ReleaseComObject(dbo)
+            Marshal.ReleaseComObject(dbo)
             dbo = Nothing
         End If
         objImgPage = Nothing

@@ -251,11 +251,11 @@ ErrorHandler:
         If Not jso Is Nothing Then
             ' Closes through jso before its COM reference is released and the field cleared.
             jso.CloseDoc(True)
-            Runtime.InteropServices.Marshal.ReleaseComObject(jso)
+            Marshal.ReleaseComObject(jso)
             jso = Nothing
         End If
         If Not m_objDoc Is Nothing Then
-            Runtime.InteropServices.Marshal.ReleaseComObject(m_objDoc)
+            Marshal.ReleaseComObject(m_objDoc)
             m_objDoc = Nothing
         End If
         ' Deletes every file in the temp folder matching the pattern, where each ? stands for one
