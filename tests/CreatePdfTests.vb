@@ -199,6 +199,28 @@ Public Class FormFieldTests
         End Using
     End Sub
 
+    Private Shared Function Terminal(ByVal fields As IEnumerable(Of UglyToad.PdfPig.AcroForms.Fields.AcroFieldBase)) As IEnumerable(Of UglyToad.PdfPig.AcroForms.Fields.AcroFieldBase)
+        Return fields.SelectMany(Function(f) If(TypeOf f Is UglyToad.PdfPig.AcroForms.Fields.AcroNonTerminalField, Terminal(CType(f, UglyToad.PdfPig.AcroForms.Fields.AcroNonTerminalField).Children), {f}))
+    End Function
+
+    ' As Form1's Button6: a form read from a stream is filled and saved as a new file.
+    <Fact>
+    Public Sub FormOpenedFromStreamIsFilledAndSavedAsNewFile()
+        Dim pdf = OutFile("new.pdf")
+        Using stream = File.OpenRead(Path.Combine(Samples, "fields.pdf"))
+            Dim oDoc = Maker().OpenDocument(stream)
+            oDoc.GetField("form1[0].#subform[0].TextField1[0]").Value = "John Doe"
+            oDoc.GetField("form1[0].#subform[0].TextField2[0]").Value = "27560"
+            oDoc.Save(GardeVel.SaveType.pdoSaveEntireFile, pdf)
+            oDoc.CloseDoc()
+        End Using
+        Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
+            Dim form As UglyToad.PdfPig.AcroForms.AcroForm = Nothing
+            Assert.True(doc.TryGetForm(form))
+            Assert.Equal(New String() {"John Doe", "27560"}, Terminal(form.Fields).Select(Function(f) CType(f, UglyToad.PdfPig.AcroForms.Fields.AcroTextField).Value).ToArray())
+        End Using
+    End Sub
+
     <Fact>
     Public Sub XfdfExportHoldsOnlyTheNamedFields()
         Dim pdf = PagesPdf("xfdf", 1), xfdf = OutFile("fields.xfdf")

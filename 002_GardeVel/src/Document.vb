@@ -64,13 +64,15 @@ Partial Public Class Document
         On Error Resume Next
         ' Temp name is the temp folder, then "_tmp_", then a random number, then ".pdf".
         m_strTPath = IO.Path.GetTempPath & "_tmp_" & UniqueFileName() & ".pdf"
+        ' A stale file of that name is removed before the copy is created; removed after, the
+        ' open copy itself would be unlinked where the system allows deleting an open file.
+        If IO.File.Exists(m_strTPath) Then IO.File.Delete(m_strTPath)
         streamDst = IO.File.Create(m_strTPath)
 
         objsrc = New System.IO.BinaryReader(SourceStream)
 
         objdst = New System.IO.BinaryWriter(streamDst)
 
-        If IO.File.Exists(m_strTPath) Then IO.File.Delete(m_strTPath)
 
         ' Reads Length bytes from the stream's current position; CInt raises an overflow above
         ' Int32.MaxValue, and Resume Next then skips the write.
