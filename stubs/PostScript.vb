@@ -24,10 +24,15 @@ Public Module PostScript
         File.WriteAllText(strPSFile, sb.ToString(), Encoding.GetEncoding("ISO-8859-1"))
     End Sub
 
-    ' Reads the pages of a PostScript file back as lists of the strings that it shows.
+    ' Reads the pages of a PostScript file back as lists of the strings that it shows; a line
+    ' "(file) prun" runs that file, adding its pages.
     Public Function ReadPages(ByVal strPSFile As String) As List(Of List(Of String))
         Dim pages As New List(Of List(Of String))
         For Each raw As String In File.ReadAllLines(strPSFile, Encoding.GetEncoding("ISO-8859-1"))
+            If raw.StartsWith("(") AndAlso raw.EndsWith(") prun") Then
+                pages.AddRange(ReadPages(raw.Substring(1, raw.Length - 7)))
+                Continue For
+            End If
             If raw.StartsWith("%%Page:") OrElse (pages.Count = 0 AndAlso raw.EndsWith(") show")) Then pages.Add(New List(Of String))
             Dim a As Integer = raw.IndexOf("("c)
             If a < 0 OrElse Not raw.EndsWith(") show") Then Continue For

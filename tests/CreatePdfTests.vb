@@ -72,6 +72,20 @@ End Class
 
 Public Class MergeTests
 
+    ' As Form1's Command7: PostScript files from several programs become one PDF.
+    <Fact>
+    Public Sub PostScriptFilesBecomeOnePdfInOrder()
+        Dim ps1 = OutFile("text.ps"), ps2 = OutFile("slides.ps"), pdf = OutFile("multips.pdf")
+        Maker().CreatePSfromTextFile(ps1, Path.Combine(Samples, "file.txt"))
+        Maker().CreatePSfromPowerPoint(ps2, Path.Combine(Samples, "file.ppt"))
+        Maker().CreatePDFfromMultiPS(pdf, New String() {ps1, ps2})
+        Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
+            Assert.Equal(2, doc.NumberOfPages)
+            Assert.Contains("Sample text file", doc.GetPage(1).Text)
+            Assert.Contains("Quarterly review", doc.GetPage(2).Text)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub MultiPdfHoldsEveryPageOfEachFileInOrder()
         Dim pdf = OutFile("merged.pdf")

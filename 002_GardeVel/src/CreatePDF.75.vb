@@ -117,11 +117,7 @@ Partial Public NotInheritable Class CreatePDF
 			strOldPrinter = objPresentation.PrintOptions.ActivePrinter
 			objPresentation.PrintOptions.ActivePrinter = PrinterName()
 
-			' The name is joined to TempFilePath with no separator added, so TempFilePath must end
-			' in one; e.g. a folder path ending in "\" plus a unique name "abc" gives
-			' "...\abc.ps".
-			strPSFileFinal = Me.TempFilePath
-			strPSFileFinal = strPSFileFinal & UniqueFileName() & ".ps"
+			strPSFileFinal = strPSFile
 
 			'Delete existing file
 			If System.IO.File.Exists(strPSFileFinal) Then
@@ -184,8 +180,7 @@ Partial Public NotInheritable Class CreatePDF
 			strOldPrinter = objPresentation.PrintOptions.ActivePrinter
 			objPresentation.PrintOptions.ActivePrinter = PrinterName()
 
-			strPSFileFinal = Me.TempFilePath
-			strPSFileFinal = strPSFileFinal & UniqueFileName() & ".ps"
+			strPSFileFinal = strPSFile
 
 			'Delete existing file
 			If System.IO.File.Exists(strPSFileFinal) Then
@@ -262,8 +257,7 @@ Partial Public NotInheritable Class CreatePDF
 				objPresentation.PrintOptions.ActivePrinter = PrinterName()
 			End If
 
-			strPSFileFinal = Me.TempFilePath
-			strPSFileFinal = strPSFileFinal & UniqueFileName() & ".ps"
+			strPSFileFinal = strPSFile
 
 			'Delete existing file
 			If System.IO.File.Exists(strPSFileFinal) Then
