@@ -138,8 +138,24 @@ Partial Public Class AcroJSObject
         End Get
     End Property
 
+    ' Saves as PDF, or converts by cConvID to plain or accessible text, HTML or PostScript.
+    ' Pictures, PDF/A, Word, RTF and XML need a renderer or programs that are not here.
     Public Sub SaveAs(ByVal cPath As String, Optional ByVal cConvID As String = "")
-        m_doc.Save(1, cPath)
+        Dim pages = If(cConvID = "" OrElse cConvID.EndsWith(".pdf"), Nothing, m_doc.PageLines())
+        Select Case If(cConvID, "").Replace("com.adobe.acrobat.", "")
+            Case "", "pdf"
+                m_doc.Save(1, cPath)
+            Case "plain-text", "accesstext"
+                File.WriteAllText(cPath, String.Join(vbCrLf & vbFormFeed, pages.Select(Function(p) String.Join(vbCrLf, p))))
+            Case "html-3-20", "html-4-01-css-1-00"
+                Dim enc = Function(t As String) Net.WebUtility.HtmlEncode(t)
+                File.WriteAllText(cPath, "<html><head><title>" & enc(DocumentFilename) & "</title></head><body>" & vbLf &
+                    String.Join(vbLf, pages.Select(Function(p) "<div>" & String.Concat(p.Select(Function(l) "<p>" & enc(l) & "</p>")) & "</div>")) & vbLf & "</body></html>" & vbLf)
+            Case "ps", "eps"
+                PostScript.WriteText(cPath, DocumentFilename, pages.SelectMany(Function(p) p.Concat(Enumerable.Repeat("", Math.Max(0, PostScript.LinesPerPage - p.Count)))).ToList())
+            Case Else
+                Throw New NotSupportedException("Conversion to " & cConvID & " is not available here.")
+        End Select
     End Sub
     ' Closes the document; its changes stay unsaved, as the viewer does when asked not to save.
     Public Sub CloseDoc(Optional ByVal bNoSave As Boolean = False)

@@ -293,6 +293,13 @@ Public Class AcroPDDoc
         End If
         Return m_words(nPage)
     End Function
+    ' The lines of each page: its words grouped by baseline, top to bottom.
+    Friend Function PageLines() As List(Of List(Of String))
+        Using pig = ReadBack()
+            Return pig.GetPages().Select(Function(p) p.GetWords().GroupBy(Function(w) Math.Round(w.BoundingBox.Bottom)).OrderByDescending(Function(g) g.Key) _
+                .Select(Function(g) String.Join(" ", g.OrderBy(Function(w) w.BoundingBox.Left).Select(Function(w) w.Text))).ToList()).ToList()
+        End Using
+    End Function
     Friend Function PageTexts() As List(Of String)
         Using pig = ReadBack()
             Return pig.GetPages().Select(Function(p) String.Join(vbLf, p.GetWords().Select(Function(w) w.Text))).ToList()

@@ -112,6 +112,17 @@ Public Class PageTests
         End Using
     End Sub
 
+    ' As Form1's "Save File As Type" button: HTML holds each page's lines; a picture type is refused.
+    <Fact>
+    Public Sub SaveAsHtmlHoldsThePagesAndPictureTypesAreRefused()
+        Dim pdf = PagesPdf("saveas", 2), htm = OutFile("saveas.htm")
+        Dim oDoc = Maker().OpenDocument(pdf)
+        oDoc.SaveAs(htm, GardeVel.PDFFileType.pdoHTML4)
+        Assert.ThrowsAny(Of Exception)(Sub() oDoc.SaveAs(OutFile("saveas.jpg"), GardeVel.PDFFileType.pdoJPEG))
+        oDoc.CloseDoc()
+        Assert.Contains("<div><p>saveas page 1</p></div>" & vbLf & "<div><p>saveas page 2</p></div>", File.ReadAllText(htm))
+    End Sub
+
     <Fact>
     Public Sub PropertiesSetOnTheDocumentAreReadBackAfterSaving()
         Dim pdf = PagesPdf("properties", 1)
@@ -233,6 +244,18 @@ Public Class FormFieldTests
             Assert.True(doc.TryGetForm(form))
             Assert.Equal(New String() {"John Doe", "27560"}, Terminal(form.Fields).Select(Function(f) CType(f, UglyToad.PdfPig.AcroForms.Fields.AcroTextField).Value).ToArray())
         End Using
+    End Sub
+
+    ' As Form1's "Export form fields to FDF file" button.
+    <Fact>
+    Public Sub FdfExportHoldsEveryFieldWithItsValue()
+        Dim pdf = PagesPdf("fdf", 1), fdf = OutFile("fields.fdf")
+        Dim oDoc = Maker().OpenDocument(pdf)
+        AddField(oDoc, "Label1", 765, "Enter Number")
+        AddField(oDoc, "Result", 695, Nothing)
+        oDoc.ExportAsFDF(True, True, Nothing, False, fdf, False)
+        oDoc.CloseDoc()
+        Assert.Contains("/Fields [ << /T (Label1) /V (Enter Number) >> << /T (Result) /V () >> ]", File.ReadAllText(fdf))
     End Sub
 
     <Fact>

@@ -58,61 +58,61 @@ Partial Public Class Document
     End Function
 
     Public Sub ExportAsFDF()
-        objActiveX.ExportAsFDF()
+        jso.ExportAsFDF()
     End Sub
 
     Public Sub ExportAsFDF(ByVal blnAllFields As Boolean)
-        objActiveX.ExportAsFDF(blnAllFields)
+        jso.ExportAsFDF(blnAllFields)
     End Sub
 
     Public Sub ExportAsFDF(ByVal blnAllFields As Boolean, ByVal blnNoPassword As Boolean)
-        objActiveX.ExportAsFDF(blnAllFields, blnNoPassword)
+        jso.ExportAsFDF(blnAllFields, blnNoPassword)
     End Sub
 
     Public Sub ExportAsFDF(ByVal blnAllFields As Boolean, ByVal blnNoPassword As Boolean, ByVal varFields As System.Array)
         ' IsArray is False for Nothing, so a missing list falls back to the shorter call.
         If Not IsArray(varFields) Then
-            objActiveX.ExportAsFDF(blnAllFields, blnNoPassword)
+            jso.ExportAsFDF(blnAllFields, blnNoPassword)
         Else
-            objActiveX.ExportAsFDF(blnAllFields, blnNoPassword, varFields)
+            jso.ExportAsFDF(blnAllFields, blnNoPassword, varFields)
         End If
     End Sub
 
     Public Sub ExportAsFDF(ByVal blnAllFields As Boolean, ByVal blnNoPassword As Boolean, ByVal varFields As System.Array, ByVal blnFlags As Boolean)
         If Not IsArray(varFields) Then
             ' The empty slot leaves the field list out while still passing the later arguments.
-            objActiveX.ExportAsFDF(blnAllFields, blnNoPassword, , blnFlags)
+            jso.ExportAsFDF(blnAllFields, blnNoPassword, , blnFlags)
         Else
-            objActiveX.ExportAsFDF(blnAllFields, blnNoPassword, varFields, blnFlags)
+            jso.ExportAsFDF(blnAllFields, blnNoPassword, varFields, blnFlags)
         End If
     End Sub
 
     Public Sub ExportAsFDF(ByVal blnAllFields As Boolean, ByVal blnNoPassword As Boolean, ByVal varFields As System.Array, ByVal blnFlags As Boolean, ByVal strPath As String)
         If Not IsArray(varFields) Then
-            objActiveX.ExportAsFDF(blnAllFields, blnNoPassword, , blnFlags, strPath)
+            jso.ExportAsFDF(blnAllFields, blnNoPassword, , blnFlags, strPath)
         Else
-            objActiveX.ExportAsFDF(blnAllFields, blnNoPassword, varFields, blnFlags, strPath)
+            jso.ExportAsFDF(blnAllFields, blnNoPassword, varFields, blnFlags, strPath)
         End If
     End Sub
 
     Public Sub ExportAsFDF(ByVal blnAllFields As Boolean, ByVal blnNoPassword As Boolean, ByVal varFields As System.Array, ByVal blnFlags As Boolean, ByVal strPath As String, ByVal blnAnnotations As Boolean)
         If Not IsArray(varFields) Then
-            objActiveX.ExportAsFDF(blnAllFields, blnNoPassword, , blnFlags, strPath, blnAnnotations)
+            jso.ExportAsFDF(blnAllFields, blnNoPassword, , blnFlags, strPath, blnAnnotations)
         Else
-            objActiveX.ExportAsFDF(blnAllFields, blnNoPassword, varFields, blnFlags, strPath, blnAnnotations)
+            jso.ExportAsFDF(blnAllFields, blnNoPassword, varFields, blnFlags, strPath, blnAnnotations)
         End If
     End Sub
 
     Public Sub ExportAsXFDF()
-        objActiveX.ExportAsXFDF()
+        jso.ExportAsXFDF()
     End Sub
 
     Public Sub ExportAsXFDF(ByVal blnAllFields As Boolean)
-        objActiveX.ExportAsXFDF(blnAllFields)
+        jso.ExportAsXFDF(blnAllFields)
     End Sub
 
     Public Sub ExportAsXFDF(ByVal blnAllFields As Boolean, ByVal blnNoPassword As Boolean)
-        objActiveX.ExportAsXFDF(blnAllFields, blnNoPassword)
+        jso.ExportAsXFDF(blnAllFields, blnNoPassword)
     End Sub
 
 End Class
