@@ -64,7 +64,6 @@ Namespace ADODB
                     m_table.Load(reader)
                 End Using
             End Using
-            m_row = 0
         End Sub
 
         Private Sub ReadXml(ByVal strFile As String)

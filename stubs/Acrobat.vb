@@ -74,7 +74,6 @@ Public Class AcroAVDoc
     ' Finds the text on any page at or after the current one and makes that page current.
     Public Function FindText(ByVal strText As String, ByVal bCaseSensitive As Boolean, ByVal bWholeWordsOnly As Boolean, ByVal bReset As Boolean) As Boolean
         If Not IsValid() Then Return False
-        Dim view = GetAVPageView()
         Dim pages = PDDoc.PageTexts()
         Dim cmp = If(bCaseSensitive, StringComparison.Ordinal, StringComparison.OrdinalIgnoreCase)
         For i As Integer = If(bReset, 0, PDDoc.CurrentPage) To pages.Count - 1
@@ -280,30 +279,28 @@ Public Class AcroPDDoc
     Friend Function ReadBack() As UglyToad.PdfPig.PdfDocument
         Return UglyToad.PdfPig.PdfDocument.Open(Snapshot())
     End Function
-    ' The words of each page, read once until the pages change.
+    ' The words of each page, read back for all pages at once and kept until the pages change.
     Private m_words As New Dictionary(Of Integer, List(Of UglyToad.PdfPig.Content.Word))
     Friend Sub Changed()
         m_words.Clear()
     End Sub
     Friend Function PageWords(ByVal nPage As Integer) As List(Of UglyToad.PdfPig.Content.Word)
-        If Not m_words.ContainsKey(nPage) Then
+        If m_words.Count = 0 Then
             Using pig = ReadBack()
-                m_words(nPage) = pig.GetPage(nPage + 1).GetWords().ToList()
+                For Each p In pig.GetPages()
+                    m_words(p.Number - 1) = p.GetWords().ToList()
+                Next
             End Using
         End If
         Return m_words(nPage)
     End Function
     ' The lines of each page: its words grouped by baseline, top to bottom.
     Friend Function PageLines() As List(Of List(Of String))
-        Using pig = ReadBack()
-            Return pig.GetPages().Select(Function(p) p.GetWords().GroupBy(Function(w) Math.Round(w.BoundingBox.Bottom)).OrderByDescending(Function(g) g.Key) _
-                .Select(Function(g) String.Join(" ", g.OrderBy(Function(w) w.BoundingBox.Left).Select(Function(w) w.Text))).ToList()).ToList()
-        End Using
+        Return Enumerable.Range(0, GetNumPages()).Select(Function(i) PageWords(i).GroupBy(Function(w) Math.Round(w.BoundingBox.Bottom)).OrderByDescending(Function(g) g.Key) _
+            .Select(Function(g) String.Join(" ", g.OrderBy(Function(w) w.BoundingBox.Left).Select(Function(w) w.Text))).ToList()).ToList()
     End Function
     Friend Function PageTexts() As List(Of String)
-        Using pig = ReadBack()
-            Return pig.GetPages().Select(Function(p) String.Join(vbLf, p.GetWords().Select(Function(w) w.Text))).ToList()
-        End Using
+        Return Enumerable.Range(0, GetNumPages()).Select(Function(i) String.Join(vbLf, PageWords(i).Select(Function(w) w.Text))).ToList()
     End Function
 End Class
 

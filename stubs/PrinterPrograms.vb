@@ -21,12 +21,12 @@ Public Class PrintedDocument
     End Sub
 End Class
 
-Public Class PrintedDocuments
-    Inherits List(Of PrintedDocument)
+Public Class PrintedDocuments(Of T As {PrintedDocument, New})
+    Inherits List(Of T)
 
-    Public Function Open(ByVal FileName As String, Optional ByVal [ReadOnly] As Object = Nothing) As PrintedDocument
+    Public Function Open(ByVal FileName As String, Optional ByVal [ReadOnly] As Object = Nothing) As T
         If Not File.Exists(FileName) Then Throw New FileNotFoundException("File not found.", FileName)
-        Dim doc As New PrintedDocument With {.FullName = FileName}
+        Dim doc As New T With {.FullName = FileName}
         Add(doc)
         Return doc
     End Function
@@ -34,7 +34,7 @@ End Class
 
 <ProgId("Visio.Application")>
 Public Class VisioApplication
-    Public ReadOnly Documents As New PrintedDocuments()
+    Public ReadOnly Documents As New PrintedDocuments(Of PrintedDocument)()
     Public Visible As Boolean
     Public Sub Quit()
         Documents.Clear()
@@ -43,7 +43,7 @@ End Class
 
 <ProgId("AutoCAD.Application")>
 Public Class AcadApplication
-    Public ReadOnly Documents As New AcadDocuments()
+    Public ReadOnly Documents As New PrintedDocuments(Of AcadDocument)()
     Public ReadOnly Property Application() As AcadApplication
         Get
             Return Me
@@ -52,16 +52,6 @@ Public Class AcadApplication
     Public Sub Quit()
         Documents.Clear()
     End Sub
-End Class
-
-Public Class AcadDocuments
-    Inherits List(Of AcadDocument)
-    Public Function Open(ByVal Name As String, Optional ByVal [ReadOnly] As Object = Nothing) As AcadDocument
-        If Not File.Exists(Name) Then Throw New FileNotFoundException("File not found.", Name)
-        Dim doc As New AcadDocument With {.FullName = Name}
-        Add(doc)
-        Return doc
-    End Function
 End Class
 
 ' A drawing; each layout name plots the whole drawing.
