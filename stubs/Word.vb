@@ -222,6 +222,11 @@ Public Class WordFont
     Public Underline As Integer
     Public StrikeThrough As Integer
     Public Color As Integer
+    Public ColorIndex As Integer
+    Public Animation As Integer
+    Public Emboss As Integer
+    Public Engrave As Integer
+    Public Shadow As Integer
     Public Sub Reset()
         Name = Nothing : Size = 0 : Bold = 0 : Italic = 0 : Underline = 0 : StrikeThrough = 0 : Color = 0
     End Sub
@@ -238,7 +243,8 @@ Public Class WordFind
                             Optional ByVal ReplaceWith As Object = Nothing, Optional ByVal Replace As Integer = 0) As Boolean
         Dim what = If(FindText Is Nothing, Text, CStr(FindText))
         Dim [with] = If(ReplaceWith Is Nothing, Replacement.Text, CStr(ReplaceWith))
-        Dim pattern = If(MatchWholeWord, "\b" & RegularExpressions.Regex.Escape(what) & "\b", RegularExpressions.Regex.Escape(what))
+        ' A whole word has no word character just before or after it.
+        Dim pattern = If(MatchWholeWord, "(?<!\w)" & RegularExpressions.Regex.Escape(what) & "(?!\w)", RegularExpressions.Regex.Escape(what))
         Dim re As New RegularExpressions.Regex(pattern, If(MatchCase, RegularExpressions.RegexOptions.None, RegularExpressions.RegexOptions.IgnoreCase))
         Dim body = Doc.Text.ToString()
         If Not re.IsMatch(body) Then Return False
@@ -262,9 +268,19 @@ Public Class WordPageSetup
     Public TopMargin, BottomMargin, LeftMargin, RightMargin, HeaderDistance, FooterDistance As Single
 End Class
 
-' Pictures are placed on the page, which is not kept; each is counted.
+' Pictures are placed on the page, which is not kept; each is counted. An embedded object is made
+' by its program's class (ProgId ClassType) and anchored to the given range.
 Public Class WordShapes
     Public Count As Integer
+    Public Function AddOLEObject(Optional ByVal ClassType As String = "", Optional ByVal FileName As Object = Nothing, Optional ByVal LinkToFile As Object = Nothing,
+                                 Optional ByVal DisplayAsIcon As Object = Nothing, Optional ByVal IconFileName As Object = Nothing, Optional ByVal IconIndex As Object = Nothing,
+                                 Optional ByVal IconLabel As Object = Nothing, Optional ByVal Left As Object = Nothing, Optional ByVal Top As Object = Nothing,
+                                 Optional ByVal Width As Object = Nothing, Optional ByVal Height As Object = Nothing, Optional ByVal Anchor As Object = Nothing) As WordOLEShape
+        Dim obj As GraphChart = CType(CreateObject(ClassType), GraphChart)
+        obj.Anchor = CType(Anchor, WordRange)
+        Count += 1
+        Return New WordOLEShape With {.object = obj}
+    End Function
     Public Function AddPicture(ByVal FileName As String, Optional ByVal LinkToFile As Object = Nothing, Optional ByVal SaveWithDocument As Object = Nothing,
                                Optional ByVal Left As Object = Nothing, Optional ByVal Top As Object = Nothing, Optional ByVal Width As Object = Nothing,
                                Optional ByVal Height As Object = Nothing, Optional ByVal Anchor As Object = Nothing) As Object
@@ -308,4 +324,114 @@ Public Class WordPageNumbers
         Doc.PageNumbers = Me
         Return Me
     End Function
+End Class
+
+' An embedded object; its OLEFormat is the shape itself, holding the object.
+Public Class WordOLEShape
+    Public [object] As Object
+    Public ReadOnly Property OLEFormat() As WordOLEShape
+        Get
+            Return Me
+        End Get
+    End Property
+End Class
+
+' Stand-in for the chart program (MSGraph.Chart) embedded in a Word document: it keeps its title
+' and datasheet, and when it quits types them into the document at its anchor, the title on one
+' line and each datasheet row on the next ones (cells two spaces apart), as the Word stand-in
+' keeps text only. Chart type, fonts and axes are taken and not drawn.
+<ProgId("MSGraph.Chart")>
+Public Class GraphChart
+    Friend Anchor As WordRange
+    Public ChartType As Integer
+    Public HasTitle As Boolean
+    Public ReadOnly ChartArea As New GraphPart()
+    Public ReadOnly ChartTitle As New GraphPart()
+    Public ReadOnly DataSheet As New GraphDataSheet()
+    Private ReadOnly m_axes As New Dictionary(Of Integer, GraphPart)
+
+    Public ReadOnly Property Application() As GraphChart
+        Get
+            Return Me
+        End Get
+    End Property
+    Public ReadOnly Property Axes(ByVal Type As Integer) As GraphPart
+        Get
+            If Not m_axes.ContainsKey(Type) Then m_axes(Type) = New GraphPart()
+            Return m_axes(Type)
+        End Get
+    End Property
+
+    Public Sub Update()
+    End Sub
+
+    Public Sub Quit()
+        If Anchor Is Nothing Then Return
+        If HasTitle Then Anchor.InsertAfter(ChartTitle.Text & vbCr)
+        For Each row In DataSheet.Rows()
+            Anchor.InsertAfter(row & vbCr)
+        Next
+        Anchor = Nothing
+    End Sub
+End Class
+
+' A chart's area, title or axis: its text, font and whether it has a title.
+Public Class GraphPart
+    Public Text As String
+    Public HasTitle As Boolean
+    Public AutoScaleFont As Boolean
+    Public ReadOnly Font As New WordFont()
+    Public ReadOnly Property AxisTitle() As GraphPart
+        Get
+            Return Me
+        End Get
+    End Property
+    Public Property Caption() As String
+        Get
+            Return Text
+        End Get
+        Set(ByVal value As String)
+            Text = value
+        End Set
+    End Property
+End Class
+
+' The chart's datasheet: cells by row and column, from 1.
+Public Class GraphDataSheet
+    Private ReadOnly m_cells As New Dictionary(Of Tuple(Of Integer, Integer), Object)
+
+    Public ReadOnly Property Cells() As GraphDataSheet
+        Get
+            Return Me
+        End Get
+    End Property
+    Default Public Property Item(ByVal Row As Integer, ByVal Column As Integer) As Object
+        Get
+            Return New GraphCell With {.Sheet = Me, .Row = Row, .Column = Column}
+        End Get
+        Set(ByVal value As Object)
+            m_cells(Tuple.Create(Row, Column)) = value
+        End Set
+    End Property
+
+    Public Sub Clear()
+        m_cells.Clear()
+    End Sub
+
+    ' Each row from 1 to the last one used, its cells from column 1 to the last one used.
+    Friend Function Rows() As IEnumerable(Of String)
+        If m_cells.Count = 0 Then Return New String() {}
+        Dim last = m_cells.Keys.Max(Function(k) k.Item2)
+        Return Enumerable.Range(1, m_cells.Keys.Max(Function(k) k.Item1)).Select(Function(r) String.Join("  ", Enumerable.Range(1, last).Select(Function(c) If(m_cells.ContainsKey(Tuple.Create(r, c)), CStr(m_cells(Tuple.Create(r, c))), ""))))
+    End Function
+End Class
+
+Public Class GraphCell
+    Friend Sheet As GraphDataSheet
+    Friend Row, Column As Integer
+    Public WriteOnly Property Value() As Object
+        Set(ByVal value As Object)
+            Sheet(Row, Column) = value
+        End Set
+    End Property
 End Class

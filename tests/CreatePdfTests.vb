@@ -364,6 +364,44 @@ Public Class NewDocumentTests
         End Using
     End Sub
 
+    ' As the report button's chart and text-file pages: every line of the file, and the chart's title and data.
+    <Fact>
+    Public Sub ReportHoldsEveryLineOfTheTextFileAndTheChartsData()
+        Dim pdf = OutFile("chart.pdf"), txt = OutFile("lines.txt")
+        File.WriteAllLines(txt, Enumerable.Range(1, 5).Select(Function(i) "Line " & i))
+        Maker()
+        Dim nd As New GardeVel.NewDocument(False, 1, 1, 1, 1)
+        Dim data(,) As Object = {{"", "1999", "2000"}, {"Widgets", 75323, 34902}}
+        nd.AddChart(data, GardeVel.NewDocument.ChartType.pdo3DColumn, "Annual Sales", "Dollars ($)", 100, 100, 350, 200, 8, 10, False)
+        nd.AddPageBreak()
+        Assert.Equal(1S, nd.AddTextFile(txt, False, "Times New Roman", 12, 10, 0, 0, False, False, 0, False, False, False, False))
+        nd.Save(pdf)
+        nd.Close()
+        Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
+            Assert.Equal(New String() {"Annual Sales 1999 2000 Widgets 75323 34902", "Line 1 Line 2 Line 3 Line 4 Line 5"}, doc.GetPages().Select(Function(p) String.Join(" ", p.GetWords().Select(Function(w) w.Text))).ToArray())
+        End Using
+    End Sub
+
+    ' As Form1's form letters button: the placeholders of the database's letter are replaced as whole words.
+    <Fact>
+    Public Sub FormLetterFromDatabaseHasItsPlaceholdersReplaced()
+        Dim pdf = OutFile("report0.pdf")
+        Dim cn As New Project1.OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & Path.Combine(Samples, "Author.mdb"))
+        cn.Open()
+        Dim dr = New Project1.OleDb.OleDbCommand("Select A.*, B.* From Customers A, Forms B Where B.ID = 1", cn).ExecuteReader()
+        dr.Read()
+        Maker()
+        Dim nd As New GardeVel.NewDocument(1, 1, 1, 1)
+        nd.Println(dr("Body"))
+        For Each name In {"Name", "Company", "Address1", "Address2", "City", "State", "Zip"}
+            nd.FindAndReplace("{" & name & "}", dr(If(name = "Name", "CustName", name)), False, True)
+        Next
+        cn.Close()
+        nd.Save(pdf)
+        nd.Close()
+        Assert.Contains("Dear Jane Sample, thank you for the order from Sample Supplies. It ships to 12 Main Street Suite 4, Springfield, IL 62701.", String.Join(" ", PdfText(pdf).Split({" "c, vbLf}, StringSplitOptions.RemoveEmptyEntries)))
+    End Sub
+
 End Class
 
 Public Class TempPathTests
