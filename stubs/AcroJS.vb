@@ -138,14 +138,15 @@ Partial Public Class AcroJSObject
         End Get
     End Property
 
-    ' Saves as PDF, or converts by cConvID to plain or accessible text, HTML or PostScript.
-    ' Pictures, PDF/A, Word, RTF and XML need a renderer or programs that are not here.
+    ' Saves as PDF, or converts by cConvID to plain or accessible text, Word (in the Word
+    ' stand-in's form: the pages' lines, pages apart by form feeds), HTML or PostScript.
+    ' Pictures, PDF/A, RTF and XML need a renderer or programs that are not here.
     Public Sub SaveAs(ByVal cPath As String, Optional ByVal cConvID As String = "")
         Dim pages = If(cConvID = "" OrElse cConvID.EndsWith(".pdf"), Nothing, m_doc.PageLines())
         Select Case If(cConvID, "").Replace("com.adobe.acrobat.", "")
             Case "", "pdf"
                 m_doc.Save(1, cPath)
-            Case "plain-text", "accesstext"
+            Case "plain-text", "accesstext", "doc"
                 File.WriteAllText(cPath, String.Join(vbCrLf & vbFormFeed, pages.Select(Function(p) String.Join(vbCrLf, p))))
             Case "html-3-20", "html-4-01-css-1-00"
                 Dim enc = Function(t As String) Net.WebUtility.HtmlEncode(t)

@@ -31,9 +31,36 @@ Public Class AcroApp
     Public Function GetActiveDoc() As Object
         Return Docs.LastOrDefault()
     End Function
-    ' Menu commands are the viewer's own; none is carried out here.
+    ' The file types of the Save As dialog, in the order of its list.
+    Private Shared ReadOnly SaveAsTypes() As String = {"pdf", "eps", "html-3-20", "html-4-01-css-1-00", "jpeg", "jp2k", "doc", "png", "ps", "rtf", "accesstext", "plain-text", "tiff", "xml-1-00", "xdp"}
+    ' Carries out a menu command on the active document, with the answers given to the dialogs it
+    ' opens (stubs/Dialogs.vb): SaveAs (file, then type by its place in the list), ReduceFileSize
+    ' (the version it stays readable by, 0 for 4.0 to 4 for 8.0, then the file to save as) and Open
+    ' (file, then password). Other commands are not carried out.
     Public Function MenuItemExecute(ByVal strMenuItem As String) As Boolean
-        Return False
+        Dim active = CType(GetActiveDoc(), AcroAVDoc)
+        Select Case strMenuItem
+            Case "SaveAs"
+                Dim answer = Dialogs.Answer("save as", "save as8")
+                Dim type = If(answer.Length > 2 AndAlso answer(2) <> "", CInt(answer(2)), 0)
+                CType(active.PDDoc.GetJSObject(), AcroJSObject).SaveAs(answer(1), "com.adobe.acrobat." & SaveAsTypes(type))
+            Case "ReduceFileSize"
+                Dim version = CInt(Dialogs.Answer("reduce file size", "reduce file size8")(1))
+                Dim doc = active.PDDoc.Document
+                doc.Version = 13 + version
+                doc.Options.NoCompression = False
+                doc.Options.CompressContentStreams = True
+                doc.Options.FlateEncodeMode = PdfFlateEncodeMode.BestCompression
+                active.PDDoc.Save(1, Dialogs.Answer("save as", "save as8")(1))
+            Case "Open"
+                Dim strFile = Dialogs.Answer("open")(1)
+                Dim d As New AcroPDDoc
+                If Not d.Open(strFile, Dialogs.Answer("password")(1)) Then Return False
+                Return New AcroAVDoc().Attach(d)
+            Case Else
+                Return False
+        End Select
+        Return True
     End Function
 End Class
 
@@ -133,7 +160,7 @@ Public Class AcroPDDoc
         Return True
     End Function
     ' A PDF opens as it is; an image file (JPEG, PNG) opens as a new one-page PDF holding it.
-    Public Function Open(ByVal strFile As String) As Boolean
+    Public Function Open(ByVal strFile As String, Optional ByVal strPassword As String = "") As Boolean
         Changed()
         Try
             If IsImage(strFile) Then
@@ -149,7 +176,7 @@ Public Class AcroPDDoc
                 CurrentPage = 0
                 Return True
             End If
-            Document = PdfReader.Open(strFile, PdfDocumentOpenMode.Modify)
+            Document = PdfReader.Open(strFile, strPassword, PdfDocumentOpenMode.Modify)
             FileName = strFile
             CurrentPage = 0
             Return True

@@ -1,20 +1,32 @@
 ' Stand-ins for the programs the library drives only through a printer: Visio
 ' (Visio.Application), AutoCAD (AutoCAD.Application), Access (Access.Application), the
 ' Crystal Reports runtime (CrystalRuntime.Application) and the PDF maker add-in for Word
-' (AdobePDFMakerX.Word). Their documents here are text files. There is no printer: what they
-' print is spooled as PostScript text to <temp>/<name>.print.ps. The library names the PDF
-' file to the PDF printer's save dialog through its helper PDFOSEND.EXE, which is not here, so
-' these jobs stop with the library's own message about it.
+' (AdobePDFMakerX.Word). Their documents here are text files. Printing to the PDF printer (the
+' names the library gives it, "Adobe PDF" or "Acrobat Distiller"; it is also the default
+' printer here) opens its "Save PDF File As" dialog and writes the answered PDF through the
+' Distiller stand-in; any other printer prints to file, and its "Print To File" dialog names the
+' PostScript file. The dialogs take their answers from the helper pdfosend.exe (stubs/Dialogs.vb).
 Imports System.IO
 Imports System.Runtime.InteropServices
 
 ' A text document that prints its lines.
 Public Class PrintedDocument
     Public FullName As String
-    Public Printer As String = "PostScript file"
+    Public Printer As String = ""
 
     Public Sub Print()
-        PostScript.WriteText(Path.Combine(Path.GetTempPath(), Path.GetFileNameWithoutExtension(FullName) & ".print.ps"), FullName, File.ReadAllLines(FullName))
+        Spool(Printer, FullName, File.ReadAllLines(FullName))
+    End Sub
+
+    Friend Shared Sub Spool(ByVal strPrinter As String, ByVal strTitle As String, ByVal lines As IList(Of String))
+        If strPrinter = "" OrElse strPrinter = "Adobe PDF" OrElse strPrinter = "Acrobat Distiller" Then
+            Dim ps = Path.GetTempFileName()
+            PostScript.WriteText(ps, strTitle, lines)
+            Call New PdfDistiller().FileToPDF(ps, Dialogs.Answer("save pdf file as")(1), "")
+            File.Delete(ps)
+        Else
+            PostScript.WriteText(Dialogs.Answer("print to file")(1), strTitle, lines)
+        End If
     End Sub
 
     Public Sub Close(Optional ByVal SaveChanges As Object = Nothing)
@@ -69,6 +81,7 @@ Public Class AcadDocument
         End Get
     End Property
     Public Function PlotToDevice(Optional ByVal plotConfig As Object = Nothing) As Boolean
+        If plotConfig IsNot Nothing Then Printer = CStr(plotConfig)
         Print()
         Return True
     End Function
@@ -101,7 +114,7 @@ Public Class AccessDoCmd
     Friend App As AccessApplication
     Public Sub OpenReport(ByVal ReportName As String, Optional ByVal View As Integer = 0, Optional ByVal FilterName As Object = Nothing,
                           Optional ByVal WhereCondition As Object = Nothing, Optional ByVal WindowMode As Object = Nothing)
-        If View = 0 Then PostScript.WriteText(Path.Combine(Path.GetTempPath(), ReportName & ".print.ps"), ReportName, File.ReadAllLines(App.Database))
+        If View = 0 Then PrintedDocument.Spool(CStr(App.Printer), ReportName, File.ReadAllLines(App.Database))
     End Sub
     Public Sub Close(Optional ByVal ObjectType As Object = Nothing, Optional ByVal ObjectName As Object = Nothing, Optional ByVal Save As Object = Nothing)
     End Sub

@@ -54,11 +54,39 @@ Public Class AuthoringTests
         End Using
     End Sub
 
-    ' Visio, AutoCAD, Access and Crystal print to the PDF printer, whose file the missing helper names.
+    ' Visio, AutoCAD, Access and Crystal print to the PDF printer, whose save dialog the helper pdfosend answers.
     <Fact>
-    Public Sub PrinterOnlyJobStopsWithTheLibrarysHelperMessage()
-        Dim ex = Assert.ThrowsAny(Of Exception)(Sub() Maker().CreatePDFfromVisio(OutFile("bflowcht.pdf"), Path.Combine(Samples, "bflowcht.vsd")))
-        Assert.Contains("Can't find file PDFOSEND.EXE", ex.Message)
+    Public Sub VisioDrawingBecomesPdfHoldingItsText()
+        Dim pdf = OutFile("bflowcht.pdf")
+        Maker().CreatePDFfromVisio(pdf, Path.Combine(Samples, "bflowcht.vsd"))
+        Assert.Contains("Start -> Read order", PdfText(pdf))
+    End Sub
+
+    <Fact>
+    Public Sub AccessReportsBecomeOnePdfPageEach()
+        Dim pdf = OutFile("Report.pdf")
+        Maker().CreatePDFfromMultiAccessReport(pdf, Path.Combine(Samples, "Author.mdb"), New String() {"Authors", "Sales"})
+        Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
+            Assert.Equal(2, doc.NumberOfPages)
+            Assert.Contains("Jacobs, Russell", doc.GetPage(2).Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CrystalReportBecomesPdfHoldingItsText()
+        Dim pdf = OutFile("chart.pdf")
+        Maker().CreatePDFfromCrystalReport(pdf, Path.Combine(Samples, "chart.rpt"))
+        Assert.Contains("Sales by region", PdfText(pdf))
+    End Sub
+
+    <Fact>
+    Public Sub AutoCadLayoutsBecomeOnePdfPageEach()
+        Dim pdf = OutFile("HelloWorld.pdf")
+        Maker().CreatePDFfromMultiAutoCAD(pdf, Path.Combine(Samples, "HelloWorld.dwg"), New Short() {0, 1})
+        Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
+            Assert.Equal(2, doc.NumberOfPages)
+            Assert.Contains("HELLO WORLD", doc.GetPage(2).Text)
+        End Using
     End Sub
 
     <Fact>
@@ -121,6 +149,23 @@ Public Class PageTests
         Assert.ThrowsAny(Of Exception)(Sub() oDoc.SaveAs(OutFile("saveas.jpg"), GardeVel.PDFFileType.pdoJPEG))
         oDoc.CloseDoc()
         Assert.Contains("<div><p>saveas page 1</p></div>" & vbLf & "<div><p>saveas page 2</p></div>", File.ReadAllText(htm))
+    End Sub
+
+    ' As Form1's "Save PDF file as different file type": the viewer's Save As dialog, answered by the helper.
+    <Fact>
+    Public Sub SavedAsWordTheFileHoldsEachPagesTextApartByFormFeeds()
+        Dim pdf = PagesPdf("asword", 2), doc = OutFile("asword.doc")
+        Maker().SaveFileAs(pdf, doc, "", 6, "open", "password", "save as")
+        Assert.Equal("asword page 1" & vbCrLf & vbFormFeed & "asword page 2", File.ReadAllText(doc))
+    End Sub
+
+    <Fact>
+    Public Sub ReducedFileIsSavedAtTheAskedVersion()
+        Dim pdf = PagesPdf("reduce", 1)
+        Maker().ReduceFileSize(pdf, "", GardeVel.VersionType.pdoVersion5, "open", "password", "reduce file size", "save as")
+        Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
+            Assert.Equal(1.4D, doc.Version)
+        End Using
     End Sub
 
     <Fact>
