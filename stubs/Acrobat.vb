@@ -10,13 +10,19 @@ Imports PdfSharp.Pdf.IO
 <ProgId("AcroExch.App")>
 Public Class AcroApp
     Friend Shared Docs As New List(Of AcroAVDoc)
+    ' Whether the main window is shown; it is also there while documents are open.
+    Friend Shared Shown As Boolean
+    Friend Const Caption As String = "Adobe Acrobat Professional"
     Public Function Show() As Boolean
+        Shown = True
         Return True
     End Function
     Public Function Hide() As Boolean
+        Shown = False
         Return True
     End Function
     Public Function [Exit]() As Boolean
+        Shown = False
         Return CloseAllDocs()
     End Function
     Public Function CloseAllDocs() As Boolean
@@ -57,6 +63,19 @@ Public Class AcroApp
                 Dim d As New AcroPDDoc
                 If Not d.Open(strFile, Dialogs.Answer("password")(1)) Then Return False
                 Return New AcroAVDoc().Attach(d)
+            Case "Web2PDF:OpnURL"
+                ' Web capture: the page at the answered address, read with System.Net (file: and
+                ' http: addresses), becomes a PDF of its text, titled with the address.
+                Dim address = Dialogs.Answer("create pdf from web page")(1)
+                Dim text As String
+                Using web As New Net.WebClient()
+                    text = web.DownloadString(address)
+                End Using
+                text = Net.WebUtility.HtmlDecode(System.Text.RegularExpressions.Regex.Replace(System.Text.RegularExpressions.Regex.Replace(text, "<(script|style)[\s\S]*?</\1>", "", System.Text.RegularExpressions.RegexOptions.IgnoreCase), "<[^>]*>", ""))
+                Dim ps = Path.GetTempFileName(), pdf = ps & ".pdf"
+                PostScript.WriteText(ps, address, text.Split({vbCrLf, vbLf}, StringSplitOptions.None).Select(Function(l) l.Trim()).Where(Function(l) l <> "").ToList())
+                Call New PdfDistiller().FileToPDF(ps, pdf, "")
+                Return New AcroAVDoc With {.Title = address}.Open(pdf, "")
             Case Else
                 Return False
         End Select
@@ -67,6 +86,10 @@ End Class
 <ProgId("AcroExch.AVDoc")>
 Public Class AcroAVDoc
     Friend PDDoc As AcroPDDoc
+    ' The document's window: its handle and the title its caption shows (the file's name).
+    Private Shared s_lastHandle As Integer = WindowManager.MainWindow
+    Friend Handle As Integer
+    Friend Title As String
     Public Function Open(ByVal strFile As String, ByVal strTitle As String) As Boolean
         Dim d As New AcroPDDoc
         If Not d.Open(strFile) Then Return False
@@ -74,9 +97,19 @@ Public Class AcroAVDoc
     End Function
     Friend Function Attach(ByVal d As AcroPDDoc) As Boolean
         PDDoc = d
+        If String.IsNullOrEmpty(Title) Then Title = d.FileName.Split("/"c, "\"c).Last()
+        s_lastHandle += 1
+        Handle = s_lastHandle
         AcroApp.Docs.Add(Me)
         Return True
     End Function
+    ' Below version 8 "Adobe Acrobat Professional - [name.pdf]", from 8 "name.pdf - Adobe Acrobat Professional".
+    Friend ReadOnly Property Caption() As String
+        Get
+            If Val(New AcroJSApp().viewerVersion) < 8 Then Return AcroApp.Caption & " - [" & Title & "]"
+            Return Title & " - " & AcroApp.Caption
+        End Get
+    End Property
     Public Function IsValid() As Boolean
         Return PDDoc IsNot Nothing AndAlso PDDoc.Document IsNot Nothing
     End Function
@@ -275,7 +308,7 @@ Public Class AcroPDDoc
         Return New AcroJSObject(Me)
     End Function
     Public Function OpenAVDoc(ByVal strTitle As String) As Object
-        Dim av As New AcroAVDoc
+        Dim av As New AcroAVDoc With {.Title = strTitle}
         av.Attach(Me)
         Return av
     End Function

@@ -7,6 +7,7 @@
 ' Distiller stand-in; any other printer prints to file, and its "Print To File" dialog names the
 ' PostScript file. The dialogs take their answers from the helper pdfosend.exe (stubs/Dialogs.vb).
 Imports System.IO
+Imports System.Linq
 Imports System.Runtime.InteropServices
 
 ' A text document that prints its lines.
@@ -144,10 +145,16 @@ End Class
 
 <ProgId("AdobePDFMakerX.Word")>
 Public Class PDFMakerWord
-    ' Opens the document for conversion; the converted PDF is named through the printer's dialog.
+    ' Converts the Word document (printed to PostScript by the Word stand-in, distilled to
+    ' <temp>/pdfmaker/<name>.pdf) and opens the result in the viewer as its active document.
     Public Function LaunchDocument(ByVal strDocument As String, ByVal nOptions As Integer) As Integer
         If Not File.Exists(strDocument) Then Return 1
-        Call New PrintedDocument With {.FullName = strDocument}.Print()
-        Return 0
+        Dim folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "pdfmaker")).FullName
+        Dim name = Path.GetFileNameWithoutExtension(strDocument.Split("/"c, "\"c).Last())
+        Dim ps = Path.Combine(folder, name & ".ps"), pdf = Path.Combine(folder, name & ".pdf")
+        Dim doc = New WordApplication().Documents.Open(strDocument)
+        doc.PrintOut(Outputfilename:=ps)
+        Call New PdfDistiller().FileToPDF(ps, pdf, "")
+        Return If(New AcroAVDoc().Open(pdf, ""), 0, 1)
     End Function
 End Class

@@ -449,6 +449,37 @@ Public Class NewDocumentTests
 
 End Class
 
+Public Class ViewerWindowTests
+
+    ' The PDF maker converts the file and opens it in the viewer, whose window the library waits for;
+    ' the library takes the window's title from the path after its last backslash, as Form1 gives it.
+    <Fact>
+    Public Sub AnyFileBecomesPdfThroughTheViewersWindow()
+        Dim pdf = OutFile("new.pdf")
+        Maker().CreatePDFFromFile(Samples & "\debug.doc", pdf)
+        Assert.Contains("Debug document", PdfText(pdf))
+    End Sub
+
+    <Fact>
+    Public Sub WebPageAtLocalAddressBecomesPdfOfItsText()
+        Dim page = OutFile("page.htm"), pdf = OutFile("page.pdf")
+        File.WriteAllText(page, "<html><head><title>T</title></head><body><p>Quarterly &amp; yearly figures</p></body></html>")
+        Maker().CreatePDFfromWebPage(New Uri(page).AbsoluteUri, pdf)
+        Assert.Contains("Quarterly & yearly figures", PdfText(pdf))
+    End Sub
+
+    <Fact>
+    Public Sub CloseAcrobatClosesTheViewerLeftOpenAndThenFindsNone()
+        Dim app = CreateObject("AcroExch.App"), av = CreateObject("AcroExch.AVDoc")
+        av.Open(PagesPdf("leftopen", 1), "")
+        Assert.True(Maker().IsAcrobatHidden())
+        Assert.True(Maker().CloseAcrobat(True))
+        Assert.Equal(0, app.GetNumAVDocs())
+        Assert.False(Maker().CloseAcrobat(True))
+    End Sub
+
+End Class
+
 Public Class TempPathTests
 
     <Fact>

@@ -18,17 +18,6 @@ Partial Public NotInheritable Class CreatePDF
     Private Const PRINT_DRIVER As String = "Generic PostScript Printer"
     Private Const EXPIRE_MSG2 As String = "Your trial version of PDF Maker Class .NET has expired. Click 'Yes' to purchase the Visual Basic .NET source code for only $199.95 or click 'No' to purchase the DLL for only $99.95."
 
-    ''' <summary>
-    ''' lParam is marshalled as an ANSI BSTR to match SendMessageA, and the window handle is a
-    ''' 32-bit Integer as FindWindow returns it.
-    ''' </summary>
-    Private Declare Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hWnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.AnsiBStr)> ByVal lParam As String) As Integer
-    ''' <summary>
-    ''' FindWindowA returns zero when no top-level window matches, and passing Nothing for either
-    ''' argument leaves that argument out of the match.
-    ''' </summary>
-    Private Declare Function FindWindow Lib "user32" Alias "FindWindowA" (ByVal lpClassName As String, ByVal lpWindowName As String) As Integer
-
     Private m_strDefPrinter As String
     Private m_strAppPath As String
     Private m_strWinSysDir As String
