@@ -243,7 +243,7 @@ Partial Public Class AcroJSObject
         Next
     End Sub
 
-    Private Shared Function ToColor(ByVal aColor As Object) As XColor
+    Friend Shared Function ToColor(ByVal aColor As Object) As XColor
         Dim parts = If(TryCast(aColor, Array), New Object() {"G", 0})
         Dim c = Function(i As Integer) CInt(255 * CDbl(parts.GetValue(i)))
         Select Case CStr(parts.GetValue(0))
@@ -253,10 +253,15 @@ Partial Public Class AcroJSObject
         End Select
     End Function
 
-    ' The word's box as quads: top left, top right, bottom left, bottom right (x, y each).
+    ' The word's quads: one quad, its corners top left, top right, bottom left, bottom right (x, y
+    ' each), the top and bottom those of the word's line. Nothing past the last word.
     Public Function getPageNthWordQuads(ByVal nPage As Integer, ByVal nWord As Integer) As Object
-        Dim b = m_doc.PageWords(nPage)(nWord).BoundingBox
-        Return New Object() {b.Left, b.Top, b.Right, b.Top, b.Left, b.Bottom, b.Right, b.Bottom}
+        Dim words = m_doc.PageWords(nPage)
+        If nWord < 0 OrElse nWord >= words.Count Then Return Nothing
+        Dim b = words(nWord).BoundingBox
+        Dim line = words.Where(Function(w) Math.Round(w.BoundingBox.Bottom) = Math.Round(b.Bottom)).ToList()
+        Dim top = line.Max(Function(w) w.BoundingBox.Top), bottom = line.Min(Function(w) w.BoundingBox.Bottom)
+        Return New Object() {New Object() {b.Left, top, b.Right, top, b.Left, bottom, b.Right, bottom}}
     End Function
 
     ' A new annotation; it is written to its page when setProps is given a Type and a page.
@@ -359,13 +364,37 @@ Public Class AcroJSBookmark
             If m_item IsNot Nothing Then m_item.Opened = value
         End Set
     End Property
-    ' The children in order, or Nothing when there are none.
+    ' The children in order; reading them fails when there are none.
     Public ReadOnly Property Children() As Object
         Get
-            If Items.Count = 0 Then Return Nothing
+            If Items.Count = 0 Then Throw New InvalidOperationException("The bookmark has no children.")
             Return Items.Cast(Of PdfOutline)().Select(Function(o) CObj(New AcroJSBookmark(m_doc, o))).ToArray()
         End Get
     End Property
+    ' The text colour, as a colour array ["RGB", r, g, b].
+    Public Property Color() As Object
+        Get
+            Dim c = If(m_item Is Nothing, XColors.Black, m_item.TextColor)
+            Return New Object() {"RGB", c.R / 255.0, c.G / 255.0, c.B / 255.0}
+        End Get
+        Set(ByVal value As Object)
+            m_item.TextColor = AcroJSObject.ToColor(value)
+        End Set
+    End Property
+    ' The text style: 0 normal, 1 italic, 2 bold, 3 bold italic.
+    Public Property Style() As Integer
+        Get
+            Return If(m_item Is Nothing, 0, CInt(m_item.Style))
+        End Get
+        Set(ByVal value As Integer)
+            m_item.Style = CType(value, PdfOutlineStyle)
+        End Set
+    End Property
+    ' Goes to the bookmark's page: the document's current page, which its page view shows.
+    Public Sub execute()
+        If m_item Is Nothing OrElse m_item.DestinationPage Is Nothing Then Return
+        m_doc.CurrentPage = Array.IndexOf(m_doc.Document.Pages.Cast(Of PdfPage)().ToArray(), m_item.DestinationPage)
+    End Sub
     Public ReadOnly Property Parent() As Object
         Get
             If m_item Is Nothing Then Return Nothing
@@ -471,7 +500,7 @@ Public Class AcroJSAnnot
         If NoteIcon IsNot Nothing Then a.Elements.SetName("/Name", "/" & NoteIcon)
         Dim box = Bounds()
         a.Elements("/Rect") = New PdfArray(Doc.Document, box.Select(Function(v) CType(New PdfReal(v), PdfItem)).ToArray())
-        If TypeOf quads Is Array Then a.Elements("/QuadPoints") = Numbers(CType(quads, Array))
+        If TypeOf quads Is Array Then a.Elements("/QuadPoints") = Numbers(Flat(quads))
         Dim c = TryCast(StrokeColor, Array)
         If c IsNot Nothing AndAlso c.Length > 1 Then a.Elements("/C") = Numbers(c, 1)
         Doc.Document.Pages(page).Annotations.Add(a)
@@ -483,12 +512,17 @@ Public Class AcroJSAnnot
     Private Function Bounds() As Double()
         If TypeOf Rect Is Array Then Return CType(Rect, Array).Cast(Of Object)().Select(Function(v) CDbl(v)).ToArray()
         If TypeOf quads Is Array Then
-            Dim q = CType(quads, Array).Cast(Of Object)().Select(Function(v) CDbl(v)).ToArray()
+            Dim q = Flat(quads).Cast(Of Object)().Select(Function(v) CDbl(v)).ToArray()
             Dim xs = q.Where(Function(v, i) i Mod 2 = 0), ys = q.Where(Function(v, i) i Mod 2 = 1)
             Return {xs.Min(), ys.Min(), xs.Max(), ys.Max()}
         End If
         Dim pt = If(TypeOf Point Is Array, CType(Point, Array).Cast(Of Object)().Select(Function(v) CDbl(v)).ToArray(), New Double() {0, 0})
         Return {pt(0), pt(1) - 20, pt(0) + 20, pt(1)}
+    End Function
+
+    ' The numbers of a list of quads (or of one quad), in order.
+    Private Shared Function Flat(ByVal values As Object) As Array
+        Return CType(values, Array).Cast(Of Object)().SelectMany(Function(v) If(TypeOf v Is Array, Flat(v).Cast(Of Object)(), {v})).ToArray()
     End Function
 
     Private Function Numbers(ByVal values As Array, Optional ByVal skip As Integer = 0) As PdfArray

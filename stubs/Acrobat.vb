@@ -172,6 +172,9 @@ Public Class AcroAVPageView
     Public Function GetPageNum() As Integer
         Return Doc.CurrentPage
     End Function
+    Public Function GetPage() As Object
+        Return Doc.AcquirePage(Doc.CurrentPage)
+    End Function
     Public Function [GoTo](ByVal nPage As Integer) As Boolean
         If nPage < 0 OrElse nPage >= Doc.GetNumPages() Then Return False
         Doc.CurrentPage = nPage
@@ -327,6 +330,8 @@ Public Class AcroPDDoc
     ' The document as PDF bytes. PDFsharp lets a saved document change no more, so it is opened
     ' again from those bytes to stay editable.
     Friend Function Snapshot() As Byte()
+        ' A document without bookmarks keeps no outline entry (an empty one is left unwritten).
+        If Document.Outlines.Count = 0 Then Document.Internals.Catalog.Elements.Remove("/Outlines")
         Dim ms As New MemoryStream
         Document.Save(ms, False)
         Dim bytes = ms.ToArray()

@@ -341,6 +341,104 @@ Public Class BookmarkTests
 
 End Class
 
+Public Class OutlineTests
+
+    ' A one-page PDF of the given lines, through the text-file job.
+    Private Shared Function LinesPdf(ByVal strName As String, ByVal ParamArray lines() As String) As String
+        Dim txt = OutFile(strName & ".txt"), pdf = OutFile(strName & ".pdf")
+        File.WriteAllLines(txt, lines)
+        Maker().CreatePDFfromTextFile(pdf, txt, False)
+        Return pdf
+    End Function
+
+    Private Shared Function Annotations(ByVal strPDF As String) As List(Of UglyToad.PdfPig.Annotations.Annotation)
+        Using doc = UglyToad.PdfPig.PdfDocument.Open(strPDF)
+            Return doc.GetPage(1).ExperimentalAccess.GetAnnotations().ToList()
+        End Using
+    End Function
+
+    ' As Form1's SetBookmarkColor and SetBookmarkStyle buttons.
+    <Fact>
+    Public Sub BookmarkColourAndStyleAreWrittenToTheOutline()
+        Dim pdf = PagesPdf("styled", 2)
+        Dim oDoc = Maker().OpenDocument(pdf)
+        oDoc.CreateBookmarksFromArray2(New Object(,) {{"A", 1}, {" A.1", 2}, {"B", 2}})
+        oDoc.SetBookmarkColor(New Object() {"RGB", 1, 0, 0}, "b", False, False, True)
+        oDoc.SetBookmarkStyle(GardeVel.BookmarkStyleType.pdoBookmarkBold, "a", False, False, True)
+        oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
+        oDoc.CloseDoc()
+        Dim raw = File.ReadAllText(pdf, Text.Encoding.GetEncoding("ISO-8859-1"))
+        Assert.Equal(1, Text.RegularExpressions.Regex.Matches(raw, "/C\s*\[1 0 0\]").Count)
+        Assert.Equal(2, Text.RegularExpressions.Regex.Matches(raw, "/F 2\b").Count)
+    End Sub
+
+    ' As Form1's BookmarksToArray button: one row a bookmark, with its depth and (zero-based) page.
+    <Fact>
+    Public Sub BookmarksToArrayHasOneRowPerBookmarkWithItsPage()
+        Dim pdf = PagesPdf("toarray", 3)
+        Dim oDoc = Maker().OpenDocument(pdf)
+        oDoc.CreateBookmarksFromArray(New Object(,) {{"A", 1, 1, 30, 500}, {"A.1", 2, 2, 30, 500}, {"B", 1, 3, 30, 500}})
+        oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
+        oDoc.CloseDoc()
+        Dim arr As Object = Nothing
+        Maker().BookmarksToArray(pdf, arr)
+        Assert.Equal(New String() {"A 1 0", "A.1 2 1", "B 1 2"}, Enumerable.Range(0, arr.GetLength(0)).Select(Function(r) arr(r, 0) & " " & arr(r, 1) & " " & arr(r, 2)).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub NumberedHeadingsBecomeBookmarksAndADocumentWithoutSavesNoOutline()
+        Dim pdf = LinesPdf("outline", "1. Introduction", "Some text.", "2. Results", "More text.")
+        Dim oDoc = Maker().OpenDocument(pdf)
+        oDoc.CreateBookmarksFromOutline(1)
+        oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
+        oDoc.CloseDoc()
+        Dim names As Array = Nothing
+        oDoc = Maker().OpenDocument(pdf)
+        Assert.Equal(2, oDoc.GetBookmarks(names))
+        oDoc.CloseDoc()
+        Dim plain = LinesPdf("nooutline", "No headings here.")
+        oDoc = Maker().OpenDocument(plain)
+        oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
+        oDoc.CloseDoc()
+        Assert.DoesNotContain("/Outlines", File.ReadAllText(plain, Text.Encoding.GetEncoding("ISO-8859-1")))
+    End Sub
+
+    ' As Form1's FindAndOverwriteText and FindAndCommentText: the annotation lies over the found word.
+    <Fact>
+    Public Sub OverwriteAndCommentArePlacedAtTheFoundWords()
+        Dim pdf = LinesPdf("overwrite", "Start the debugger now.")
+        Dim oDoc = Maker().OpenDocument(pdf)
+        Assert.Equal(1, oDoc.FindAndOverwriteText("debugger", "replace this text", 1, 1, False, 0, 0, Nothing, Nothing, False, 3))
+        oDoc.FindAndCommentText("the debugger", "a note", 1, 1, False, GardeVel.NoteIconType.pdoNoteIconNote, Nothing, "John Doe", "Subject", 0, False, False, GardeVel.AlignType.pdoAlignLeft, GardeVel.NoteStateType.pdoNoteStateNone, True)
+        oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
+        oDoc.CloseDoc()
+        Dim word = PdfWord(pdf, "debugger"), the = PdfWord(pdf, "the")
+        Dim annots = Annotations(pdf)
+        Assert.Equal(word.Left, annots.Single(Function(a) a.Type = UglyToad.PdfPig.Annotations.AnnotationType.FreeText).Rectangle.Left, 1)
+        Assert.InRange(annots.Single(Function(a) a.Type = UglyToad.PdfPig.Annotations.AnnotationType.Text).Rectangle.Left, the.Left - 1, word.Right)
+    End Sub
+
+    ' As Form1's "Create form from template": fields go where the template's words are.
+    <Fact>
+    Public Sub TextCoordinatesAreThoseOfTheTemplatesWord()
+        Dim pdf = OutFile("form.pdf")
+        Maker().CreatePDFfromWord(pdf, Path.Combine(Samples, "form.doc"))
+        Dim oDoc = Maker().OpenDocument(pdf)
+        Dim coords = oDoc.GetTextCoordinates("TextBox2")
+        oDoc.CloseDoc()
+        Dim word = PdfWord(pdf, "TextBox2")
+        Assert.Equal(word.Left, CDbl(coords(0)), 1)
+        Assert.Equal(word.Top, CDbl(coords(1)), 0)
+    End Sub
+
+    Private Shared Function PdfWord(ByVal strPDF As String, ByVal strWord As String) As UglyToad.PdfPig.Core.PdfRectangle
+        Using doc = UglyToad.PdfPig.PdfDocument.Open(strPDF)
+            Return doc.GetPage(1).GetWords().First(Function(w) w.Text = strWord).BoundingBox
+        End Using
+    End Function
+
+End Class
+
 Public Class DataTests
 
     <Fact>
