@@ -122,14 +122,15 @@ Partial Public Class AcroJSObject
             Doc.Info.Creator = value
         End Set
     End Property
-    Public ReadOnly Property CreationDate() As Date
+    ' The dates as the file holds them; an absent date is empty.
+    Public ReadOnly Property CreationDate() As Object
         Get
-            Return Doc.Info.CreationDate
+            Return m_doc.FileDate("/CreationDate")
         End Get
     End Property
-    Public ReadOnly Property ModDate() As Date
+    Public ReadOnly Property ModDate() As Object
         Get
-            Return Doc.Info.ModificationDate
+            Return m_doc.FileDate("/ModDate")
         End Get
     End Property
     Public ReadOnly Property Producer() As String
@@ -185,6 +186,42 @@ Partial Public Class AcroJSObject
             Doc.Pages(i).Rotate = nRotate
         Next
     End Sub
+    ' The page's box as left, top, right, bottom in points; the boxes here are all the media box.
+    Public Function getPageBox(Optional ByVal cBox As String = "Crop", Optional ByVal nPage As Integer = 0) As Object
+        Dim p = Doc.Pages(nPage)
+        Return New Object() {0.0, p.Height.Point, p.Width.Point, 0.0}
+    End Function
+    ' A blank page of the size given, after the first nPage pages.
+    Public Sub newPage(Optional ByVal nPage As Integer = -1, Optional ByVal nWidth As Double = 612, Optional ByVal nHeight As Double = 792)
+        m_doc.Changed()
+        Dim p = Doc.InsertPage(If(nPage < 0 OrElse nPage > Doc.PageCount, Doc.PageCount, nPage))
+        p.Width = XUnit.FromPoint(nWidth)
+        p.Height = XUnit.FromPoint(nHeight)
+    End Sub
+    ' Prints pages nStart..nEnd (from 0) as the viewer's PrintPagesSilent does.
+    Public Sub print(Optional ByVal bUI As Boolean = True, Optional ByVal nStart As Integer = 0, Optional ByVal nEnd As Integer = -1, Optional ByVal bSilent As Boolean = False,
+                     Optional ByVal bShrinkToFit As Boolean = False, Optional ByVal bPrintAsImage As Boolean = False, Optional ByVal bReverse As Boolean = False, Optional ByVal bAnnotations As Boolean = True)
+        m_doc.Print(nStart, If(nEnd < 0, Doc.PageCount - 1, nEnd))
+    End Sub
+    ' Words that are web addresses become links to them; returns how many.
+    Public Function addWebLinks(Optional ByVal nStart As Integer = 0, Optional ByVal nEnd As Integer = -1) As Integer
+        Dim count = 0
+        For i As Integer = nStart To If(nEnd < 0, Doc.PageCount - 1, nEnd)
+            For Each w In m_doc.PageWords(i).Where(Function(x) Regex.IsMatch(x.Text, "^(https?://|www\.)\S+", RegexOptions.IgnoreCase))
+                Dim address = w.Text.TrimEnd(".,;:!?)".ToCharArray())
+                Dim link As New PdfSharp.Pdf.Annotations.PdfTextAnnotation
+                link.Elements.SetName("/Subtype", "/Link")
+                link.Elements("/Rect") = New PdfArray(Doc, New PdfReal(w.BoundingBox.Left), New PdfReal(w.BoundingBox.Bottom), New PdfReal(w.BoundingBox.Right), New PdfReal(w.BoundingBox.Top))
+                Dim action As New PdfDictionary(Doc)
+                action.Elements.SetName("/S", "/URI")
+                action.Elements.SetString("/URI", If(address.Contains("://"), address, "http://" & address))
+                link.Elements("/A") = action
+                Doc.Pages(i).Annotations.Add(link)
+                count += 1
+            Next
+        Next
+        Return count
+    End Function
     Public Function GetPageRotation(ByVal nPage As Integer) As Integer
         Return Doc.Pages(nPage).Rotate
     End Function
@@ -222,8 +259,15 @@ Partial Public Class AcroJSObject
         Dim form = XPdfForm.FromFile(cDIPath)
         form.PageIndex = nSourcePage
         Dim scale = If(nScale > 0, nScale, 1)
+        ' The opacity is set in the graphics state by painting an invisible point with it, and the
+        ' page drawn next keeps it.
+        Dim alpha = CInt(255 * nOpacity)
         Stamp(nStart, nEnd, bOnTop, nHorizAlign, nVertAlign, nHorizValue, nVertValue, nRotation,
-              Function(g) New XSize(form.PointWidth * scale, form.PointHeight * scale), Sub(g, x, y) g.DrawImage(form, x, y, form.PointWidth * scale, form.PointHeight * scale))
+              Function(g) New XSize(form.PointWidth * scale, form.PointHeight * scale),
+              Sub(g, x, y)
+                  g.DrawRectangle(New XPen(XColor.FromArgb(alpha, 0, 0, 0), 0.001), New XSolidBrush(XColor.FromArgb(alpha, 0, 0, 0)), x, y, 0.001, 0.001)
+                  g.DrawImage(form, x, y, form.PointWidth * scale, form.PointHeight * scale)
+              End Sub)
     End Sub
 
     Private Sub Stamp(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal bOnTop As Boolean, ByVal nHorizAlign As Integer, ByVal nVertAlign As Integer,
@@ -529,9 +573,18 @@ Public Class AcroJSAnnot
         Return New PdfArray(Doc.Document, values.Cast(Of Object)().Skip(skip).Select(Function(v) CType(New PdfReal(CDbl(v)), PdfItem)).ToArray())
     End Function
 
+    ' An annotation as the file holds it: its rectangle, point (top left), colour, icon and quads
+    ' (one 8-number list a quad) come back as they were set.
     Friend Shared Function FromPdf(ByVal doc As AcroPDDoc, ByVal nPage As Integer, ByVal a As PdfSharp.Pdf.Annotations.PdfAnnotation) As AcroJSAnnot
+        Dim values = Function(key As String) a.Elements.GetArray(key)?.Elements.Select(Function(v) CObj(If(TypeOf v Is PdfInteger, CType(v, PdfInteger).Value, CType(v, PdfReal).Value))).ToArray()
+        Dim rect = values("/Rect"), color = values("/C"), quads = values("/QuadPoints")
+        Dim icon = a.Elements.GetName("/Name")
         Return New AcroJSAnnot With {.Doc = doc, .m_written = a, .m_page = nPage, .page = nPage,
             .Type = a.Elements.GetName("/Subtype").TrimStart("/"c), .contents = a.Elements.GetString("/Contents"),
-            .author = a.Elements.GetString("/T"), .Subject = a.Elements.GetString("/Subj"), .Name = a.Elements.GetString("/NM")}
+            .author = a.Elements.GetString("/T"), .Subject = a.Elements.GetString("/Subj"), .Name = a.Elements.GetString("/NM"),
+            .Rect = rect, .Point = If(rect Is Nothing, Nothing, New Object() {rect(0), rect(3)}),
+            .StrokeColor = If(color Is Nothing, Nothing, New Object() {If(color.Length = 1, "G", "RGB")}.Concat(color).ToArray()),
+            .NoteIcon = If(icon = "", Nothing, icon.TrimStart("/"c)),
+            .quads = If(quads Is Nothing, Nothing, Enumerable.Range(0, quads.Length \ 8).Select(Function(q) CObj(quads.Skip(q * 8).Take(8).ToArray())).ToArray())}
     End Function
 End Class

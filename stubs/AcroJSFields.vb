@@ -38,19 +38,30 @@ Partial Public Class AcroJSObject
     End Sub
 
     ' A field of the type text, button, checkbox, radiobutton, combobox, listbox or signature
-    ' on page nPageNum in the rectangle oCoords (left, top, right, bottom in points).
+    ' on page nPageNum in the rectangle oCoords (left, top, right, bottom in points). The field
+    ' holds its widgets as kids; a name that exists gets one more widget (as a radio group does).
     Public Function addField(ByVal cName As String, ByVal cFieldType As String, ByVal nPageNum As Integer, ByVal oCoords As Object) As Object
+        Dim field = CType(GetField(cName), AcroJSField)
+        If field Is Nothing Then
+            Dim d As New PdfDictionary(Doc)
+            Doc.Internals.AddObject(d)
+            Dim kind = LCase(cFieldType)
+            d.Elements.SetName("/FT", If(kind = "text", "/Tx", If(kind.StartsWith("combo") OrElse kind.StartsWith("list"), "/Ch", If(kind = "signature", "/Sig", "/Btn"))))
+            If kind = "radiobutton" Then d.Elements.SetInteger("/Ff", 1 << 15)
+            If kind = "button" Then d.Elements.SetInteger("/Ff", 1 << 16)
+            If kind.StartsWith("combo") Then d.Elements.SetInteger("/Ff", 1 << 17)
+            d.Elements.SetString("/T", cName)
+            d.Elements("/Kids") = New PdfArray(Doc)
+            FieldList().Elements.Add(d.Reference)
+            field = New AcroJSField(d, cName)
+        End If
         Dim widget As New PdfSharp.Pdf.Annotations.PdfTextAnnotation
         widget.Elements.SetName("/Subtype", "/Widget")
-        Dim kind = LCase(cFieldType)
-        widget.Elements.SetName("/FT", If(kind = "text", "/Tx", If(kind.StartsWith("combo") OrElse kind.StartsWith("list"), "/Ch", If(kind = "signature", "/Sig", "/Btn"))))
-        If kind = "radiobutton" Then widget.Elements.SetInteger("/Ff", 1 << 15)
-        If kind = "button" Then widget.Elements.SetInteger("/Ff", 1 << 16)
-        widget.Elements.SetString("/T", cName)
+        widget.Elements("/Parent") = field.Dictionary.Reference
         widget.Elements("/Rect") = New PdfArray(Doc, CType(oCoords, Array).Cast(Of Object)().Select(Function(v) CType(New PdfReal(CDbl(v)), PdfItem)).ToArray())
         Doc.Pages(nPageNum).Annotations.Add(widget)
-        FieldList().Elements.Add(widget.Reference)
-        Return New AcroJSField(widget, cName)
+        field.Dictionary.Elements.GetArray("/Kids").Elements.Add(widget.Reference)
+        Return field
     End Function
 
     Public Function GetField(ByVal cName As String) As Object
@@ -70,7 +81,11 @@ Partial Public Class AcroJSObject
         FieldList().Elements.Remove(If(f.Dictionary.Reference, CType(f.Dictionary, PdfItem)))
         For Each p As PdfPage In Doc.Pages
             Dim annots = p.Elements.GetArray("/Annots")
-            If annots IsNot Nothing Then annots.Elements.Remove(f.Dictionary.Reference)
+            If annots Is Nothing Then Continue For
+            annots.Elements.Remove(f.Dictionary.Reference)
+            For Each w In f.Widgets()
+                annots.Elements.Remove(w.Reference)
+            Next
         Next
     End Sub
     ' Every field, or those named, goes back to its default value.
@@ -128,14 +143,63 @@ Public Class AcroJSField
             Return m_name
         End Get
     End Property
+    ' A check box or radio button (a button that is not a push button) holds its value as a name,
+    ' and the widget whose export value it is shows checked (/AS); the others show /Off.
+    Private ReadOnly Property IsCheckable() As Boolean
+        Get
+            Return Dictionary.Elements.GetName("/FT") = "/Btn" AndAlso (Dictionary.Elements.GetInteger("/Ff") And (1 << 16)) = 0
+        End Get
+    End Property
     Public Property Value() As Object
         Get
+            If IsCheckable Then Return Dictionary.Elements.GetName("/V").TrimStart("/"c)
             Return Dictionary.Elements.GetString("/V")
         End Get
         Set(ByVal v As Object)
-            If v Is Nothing Then Dictionary.Elements.Remove("/V") Else Dictionary.Elements.SetString("/V", CStr(v))
+            If v Is Nothing Then
+                Dictionary.Elements.Remove("/V")
+            ElseIf IsCheckable Then
+                Dictionary.Elements.SetName("/V", "/" & CStr(v))
+                Dim widgets = Me.Widgets()
+                For i As Integer = 0 To widgets.Count - 1
+                    Dim export = ExportValue(i)
+                    widgets(i).Elements.SetName("/AS", If(export = CStr(v), "/" & export, "/Off"))
+                    widgets(i).Elements("/AP") = New PdfDictionary()
+                    CType(widgets(i).Elements("/AP"), PdfDictionary).Elements("/N") = New PdfDictionary()
+                    CType(CType(widgets(i).Elements("/AP"), PdfDictionary).Elements("/N"), PdfDictionary).Elements("/" & export) = New PdfDictionary()
+                Next
+            Else
+                Dictionary.Elements.SetString("/V", CStr(v))
+            End If
         End Set
     End Property
+    ' The widgets of the field: its kids, or the field itself where it is its own widget.
+    Friend Function Widgets() As List(Of PdfDictionary)
+        Dim kids = Dictionary.Elements.GetArray("/Kids")
+        If kids Is Nothing Then Return New List(Of PdfDictionary) From {Dictionary}
+        Return kids.Elements.Select(Function(k) CType(If(TryCast(k, PdfReference)?.Value, k), PdfDictionary)).ToList()
+    End Function
+    ' The export values of a check box's or radio button's widgets, kept in the field's /Opt.
+    Public Property ExportValues() As Object
+        Get
+            Return Items().ToArray()
+        End Get
+        Set(ByVal v As Object)
+            Dictionary.Elements("/Opt") = New PdfArray(Dictionary.Owner, CType(v, Array).Cast(Of Object)().Select(Function(i) CType(New PdfString(CStr(i)), PdfItem)).ToArray())
+        End Set
+    End Property
+    Private Function ExportValue(ByVal nWidget As Integer) As String
+        Dim values = Items()
+        Return If(nWidget < values.Count, values(nWidget), If(Widgets().Count = 1, "Yes", CStr(nWidget)))
+    End Function
+    ' Checks or unchecks the widget nWidget.
+    Public Sub checkThisBox(ByVal nWidget As Integer, Optional ByVal bCheckIt As Boolean = True)
+        If bCheckIt Then
+            Value = ExportValue(nWidget)
+        ElseIf CStr(Value) = ExportValue(nWidget) Then
+            Value = "Off"
+        End If
+    End Sub
     Public Property DefaultValue() As String
         Get
             Return Dictionary.Elements.GetString("/DV")
@@ -168,9 +232,8 @@ Public Class AcroJSField
     Public Delay, Comb, DoNotSpellCheck, FileSelect, MultiLine, Password, RadiosInUnison, CommitOnSelChange, Editable, MultipleSelection, ButtonFitBounds As Boolean
     Public Alignment, BorderStyle, SubmitName, TextFont, UserName, Style, Highlight As String
     Public CharLimit, CalcOrderIndex, Display, LineWidth, TextSize, Rotation, ButtonAlignX, ButtonAlignY, buttonPosition As Integer
-    Public FillColor, StrokeColor, TextColor, ExportValues As Object
+    Public FillColor, StrokeColor, TextColor As Object
     Private ReadOnly m_actions As New Dictionary(Of String, String)
-    Private ReadOnly m_items As New List(Of String)
 
     Public Sub setAction(ByVal cTrigger As String, ByVal cScript As String)
         m_actions(cTrigger) = cScript
@@ -179,9 +242,38 @@ Public Class AcroJSField
         Dictionary.Elements.SetValue("/MK", New PdfDictionary())
         Dictionary.Elements.GetDictionary("/MK").Elements.SetString("/CA", cCaption)
     End Sub
-    ' Items of a list or combo box, kept in the field's options.
+    ' Items of a list or combo box, kept in the field's options (/Opt): a name, or an
+    ' [export value, name] pair.
+    Private Function Options() As PdfArray
+        If Dictionary.Elements.GetArray("/Opt") Is Nothing Then Dictionary.Elements("/Opt") = New PdfArray(Dictionary.Owner)
+        Return Dictionary.Elements.GetArray("/Opt")
+    End Function
+    Private Function Items() As List(Of String)
+        Dim opt = Dictionary.Elements.GetArray("/Opt")
+        If opt Is Nothing Then Return New List(Of String)
+        Return opt.Elements.Select(Function(i) If(TypeOf i Is PdfArray, CType(i, PdfArray).Elements.GetString(0), CType(i, PdfString).Value)).ToList()
+    End Function
+    Private Function Item(ByVal cName As String, ByVal cExport As String) As PdfItem
+        If String.IsNullOrEmpty(cExport) Then Return New PdfString(cName)
+        Return New PdfArray(Dictionary.Owner, New PdfString(cExport), New PdfString(cName))
+    End Function
     Public Sub insertItemAt(ByVal cName As String, Optional ByVal cExport As String = Nothing, Optional ByVal nIdx As Integer = -1)
-        m_items.Insert(If(nIdx < 0 OrElse nIdx > m_items.Count, m_items.Count, nIdx), cName)
-        Dictionary.Elements("/Opt") = New PdfArray(Dictionary.Owner, m_items.Select(Function(i) CType(New PdfString(i), PdfItem)).ToArray())
+        Dim opt = Options()
+        opt.Elements.Insert(If(nIdx < 0 OrElse nIdx > opt.Elements.Count, opt.Elements.Count, nIdx), Item(cName, cExport))
+    End Sub
+    Public ReadOnly Property numItems() As Integer
+        Get
+            Return Options().Elements.Count
+        End Get
+    End Property
+    Public Sub clearItems()
+        Dictionary.Elements.Remove("/Opt")
+    End Sub
+    ' Each item is a name, or an array of the name and its export value.
+    Public Sub setItems(ByVal oArray As Object)
+        clearItems()
+        For Each i In CType(oArray, Array)
+            If TypeOf i Is Array Then insertItemAt(CStr(CType(i, Array).GetValue(0)), CStr(CType(i, Array).GetValue(1))) Else insertItemAt(CStr(i))
+        Next
     End Sub
 End Class

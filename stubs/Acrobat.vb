@@ -147,15 +147,9 @@ Public Class AcroAVDoc
     Public Function PrintPages(ByVal nFirstPage As Integer, ByVal nLastPage As Integer, ByVal nPSLevel As Integer, ByVal bBinaryOk As Integer, ByVal bShrinkToFit As Integer) As Boolean
         Return PrintPagesSilent(nFirstPage, nLastPage, nPSLevel, bBinaryOk, bShrinkToFit)
     End Function
-    ' There is no printer here: the pages' text is spooled as PostScript to <temp>/<name>.print.ps.
     Public Function PrintPagesSilent(ByVal nFirstPage As Integer, ByVal nLastPage As Integer, ByVal nPSLevel As Integer, ByVal bBinaryOk As Integer, ByVal bShrinkToFit As Integer) As Boolean
         If Not IsValid() Then Return False
-        Dim pages = PDDoc.PageTexts()
-        Dim lines As New List(Of String)
-        For i As Integer = Math.Max(nFirstPage, 0) To Math.Min(nLastPage, pages.Count - 1)
-            lines.AddRange(pages(i).Split(ControlChars.Lf))
-        Next
-        PostScript.WriteText(Path.Combine(Path.GetTempPath(), Path.GetFileNameWithoutExtension(PDDoc.FileName) & ".print.ps"), Path.GetFileName(PDDoc.FileName), lines)
+        PDDoc.Print(nFirstPage, nLastPage)
         Return True
     End Function
 End Class
@@ -213,6 +207,7 @@ Public Class AcroPDDoc
                 Return True
             End If
             Document = PdfReader.Open(strFile, strPassword, PdfDocumentOpenMode.Modify)
+            KeepFileIdentity()
             FileName = strFile
             CurrentPage = 0
             Return True
@@ -257,13 +252,23 @@ Public Class AcroPDDoc
         m_flags = nFlags
         Return True
     End Function
-    ' The two parts of the file identifier (the trailer's /ID): made once, and made anew on each change.
+    ' The two parts of the file identifier (the trailer's /ID) and the document's dates, in hex and
+    ' as the file held them when it was opened (empty where it held none).
+    Private m_ids As String() = {"", ""}
+    Private m_dates As New Dictionary(Of String, Object) From {{"/CreationDate", Nothing}, {"/ModDate", Nothing}}
     Public Function GetPermanentID() As String
-        Return Document.Internals.FirstDocumentID
+        Return m_ids(0)
     End Function
     Public Function GetInstanceID() As String
-        Return Document.Internals.SecondDocumentID
+        Return m_ids(1)
     End Function
+    Friend Function FileDate(ByVal strKey As String) As Object
+        Return m_dates(strKey)
+    End Function
+    Private Sub KeepFileIdentity()
+        m_ids = {Document.Internals.FirstDocumentID, Document.Internals.SecondDocumentID}.Select(Function(id) String.Concat(If(id, "").Select(Function(c As Char) (AscW(c) And &HFF).ToString("X2")))).ToArray()
+        m_dates = {"/CreationDate", "/ModDate"}.ToDictionary(Function(k) k, Function(k) If(Document.Info.Elements.ContainsKey(k), CObj(Document.Info.Elements.GetDateTime(k, Date.MinValue)), Nothing))
+    End Sub
     Public Function GetPageMode() As Integer
         Select Case Document.PageMode
             Case PdfPageMode.UseThumbs : Return 2
@@ -364,6 +369,17 @@ Public Class AcroPDDoc
         Return Enumerable.Range(0, GetNumPages()).Select(Function(i) PageWords(i).GroupBy(Function(w) Math.Round(w.BoundingBox.Bottom)).OrderByDescending(Function(g) g.Key) _
             .Select(Function(g) String.Join(" ", g.OrderBy(Function(w) w.BoundingBox.Left).Select(Function(w) w.Text))).ToList()).ToList()
     End Function
+    ' There is no printer here: the pages' lines are spooled as PostScript, a page to each printed
+    ' page, to <temp>/<name>.print.ps.
+    Friend Sub Print(ByVal nFirstPage As Integer, ByVal nLastPage As Integer)
+        Dim pages = PageLines()
+        Dim lines As New List(Of String)
+        For i As Integer = Math.Max(nFirstPage, 0) To Math.Min(nLastPage, pages.Count - 1)
+            lines.AddRange(pages(i).Concat(Enumerable.Repeat("", Math.Max(0, PostScript.LinesPerPage - pages(i).Count))))
+        Next
+        Dim name = FileName.Split("/"c, "\"c).Last()
+        PostScript.WriteText(Path.Combine(Path.GetTempPath(), Path.GetFileNameWithoutExtension(name) & ".print.ps"), name, lines)
+    End Sub
     Friend Function PageTexts() As List(Of String)
         Return Enumerable.Range(0, GetNumPages()).Select(Function(i) String.Join(vbLf, PageWords(i).Select(Function(w) w.Text))).ToList()
     End Function
