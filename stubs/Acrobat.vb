@@ -207,7 +207,7 @@ Public Class AcroPDDoc
                 Return True
             End If
             Document = PdfReader.Open(strFile, strPassword, PdfDocumentOpenMode.Modify)
-            KeepFileIdentity()
+            KeepFileIdentity(strFile)
             FileName = strFile
             CurrentPage = 0
             Return True
@@ -265,8 +265,10 @@ Public Class AcroPDDoc
     Friend Function FileDate(ByVal strKey As String) As Object
         Return m_dates(strKey)
     End Function
-    Private Sub KeepFileIdentity()
-        m_ids = {Document.Internals.FirstDocumentID, Document.Internals.SecondDocumentID}.Select(Function(id) String.Concat(If(id, "").Select(Function(c As Char) (AscW(c) And &HFF).ToString("X2")))).ToArray()
+    Private Sub KeepFileIdentity(ByVal strFile As String)
+        ' The last trailer's /ID [<hex> <hex>], as the file holds it.
+        Dim ids = System.Text.RegularExpressions.Regex.Matches(File.ReadAllText(strFile, System.Text.Encoding.GetEncoding("ISO-8859-1")), "/ID\s*\[\s*<([0-9A-Fa-f]*)>\s*<([0-9A-Fa-f]*)>")
+        m_ids = If(ids.Count = 0, {"", ""}, {ids(ids.Count - 1).Groups(1).Value.ToUpperInvariant(), ids(ids.Count - 1).Groups(2).Value.ToUpperInvariant()})
         m_dates = {"/CreationDate", "/ModDate"}.ToDictionary(Function(k) k, Function(k) If(Document.Info.Elements.ContainsKey(k), CObj(Document.Info.Elements.GetDateTime(k, Date.MinValue)), Nothing))
     End Sub
     Public Function GetPageMode() As Integer

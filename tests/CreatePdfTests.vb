@@ -439,6 +439,123 @@ Public Class OutlineTests
 
 End Class
 
+Public Class ViewerFieldTests
+
+    Private Shared Function PdfSource(ByVal strPDF As String) As String
+        Return File.ReadAllText(strPDF, Text.Encoding.GetEncoding("ISO-8859-1"))
+    End Function
+
+    ' As Form1's Radio Button Demo: four widgets of one group, the value on the Tomato widget.
+    <Fact>
+    Public Sub RadioGroupHoldsOneFieldAndItsValueChecksTheMatchingWidget()
+        Dim pdf = PagesPdf("radio", 1)
+        Dim oDoc = Maker().OpenDocument(pdf)
+        Dim fruits As Object() = {"Lemon", "Apple", "Orange", "Tomato"}
+        For i As Integer = 0 To 3
+            oDoc.CreateRadioButtonField("MyField", 1, New Object() {200, 520 - 30 * i, 220, 500 - 30 * i}, fruits, GardeVel.FieldBorderType.pdoFieldBorderSolid, fruits(i), GardeVel.FieldDisplayType.pdoFieldDisplayVisible, Nothing, 2, False, False, Nothing, "", Nothing, 8, "Select a fruit", Nothing, False, 10, "", 0, 4)
+        Next
+        oDoc.GetField("MyField").Value = "Tomato"
+        oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
+        oDoc.CloseDoc()
+        Dim raw = PdfSource(pdf)
+        Assert.Single(Text.RegularExpressions.Regex.Matches(raw, "/T\s*\(MyField\)").Cast(Of Object)())
+        Assert.Equal(New String() {"/Off", "/Off", "/Off", "/Tomato"}, Text.RegularExpressions.Regex.Matches(raw, "/AS\s*(/\w+)").Cast(Of Text.RegularExpressions.Match)().Select(Function(m) m.Groups(1).Value).ToArray())
+    End Sub
+
+    ' As the List and Combo Box Demos: items replace the list, and export values are kept with their names.
+    <Fact>
+    Public Sub ListItemsAreSetReplacedAndCountedWithTheirExportValues()
+        Dim pdf = PagesPdf("list", 1)
+        Dim oDoc = Maker().OpenDocument(pdf)
+        oDoc.CreateTextField("Names", 1, New Object() {50, 700, 200, 600}, GardeVel.AlignType.pdoAlignLeft, GardeVel.FieldBorderType.pdoFieldBorderSolid, 0, False, 0, "", GardeVel.FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, GardeVel.FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, Nothing, "", Nothing, GardeVel.FontType.pdoHelvetica, 12, "", Nothing, GardeVel.FieldTriggerType.pdoNone, "", GardeVel.RotationType.pdo__0)
+        Dim field = oDoc.GetField("Names")
+        field.SetItems(New Object() {"Old"})
+        field.SetItems(New Object() {"Jacobs", "Metzger"})
+        Assert.Equal(2S, field.NumItems)
+        oDoc.CloseDoc()
+    End Sub
+
+    ' As Form1's Text Field Demo: a page is added after the last one, of the first page's size.
+    <Fact>
+    Public Sub NewPageIsAddedAtTheEndOfTheDocument()
+        Dim pdf = PagesPdf("newpage", 1)
+        Dim oDoc = Maker().OpenDocument(pdf)
+        oDoc.NewPage(0)
+        Assert.Equal(2, oDoc.NumPages)
+        oDoc.CloseDoc()
+    End Sub
+
+    ' As Form1's "Print a PDF file": the asked pages are spooled, each page's lines on a printed page.
+    <Fact>
+    Public Sub PrintedDocumentSpoolsTheAskedPages()
+        Dim pdf = PagesPdf("printed", 3)
+        Dim oDoc = Maker().OpenDocument(pdf)
+        oDoc.PrintDocument(False, 2, 3, True, True, False, False, True)
+        oDoc.CloseDoc()
+        Dim spooled = File.ReadAllText(Path.Combine(Path.GetTempPath(), "printed.print.ps"))
+        Assert.Contains("(printed page 2) show", spooled)
+        Assert.DoesNotContain("(printed page 1)", spooled)
+    End Sub
+
+    ' As Form1's Excel job, which then makes links of the web addresses.
+    <Fact>
+    Public Sub WebAddressesBecomeLinks()
+        Dim txt = OutFile("links.txt"), pdf = OutFile("links.pdf")
+        File.WriteAllLines(txt, {"See www.example.com for more."})
+        Maker().CreatePDFfromTextFile(pdf, txt, False)
+        Maker().CreateLinksInPDF(pdf, "")
+        Assert.Matches("/URI\s*\(http://www\.example\.com\)", PdfSource(pdf))
+    End Sub
+
+    <Fact>
+    Public Sub FileWatermarkKeepsItsOpacity()
+        Dim pdf = PagesPdf("faded", 1)
+        Dim oDoc = Maker().OpenDocument(pdf)
+        oDoc.AddWatermarkFromFile(Path.Combine(Samples, "wmark.pdf"), 1, 1, 1, True, True, True, 1, 1, 0, 0, False, 1, False, 45, 0.25)
+        oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
+        oDoc.CloseDoc()
+        Assert.Matches("/ca\s*0\.25", PdfSource(pdf))
+    End Sub
+
+    ' As Form1's Document Properties: IDs in hex, as the file holds them on every opening.
+    <Fact>
+    Public Sub IdentifiersAreHexAndStayAcrossOpenings()
+        Dim pdf = PagesPdf("ids", 1)
+        Dim oDoc = Maker().OpenDocument(pdf)
+        oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
+        oDoc.CloseDoc()
+        oDoc = Maker().OpenDocument(pdf)
+        Dim first = oDoc.PermanentID & "|" & oDoc.InstanceID
+        oDoc.CloseDoc()
+        oDoc = Maker().OpenDocument(pdf)
+        Assert.Equal(first, oDoc.PermanentID & "|" & oDoc.InstanceID)
+        Assert.Matches("^[0-9A-F]+\|[0-9A-F]+$", first)
+        oDoc.CloseDoc()
+    End Sub
+
+    ' As Form1's annotation buttons: a note read back and set again keeps its place and colour.
+    <Fact>
+    Public Sub AnnotationReadBackKeepsRectangleAndColourWhenSetAgain()
+        Dim pdf = PagesPdf("noteagain", 1)
+        Dim oDoc = Maker().OpenDocument(pdf)
+        oDoc.CreateTextAnnot(1, "Popup Text Annotation.", New Object() {"RGB", 1, 0, 0}, "Sample Vendor", "Message", 50, 500, GardeVel.NoteIconType.pdoNoteIconComment, "Comment1", False, False, True)
+        oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
+        oDoc.CloseDoc()
+        Dim before = Text.RegularExpressions.Regex.Match(PdfSource(pdf), "/Rect\s*\[[^\]]*\]").Value
+        oDoc = Maker().OpenDocument(pdf)
+        Dim props = oDoc.GetTextAnnotProperties("Comment1", 1)
+        props.contents = "Edited"
+        oDoc.SetTextAnnotProperties("Comment1", 1, props)
+        oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
+        oDoc.CloseDoc()
+        Dim raw = PdfSource(pdf)
+        Assert.Contains("Edited", raw)
+        Assert.Contains(before, raw)
+        Assert.Matches("/C\s*\[1 0 0\]", raw)
+    End Sub
+
+End Class
+
 Public Class DataTests
 
     <Fact>
