@@ -164,9 +164,11 @@ Public Class AcroJSField
                 For i As Integer = 0 To widgets.Count - 1
                     Dim export = ExportValue(i)
                     widgets(i).Elements.SetName("/AS", If(export = CStr(v), "/" & export, "/Off"))
-                    widgets(i).Elements("/AP") = New PdfDictionary()
-                    CType(widgets(i).Elements("/AP"), PdfDictionary).Elements("/N") = New PdfDictionary()
-                    CType(CType(widgets(i).Elements("/AP"), PdfDictionary).Elements("/N"), PdfDictionary).Elements("/" & export) = New PdfDictionary()
+                    ' The widget's appearance names its export value as its "on" state.
+                    Dim normal As New PdfDictionary(), appearance As New PdfDictionary()
+                    normal.Elements("/" & export) = New PdfDictionary()
+                    appearance.Elements("/N") = normal
+                    widgets(i).Elements("/AP") = appearance
                 Next
             Else
                 Dictionary.Elements.SetString("/V", CStr(v))

@@ -72,9 +72,8 @@ Public Class AcroApp
                     text = web.DownloadString(address)
                 End Using
                 text = Net.WebUtility.HtmlDecode(System.Text.RegularExpressions.Regex.Replace(System.Text.RegularExpressions.Regex.Replace(text, "<(script|style)[\s\S]*?</\1>", "", System.Text.RegularExpressions.RegexOptions.IgnoreCase), "<[^>]*>", ""))
-                Dim ps = Path.GetTempFileName(), pdf = ps & ".pdf"
-                PostScript.WriteText(ps, address, text.Split({vbCrLf, vbLf}, StringSplitOptions.None).Select(Function(l) l.Trim()).Where(Function(l) l <> "").ToList())
-                Call New PdfDistiller().FileToPDF(ps, pdf, "")
+                Dim pdf = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".pdf")
+                PdfDistiller.TextToPDF(pdf, address, text.Split({vbCrLf, vbLf}, StringSplitOptions.None).Select(Function(l) l.Trim()).Where(Function(l) l <> "").ToList())
                 Return New AcroAVDoc With {.Title = address}.Open(pdf, "")
             Case Else
                 Return False
@@ -206,8 +205,9 @@ Public Class AcroPDDoc
                 CurrentPage = 0
                 Return True
             End If
-            Document = PdfReader.Open(strFile, strPassword, PdfDocumentOpenMode.Modify)
-            KeepFileIdentity(strFile)
+            Dim bytes = File.ReadAllBytes(strFile)
+            Document = PdfReader.Open(New MemoryStream(bytes), strPassword, PdfDocumentOpenMode.Modify)
+            KeepFileIdentity(bytes)
             FileName = strFile
             CurrentPage = 0
             Return True
@@ -265,9 +265,9 @@ Public Class AcroPDDoc
     Friend Function FileDate(ByVal strKey As String) As Object
         Return m_dates(strKey)
     End Function
-    Private Sub KeepFileIdentity(ByVal strFile As String)
+    Private Sub KeepFileIdentity(ByVal bytes As Byte())
         ' The last trailer's /ID [<hex> <hex>], as the file holds it.
-        Dim ids = System.Text.RegularExpressions.Regex.Matches(File.ReadAllText(strFile, System.Text.Encoding.GetEncoding("ISO-8859-1")), "/ID\s*\[\s*<([0-9A-Fa-f]*)>\s*<([0-9A-Fa-f]*)>")
+        Dim ids = System.Text.RegularExpressions.Regex.Matches(System.Text.Encoding.GetEncoding("ISO-8859-1").GetString(bytes), "/ID\s*\[\s*<([0-9A-Fa-f]*)>\s*<([0-9A-Fa-f]*)>")
         m_ids = If(ids.Count = 0, {"", ""}, {ids(ids.Count - 1).Groups(1).Value.ToUpperInvariant(), ids(ids.Count - 1).Groups(2).Value.ToUpperInvariant()})
         m_dates = {"/CreationDate", "/ModDate"}.ToDictionary(Function(k) k, Function(k) If(Document.Info.Elements.ContainsKey(k), CObj(Document.Info.Elements.GetDateTime(k, Date.MinValue)), Nothing))
     End Sub

@@ -28,6 +28,14 @@ Public Class PdfDistiller
         File.WriteAllBytes(strOutputPDF, builder.Build())
         Return 1
     End Function
+
+    ' Prints the lines to a temporary PostScript file and distills it into strOutputPDF.
+    Friend Shared Sub TextToPDF(ByVal strOutputPDF As String, ByVal strTitle As String, ByVal lines As IList(Of String))
+        Dim ps = Path.GetTempFileName()
+        PostScript.WriteText(ps, strTitle, lines)
+        Call New PdfDistiller().FileToPDF(ps, strOutputPDF, "")
+        File.Delete(ps)
+    End Sub
 End Class
 
 <ProgId("PdfDistiller.PdfDistiller6")>

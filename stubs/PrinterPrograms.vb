@@ -21,10 +21,7 @@ Public Class PrintedDocument
 
     Friend Shared Sub Spool(ByVal strPrinter As String, ByVal strTitle As String, ByVal lines As IList(Of String))
         If strPrinter = "" OrElse strPrinter = "Adobe PDF" OrElse strPrinter = "Acrobat Distiller" Then
-            Dim ps = Path.GetTempFileName()
-            PostScript.WriteText(ps, strTitle, lines)
-            Call New PdfDistiller().FileToPDF(ps, Dialogs.Answer("save pdf file as")(1), "")
-            File.Delete(ps)
+            PdfDistiller.TextToPDF(Dialogs.Answer("save pdf file as")(1), strTitle, lines)
         Else
             PostScript.WriteText(Dialogs.Answer("print to file")(1), strTitle, lines)
         End If
@@ -145,16 +142,14 @@ End Class
 
 <ProgId("AdobePDFMakerX.Word")>
 Public Class PDFMakerWord
-    ' Converts the Word document (printed to PostScript by the Word stand-in, distilled to
-    ' <temp>/pdfmaker/<name>.pdf) and opens the result in the viewer as its active document.
+    ' Converts the Word document (its printed lines, as the Word stand-in prints them, distilled
+    ' to <temp>/pdfmaker/<name>.pdf) and opens the result in the viewer as its active document.
     Public Function LaunchDocument(ByVal strDocument As String, ByVal nOptions As Integer) As Integer
         If Not File.Exists(strDocument) Then Return 1
         Dim folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "pdfmaker")).FullName
         Dim name = Path.GetFileNameWithoutExtension(strDocument.Split("/"c, "\"c).Last())
-        Dim ps = Path.Combine(folder, name & ".ps"), pdf = Path.Combine(folder, name & ".pdf")
-        Dim doc = New WordApplication().Documents.Open(strDocument)
-        doc.PrintOut(Outputfilename:=ps)
-        Call New PdfDistiller().FileToPDF(ps, pdf, "")
+        Dim pdf = Path.Combine(folder, name & ".pdf")
+        PdfDistiller.TextToPDF(pdf, strDocument, New WordApplication().Documents.Open(strDocument).Lines)
         Return If(New AcroAVDoc().Open(pdf, ""), 0, 1)
     End Function
 End Class
