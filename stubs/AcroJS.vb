@@ -303,8 +303,8 @@ Partial Public Class AcroJSObject
         Dim words = m_doc.PageWords(nPage)
         If nWord < 0 OrElse nWord >= words.Count Then Return Nothing
         Dim b = words(nWord).BoundingBox
-        Dim line = words.Where(Function(w) Math.Round(w.BoundingBox.Bottom) = Math.Round(b.Bottom)).ToList()
-        Dim top = line.Max(Function(w) w.BoundingBox.Top), bottom = line.Min(Function(w) w.BoundingBox.Bottom)
+        Dim line = m_doc.LineBounds(nPage, words(nWord))
+        Dim top = line(0), bottom = line(1)
         Return New Object() {New Object() {b.Left, top, b.Right, top, b.Left, bottom, b.Right, bottom}}
     End Function
 

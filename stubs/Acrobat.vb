@@ -355,7 +355,17 @@ Public Class AcroPDDoc
     Private m_words As New Dictionary(Of Integer, List(Of UglyToad.PdfPig.Content.Word))
     Friend Sub Changed()
         m_words.Clear()
+        m_lineBounds.Clear()
     End Sub
+    ' The top and bottom of each line of a page (its words grouped by baseline, as in PageLines),
+    ' kept until the pages change.
+    Private m_lineBounds As New Dictionary(Of Integer, Dictionary(Of Double, Double()))
+    Friend Function LineBounds(ByVal nPage As Integer, ByVal word As UglyToad.PdfPig.Content.Word) As Double()
+        If Not m_lineBounds.ContainsKey(nPage) Then
+            m_lineBounds(nPage) = PageWords(nPage).GroupBy(Function(w) Math.Round(w.BoundingBox.Bottom)).ToDictionary(Function(g) g.Key, Function(g) New Double() {g.Max(Function(w) w.BoundingBox.Top), g.Min(Function(w) w.BoundingBox.Bottom)})
+        End If
+        Return m_lineBounds(nPage)(Math.Round(word.BoundingBox.Bottom))
+    End Function
     Friend Function PageWords(ByVal nPage As Integer) As List(Of UglyToad.PdfPig.Content.Word)
         If m_words.Count = 0 Then
             Using pig = ReadBack()
