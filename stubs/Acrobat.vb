@@ -4,6 +4,7 @@
 Imports System.IO
 Imports System.Linq
 Imports System.Runtime.InteropServices
+Imports System.Text.RegularExpressions
 Imports PdfSharp.Pdf
 Imports PdfSharp.Pdf.IO
 
@@ -43,6 +44,33 @@ Public Class AcroApp
     ' opens (stubs/Dialogs.vb): SaveAs (file, then type by its place in the list), ReduceFileSize
     ' (the version it stays readable by, 0 for 4.0 to 4 for 8.0, then the file to save as) and Open
     ' (file, then password). Other commands are not carried out.
+    ' PDFsharp writes the XMP metadata that it makes at each save uncompressed: here it is
+    ' compressed (zlib), and the cross-reference offsets after it are moved to match.
+    Private Shared Function CompressMetadata(ByVal bytes As Byte()) As Byte()
+        Dim latin = System.Text.Encoding.GetEncoding("ISO-8859-1")
+        Dim text = latin.GetString(bytes)
+        Dim m = Regex.Match(text, "/Type/Metadata/Subtype/XML/Length (\d+)>>\s*stream\n")
+        If Not m.Success Then Return bytes
+        Dim length = CInt(m.Groups(1).Value), start = m.Index + m.Length
+        Dim zipped As New MemoryStream
+        zipped.Write(New Byte() {&H78, &HDA}, 0, 2)
+        Using deflate As New Compression.DeflateStream(zipped, Compression.CompressionLevel.Optimal, True)
+            deflate.Write(bytes, start, length)
+        End Using
+        ' The Adler-32 checksum of the uncompressed data ends a zlib stream.
+        Dim a As Long = 1, b As Long = 0
+        For i As Integer = start To start + length - 1
+            a = (a + bytes(i)) Mod 65521
+            b = (b + a) Mod 65521
+        Next
+        zipped.Write(BitConverter.GetBytes(CUInt(b * 65536 + a)).Reverse().ToArray(), 0, 4)
+        Dim head = latin.GetBytes(m.Value.Replace("/Length " & length, "/Length " & zipped.Length & "/Filter/FlateDecode"))
+        Dim shift = head.Length + zipped.Length - m.Length - length
+        Dim xref = text.LastIndexOf(vbLf & "xref" & vbLf) + 1
+        Dim tail = Regex.Replace(text.Substring(xref), "(?m)^(\d{10})(?= \d{5} n)", Function(e) If(CLng(e.Value) > m.Index, (CLng(e.Value) + shift).ToString("D10"), e.Value))
+        tail = Regex.Replace(tail, "startxref\s*\d+", "startxref" & vbLf & (xref + shift))
+        Return bytes.Take(m.Index).Concat(head).Concat(zipped.ToArray()).Concat(bytes.Skip(start + length).Take(xref - start - length)).Concat(latin.GetBytes(tail)).ToArray()
+    End Function
     Public Function MenuItemExecute(ByVal strMenuItem As String) As Boolean
         Dim active = CType(GetActiveDoc(), AcroAVDoc)
         Select Case strMenuItem
@@ -57,7 +85,14 @@ Public Class AcroApp
                 doc.Options.NoCompression = False
                 doc.Options.CompressContentStreams = True
                 doc.Options.FlateEncodeMode = PdfFlateEncodeMode.BestCompression
-                active.PDDoc.Save(1, Dialogs.Answer("save as", "save as8")(1))
+                ' Streams other than page contents (forms, appearances, fonts) are compressed too;
+                ' PDFsharp drops the objects that nothing references when it saves.
+                For Each o In doc.Internals.GetAllObjects().OfType(Of PdfDictionary)()
+                    If o.Stream IsNot Nothing AndAlso Not o.Stream.IsFiltered() Then o.Stream.Zip()
+                Next
+                Dim target = Dialogs.Answer("save as", "save as8")(1)
+                active.PDDoc.Save(1, target)
+                File.WriteAllBytes(target, CompressMetadata(File.ReadAllBytes(target)))
             Case "Open"
                 Dim strFile = Dialogs.Answer("open")(1)
                 Dim d As New AcroPDDoc
@@ -339,6 +374,8 @@ Public Class AcroPDDoc
     Friend Function Snapshot() As Byte()
         ' A document without bookmarks keeps no outline entry (an empty one is left unwritten).
         If Document.Outlines.Count = 0 Then Document.Internals.Catalog.Elements.Remove("/Outlines")
+        ' PDFsharp makes new metadata at each save; the file's own is let go, so that it is dropped.
+        Document.Internals.Catalog.Elements.Remove("/Metadata")
         Dim ms As New MemoryStream
         Document.Save(ms, False)
         Dim bytes = ms.ToArray()

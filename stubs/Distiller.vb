@@ -20,6 +20,9 @@ Public Class PdfDistiller
         Dim font = builder.AddStandard14Font(Standard14Font.Courier)
         For Each lines In PostScript.ReadPages(strInputPostScript)
             Dim page = builder.AddPage(PageSize.A4)
+            ' PdfPig writes an empty content stream as a broken flate stream, so each page's
+            ' content starts by setting the colour it draws in.
+            page.ResetColor()
             For i As Integer = 0 To lines.Count - 1
                 Dim s As String = New String(Array.ConvertAll(lines(i).ToCharArray(), Function(c) If(c < " "c OrElse c > "~"c, "?"c, c)))
                 If s.Length > 0 Then page.AddText(s, 10, New PdfPoint(36, 800 - 12 * i), font)

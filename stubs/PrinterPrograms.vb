@@ -2,8 +2,8 @@
 ' (Visio.Application), AutoCAD (AutoCAD.Application), Access (Access.Application), the
 ' Crystal Reports runtime (CrystalRuntime.Application) and the PDF maker add-in for Word
 ' (AdobePDFMakerX.Word). Their documents here are text files. Printing to the PDF printer (the
-' names the library gives it, "Adobe PDF" or "Acrobat Distiller"; it is also the default
-' printer here) opens its "Save PDF File As" dialog and writes the answered PDF through the
+' names the library gives it, "Adobe PDF" or "Acrobat Distiller"; it is the default printer
+' until SetDefaultPrinter, in stubs/Management.vb, names another) opens its "Save PDF File As" dialog and writes the answered PDF through the
 ' Distiller stand-in; any other printer prints to file, and its "Print To File" dialog names the
 ' PostScript file. The dialogs take their answers from the helper pdfosend.exe (stubs/Dialogs.vb).
 Imports System.IO
@@ -20,7 +20,8 @@ Public Class PrintedDocument
     End Sub
 
     Friend Shared Sub Spool(ByVal strPrinter As String, ByVal strTitle As String, ByVal lines As IList(Of String))
-        If strPrinter = "" OrElse strPrinter = "Adobe PDF" OrElse strPrinter = "Acrobat Distiller" Then
+        If strPrinter = "" Then strPrinter = System.Management.Printers.DefaultPrinter
+        If strPrinter = "Adobe PDF" OrElse strPrinter = "Acrobat Distiller" Then
             PdfDistiller.TextToPDF(Dialogs.Answer("save pdf file as")(1), strTitle, lines)
         Else
             PostScript.WriteText(Dialogs.Answer("print to file")(1), strTitle, lines)

@@ -65,7 +65,10 @@ Public Class AuthoringTests
     <Fact>
     Public Sub AccessReportsBecomeOnePdfPageEach()
         Dim pdf = OutFile("Report.pdf")
+        Err.Clear()
         Maker().CreatePDFfromMultiAccessReport(pdf, Path.Combine(Samples, "Author.mdb"), New String() {"Authors", "Sales"})
+        ' Form1 reads Err after the call: switching the default printer leaves no error behind.
+        Assert.Equal(0, Err.Number)
         Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
             Assert.Equal(2, doc.NumberOfPages)
             Assert.Contains("Jacobs, Russell", doc.GetPage(2).Text)
@@ -86,6 +89,22 @@ Public Class AuthoringTests
         Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
             Assert.Equal(2, doc.NumberOfPages)
             Assert.Contains("HELLO WORLD", doc.GetPage(2).Text)
+        End Using
+    End Sub
+
+    ' As Form1's Command12: sheet 2's range A1:E131 ends in empty rows, which print as empty pages.
+    <Fact>
+    Public Sub EmptyPrintedPagesAreValidEmptyPages()
+        Dim pdf = OutFile("sheets.pdf")
+        Maker().CreatePDFfromMultiExcel(pdf, Path.Combine(Samples, "sample.xls"), New Short() {1, 2, 3}, New String() {"October", "A1:E131", "Print_Area"}, "", "", "", False, False)
+        Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
+            Assert.Equal(New String() {"", ""}, {doc.GetPage(3).Text, doc.GetPage(4).Text})
+        End Using
+        ' qpdf finds no broken stream (exit code 0: no errors or warnings).
+        Using qpdf = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("qpdf", "--check """ & pdf.Replace("\", "/") & """") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+            Dim report = qpdf.StandardOutput.ReadToEnd() & qpdf.StandardError.ReadToEnd()
+            qpdf.WaitForExit()
+            Assert.True(qpdf.ExitCode = 0, report)
         End Using
     End Sub
 
@@ -160,11 +179,18 @@ Public Class PageTests
     End Sub
 
     <Fact>
-    Public Sub ReducedFileIsSavedAtTheAskedVersion()
-        Dim pdf = PagesPdf("reduce", 1)
+    Public Sub ReducedFileIsSmallerAndSavedAtTheAskedVersion()
+        Dim pdf = OutFile("reduce.pdf")
+        Maker().CreatePDFfromImageFile(pdf, Path.Combine(Samples, "image1.jpg"), "My PDF file", "Jane Sample", "Cute girl", "keywords go here")
+        Dim before = New FileInfo(pdf).Length
         Maker().ReduceFileSize(pdf, "", GardeVel.VersionType.pdoVersion5, "open", "password", "reduce file size", "save as")
+        Assert.InRange(New FileInfo(pdf).Length, 0, before - 1)
         Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
             Assert.Equal(1.4D, doc.Version)
+            Assert.Single(doc.GetPage(1).GetImages())
+            Assert.Equal("My PDF file|Jane Sample", doc.Information.Title & "|" & doc.Information.Author)
+            ' The metadata is one compressed stream that the catalog references.
+            Assert.Equal(1, Text.RegularExpressions.Regex.Matches(File.ReadAllText(pdf, Text.Encoding.GetEncoding("ISO-8859-1")), "/Type/Metadata/Subtype/XML/Length \d+/Filter/FlateDecode").Count)
         End Using
     End Sub
 
