@@ -259,15 +259,19 @@ Partial Public Class AcroJSObject
         Dim form = XPdfForm.FromFile(cDIPath)
         form.PageIndex = nSourcePage
         Dim scale = If(nScale > 0, nScale, 1)
-        ' The opacity is set in the graphics state by painting an invisible point with it, and the
-        ' page drawn next keeps it.
-        Dim alpha = CInt(255 * nOpacity)
         Stamp(nStart, nEnd, bOnTop, nHorizAlign, nVertAlign, nHorizValue, nVertValue, nRotation,
               Function(g) New XSize(form.PointWidth * scale, form.PointHeight * scale),
-              Sub(g, x, y)
-                  g.DrawRectangle(New XPen(XColor.FromArgb(alpha, 0, 0, 0), 0.001), New XSolidBrush(XColor.FromArgb(alpha, 0, 0, 0)), x, y, 0.001, 0.001)
-                  g.DrawImage(form, x, y, form.PointWidth * scale, form.PointHeight * scale)
-              End Sub)
+              Sub(g, x, y) g.DrawImage(form, x, y, form.PointWidth * scale, form.PointHeight * scale))
+        ' PDFsharp paints a form at full opacity, so the stamp's own content stream sets the asked
+        ' opacity, for fills and strokes, just before it paints the form.
+        Dim alpha As New PdfSharp.Pdf.Advanced.PdfExtGState(Doc) With {.NonStrokeAlpha = nOpacity, .StrokeAlpha = nOpacity}
+        For i As Integer = nStart To If(nEnd < 0, nStart, nEnd)
+            Dim page = Doc.Pages(i)
+            Dim name = page.Resources.AddExtGState(alpha)
+            Dim stream = page.Contents.Elements.GetDictionary(If(bOnTop, page.Contents.Elements.Count - 1, 0)).Stream
+            Dim ops = Text.Encoding.ASCII.GetString(stream.Value)
+            stream.Value = Text.Encoding.ASCII.GetBytes(ops.Insert(ops.LastIndexOf("/", ops.LastIndexOf(" Do")), name & " gs "))
+        Next
     End Sub
 
     Private Sub Stamp(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal bOnTop As Boolean, ByVal nHorizAlign As Integer, ByVal nVertAlign As Integer,

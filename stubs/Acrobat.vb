@@ -304,7 +304,17 @@ Public Class AcroPDDoc
         ' The last trailer's /ID [<hex> <hex>], as the file holds it.
         Dim ids = System.Text.RegularExpressions.Regex.Matches(System.Text.Encoding.GetEncoding("ISO-8859-1").GetString(bytes), "/ID\s*\[\s*<([0-9A-Fa-f]*)>\s*<([0-9A-Fa-f]*)>")
         m_ids = If(ids.Count = 0, {"", ""}, {ids(ids.Count - 1).Groups(1).Value.ToUpperInvariant(), ids(ids.Count - 1).Groups(2).Value.ToUpperInvariant()})
-        m_dates = {"/CreationDate", "/ModDate"}.ToDictionary(Function(k) k, Function(k) If(Document.Info.Elements.ContainsKey(k), CObj(Document.Info.Elements.GetDateTime(k, Date.MinValue)), Nothing))
+        ' PDFsharp sets /ModDate to the time of opening: the dates the file holds are put back
+        ' (or none, where it held none), so that opening changes neither.
+        Dim held As New Dictionary(Of String, String)
+        Using pig = UglyToad.PdfPig.PdfDocument.Open(bytes)
+            held("/CreationDate") = pig.Information.CreationDate
+            held("/ModDate") = pig.Information.ModifiedDate
+        End Using
+        For Each k In held.Keys
+            If held(k) Is Nothing Then Document.Info.Elements.Remove(k) Else Document.Info.Elements.SetString(k, held(k))
+        Next
+        m_dates = held.Keys.ToDictionary(Function(k) k, Function(k) If(held(k) Is Nothing, Nothing, CObj(Document.Info.Elements.GetDateTime(k, Date.MinValue))))
     End Sub
     Public Function GetPageMode() As Integer
         Select Case Document.PageMode
@@ -346,6 +356,7 @@ Public Class AcroPDDoc
     End Function
     Public Function Save(ByVal nType As Integer, ByVal strFullPath As String) As Boolean
         If Document Is Nothing OrElse Document.PageCount = 0 Then Return False
+        Document.Info.ModificationDate = Date.Now
         File.WriteAllBytes(strFullPath, Snapshot())
         Return True
     End Function

@@ -207,6 +207,24 @@ Public Class PageTests
         oDoc.CloseDoc()
     End Sub
 
+    ' As Form1's Document Properties: the dates are those the file holds, or none where it holds none.
+    <Fact>
+    Public Sub DatesAreThoseTheFileHolds()
+        Dim pdf = OutFile("dated.pdf")
+        Using builder As New UglyToad.PdfPig.Writer.PdfDocumentBuilder()
+            builder.AddPage(UglyToad.PdfPig.Content.PageSize.A4)
+            builder.DocumentInformation.CreationDate = "D:20200102030405"
+            builder.DocumentInformation.ModifiedDate = "D:20210304050607"
+            File.WriteAllBytes(pdf, builder.Build())
+        End Using
+        Dim oDoc = Maker().OpenDocument(pdf)
+        Assert.Equal(New Date(2020, 1, 2, 3, 4, 5) & "|" & New Date(2021, 3, 4, 5, 6, 7), oDoc.CreationDate & "|" & oDoc.ModDate)
+        oDoc.CloseDoc()
+        oDoc = Maker().OpenDocument(Path.Combine(Samples, "blank.pdf"))
+        Assert.Equal(Date.MinValue & "|" & Date.MinValue, oDoc.CreationDate & "|" & oDoc.ModDate)
+        oDoc.CloseDoc()
+    End Sub
+
 End Class
 
 Public Class WatermarkTests
@@ -533,14 +551,27 @@ Public Class ViewerFieldTests
         Assert.Matches("/URI\s*\(http://www\.example\.com\)", PdfSource(pdf))
     End Sub
 
+    ' As Form1's Command54: the stamp is painted (its form's Do) where the graphics state's fill and
+    ' stroke opacity are those asked.
     <Fact>
-    Public Sub FileWatermarkKeepsItsOpacity()
+    Public Sub FileWatermarkIsPaintedAtItsOpacity()
         Dim pdf = PagesPdf("faded", 1)
         Dim oDoc = Maker().OpenDocument(pdf)
         oDoc.AddWatermarkFromFile(Path.Combine(Samples, "wmark.pdf"), 1, 1, 1, True, True, True, 1, 1, 0, 0, False, 1, False, 45, 0.25)
         oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
         oDoc.CloseDoc()
-        Assert.Matches("/ca\s*0\.25", PdfSource(pdf))
+        Dim raw = PdfSource(pdf)
+        Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
+            Dim ops = doc.GetPage(1).Operations.ToList()
+            Dim paint = ops.FindLastIndex(Function(o) TypeOf o Is UglyToad.PdfPig.Graphics.Operations.InvokeNamedXObject)
+            Dim setAt = ops.FindLastIndex(paint, Function(o) TypeOf o Is UglyToad.PdfPig.Graphics.Operations.SpecialGraphicsState.SetGraphicsStateParametersFromDictionary)
+            Assert.DoesNotContain(ops.Skip(setAt).Take(paint - setAt), Function(o) TypeOf o Is UglyToad.PdfPig.Graphics.Operations.SpecialGraphicsState.Pop)
+            Dim name = CType(ops(setAt), UglyToad.PdfPig.Graphics.Operations.SpecialGraphicsState.SetGraphicsStateParametersFromDictionary).Name.Data
+            Dim number = Text.RegularExpressions.Regex.Match(raw, "/" & name & " (\d+) 0 R").Groups(1).Value
+            Dim state = Text.RegularExpressions.Regex.Match(raw, "\n" & number & " 0 obj\s*<<[^>]*>>").Value
+            Assert.Matches("/ca 0\.25\b", state)
+            Assert.Matches("/CA 0\.25\b", state)
+        End Using
     End Sub
 
     ' As Form1's Document Properties: IDs in hex, as the file holds them on every opening.
