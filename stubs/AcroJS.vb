@@ -512,7 +512,8 @@ Public Class AcroJSAnnot
     Public Type, contents, author, Subject, Name, State, NoteIcon, TextFont, Alignment As String
     Public page As Integer = -1
     Public Point, PopupRect, Rect, quads, StrokeColor, FillColor As Object
-    Public Width, TextSize, Rotate As Double
+    Public TextSize, Rotate As Double
+    Public Width As Double = 1
     Public opacity As Double = 1
     Public Delay, Lock, Locked, [ReadOnly], PopupOpen, Hidden, noView, toggleNoView, Read As Boolean
 
@@ -549,8 +550,31 @@ Public Class AcroJSAnnot
         Dim box = Bounds()
         a.Elements("/Rect") = New PdfArray(Doc.Document, box.Select(Function(v) CType(New PdfReal(v), PdfItem)).ToArray())
         If TypeOf quads Is Array Then a.Elements("/QuadPoints") = Numbers(Flat(quads))
-        Dim c = TryCast(StrokeColor, Array)
-        If c IsNot Nothing AndAlso c.Length > 1 Then a.Elements("/C") = Numbers(c, 1)
+        ' A colour array {"T"} (transparent) paints nothing, and no colour is written for it.
+        Dim painted = Function(v As Object) TypeOf v Is Array AndAlso CType(v, Array).Length > 1 AndAlso CStr(CType(v, Array).GetValue(0)) <> "T"
+        If Type = "FreeText" Then
+            ' A free text's fill is its background (/C); its stroke colour is that of its text and
+            ' border, which /DA holds with its font and size.
+            If painted(FillColor) Then a.Elements("/C") = Numbers(CType(FillColor, Array), 1)
+            a.Elements.SetString("/DA", AcroJSObject.Appearance(Doc.Document, TextFont, TextSize, StrokeColor))
+            a.Elements.SetInteger("/Q", CInt(Val(Alignment)))
+        Else
+            If painted(StrokeColor) Then a.Elements("/C") = Numbers(CType(StrokeColor, Array), 1)
+            If painted(FillColor) Then a.Elements("/IC") = Numbers(CType(FillColor, Array), 1)
+        End If
+        Dim border As New PdfDictionary(Doc.Document)
+        border.Elements.SetReal("/W", Width)
+        a.Elements("/BS") = border
+        If Rotate <> 0 Then a.Elements.SetInteger("/Rotate", CInt(Rotate))
+        If opacity <> 1 Then a.Elements.SetReal("/CA", opacity)
+        ' Flags: hidden 2, no view 32, read-only 64, locked 128, toggle no view 256.
+        Dim flags = If(Hidden, 2, 0) Or If(noView, 32, 0) Or If([ReadOnly], 64, 0) Or If(Lock OrElse Locked, 128, 0) Or If(toggleNoView, 256, 0)
+        If flags <> 0 Then a.Elements.SetInteger("/F", flags)
+        If PopupOpen Then a.Elements.SetBoolean("/Open", True)
+        If Not String.IsNullOrEmpty(State) Then
+            a.Elements.SetString("/State", State)
+            a.Elements.SetString("/StateModel", "Review")
+        End If
         Doc.Document.Pages(page).Annotations.Add(a)
         m_written = a
         m_page = page
@@ -581,14 +605,30 @@ Public Class AcroJSAnnot
     ' (one 8-number list a quad) come back as they were set.
     Friend Shared Function FromPdf(ByVal doc As AcroPDDoc, ByVal nPage As Integer, ByVal a As PdfSharp.Pdf.Annotations.PdfAnnotation) As AcroJSAnnot
         Dim values = Function(key As String) a.Elements.GetArray(key)?.Elements.Select(Function(v) CObj(If(TypeOf v Is PdfInteger, CType(v, PdfInteger).Value, CType(v, PdfReal).Value))).ToArray()
-        Dim rect = values("/Rect"), color = values("/C"), quads = values("/QuadPoints")
+        Dim rect = values("/Rect"), quads = values("/QuadPoints")
+        Dim colour = Function(key As String) If(values(key) Is Nothing, Nothing, CObj(New Object() {If(values(key).Length = 1, "G", If(values(key).Length = 4, "CMYK", "RGB"))}.Concat(values(key)).ToArray()))
         Dim icon = a.Elements.GetName("/Name")
-        Return New AcroJSAnnot With {.Doc = doc, .m_written = a, .m_page = nPage, .page = nPage,
+        Dim flags = a.Elements.GetInteger("/F")
+        Dim read As New AcroJSAnnot With {.Doc = doc, .m_written = a, .m_page = nPage, .page = nPage,
             .Type = a.Elements.GetName("/Subtype").TrimStart("/"c), .contents = a.Elements.GetString("/Contents"),
             .author = a.Elements.GetString("/T"), .Subject = a.Elements.GetString("/Subj"), .Name = a.Elements.GetString("/NM"),
             .Rect = rect, .Point = If(rect Is Nothing, Nothing, New Object() {rect(0), rect(3)}),
-            .StrokeColor = If(color Is Nothing, Nothing, New Object() {If(color.Length = 1, "G", "RGB")}.Concat(color).ToArray()),
+            .StrokeColor = colour("/C"), .FillColor = colour("/IC"),
             .NoteIcon = If(icon = "", Nothing, icon.TrimStart("/"c)),
-            .quads = If(quads Is Nothing, Nothing, Enumerable.Range(0, quads.Length \ 8).Select(Function(q) CObj(quads.Skip(q * 8).Take(8).ToArray())).ToArray())}
+            .quads = If(quads Is Nothing, Nothing, Enumerable.Range(0, quads.Length \ 8).Select(Function(q) CObj(quads.Skip(q * 8).Take(8).ToArray())).ToArray()),
+            .Width = If(a.Elements.GetDictionary("/BS")?.Elements.ContainsKey("/W"), a.Elements.GetDictionary("/BS").Elements.GetReal("/W"), 1),
+            .Rotate = a.Elements.GetInteger("/Rotate"), .opacity = If(a.Elements.ContainsKey("/CA"), a.Elements.GetReal("/CA"), 1),
+            .Hidden = (flags And 2) <> 0, .noView = (flags And 32) <> 0, .ReadOnly = (flags And 64) <> 0, .Lock = (flags And 128) <> 0, .Locked = (flags And 128) <> 0,
+            .toggleNoView = (flags And 256) <> 0, .PopupOpen = a.Elements.GetBoolean("/Open"),
+            .State = If(a.Elements.ContainsKey("/State"), a.Elements.GetString("/State"), Nothing)}
+        If read.Type = "FreeText" Then
+            Dim da = AcroJSObject.FromAppearance(a.Elements.GetString("/DA"))
+            read.FillColor = read.StrokeColor
+            read.TextFont = da.Item1
+            read.TextSize = da.Item2
+            read.StrokeColor = da.Item3
+            read.Alignment = CStr(a.Elements.GetInteger("/Q"))
+        End If
+        Return read
     End Function
 End Class

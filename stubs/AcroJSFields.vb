@@ -8,15 +8,57 @@ Imports PdfSharp.Pdf.Advanced
 
 Partial Public Class AcroJSObject
 
-    Private Function FieldList() As PdfArray
-        Dim form = Doc.Internals.Catalog.Elements.GetDictionary("/AcroForm")
+    ' The document's interactive form, made where it has none.
+    Friend Shared Function AcroForm(ByVal doc As PdfDocument) As PdfDictionary
+        Dim form = doc.Internals.Catalog.Elements.GetDictionary("/AcroForm")
         If form Is Nothing Then
-            form = New PdfDictionary(Doc)
-            Doc.Internals.AddObject(form)
-            Doc.Internals.Catalog.Elements("/AcroForm") = form.Reference
+            form = New PdfDictionary(doc)
+            doc.Internals.AddObject(form)
+            doc.Internals.Catalog.Elements("/AcroForm") = form.Reference
         End If
-        If form.Elements.GetArray("/Fields") Is Nothing Then form.Elements("/Fields") = New PdfArray(Doc)
-        Return form.Elements.GetArray("/Fields")
+        If form.Elements.GetArray("/Fields") Is Nothing Then form.Elements("/Fields") = New PdfArray(doc)
+        Return form
+    End Function
+    Private Function FieldList() As PdfArray
+        Return AcroForm(Doc).Elements.GetArray("/Fields")
+    End Function
+
+    ' A standard font (Helvetica, Times-Roman, Courier and their styles, Symbol, ZapfDingbats) in
+    ' the form's default resources (/DR) under its own name, which /DA strings name.
+    Friend Shared Function FontResource(ByVal doc As PdfDocument, ByVal strFont As String) As String
+        Dim name = If(String.IsNullOrEmpty(strFont), "Helvetica", strFont)
+        Dim form = AcroForm(doc)
+        If form.Elements.GetDictionary("/DR") Is Nothing Then form.Elements("/DR") = New PdfDictionary(doc)
+        Dim resources = form.Elements.GetDictionary("/DR")
+        If resources.Elements.GetDictionary("/Font") Is Nothing Then resources.Elements("/Font") = New PdfDictionary(doc)
+        Dim fonts = resources.Elements.GetDictionary("/Font")
+        If Not fonts.Elements.ContainsKey("/" & name) Then
+            Dim font As New PdfDictionary(doc)
+            font.Elements.SetName("/Type", "/Font")
+            font.Elements.SetName("/Subtype", "/Type1")
+            font.Elements.SetName("/BaseFont", "/" & name)
+            If name <> "Symbol" AndAlso name <> "ZapfDingbats" Then font.Elements.SetName("/Encoding", "/WinAnsiEncoding")
+            doc.Internals.AddObject(font)
+            fonts.Elements("/" & name) = font.Reference
+        End If
+        Return name
+    End Function
+
+    ' A default appearance (/DA): the font, its size and the colour (a JavaScript colour array)
+    ' of the text; and back, the font, size and colour that one holds.
+    Friend Shared Function Appearance(ByVal doc As PdfDocument, ByVal strFont As String, ByVal dblSize As Double, ByVal aColor As Object) As String
+        Dim parts = If(TryCast(aColor, Array), New Object() {"G", 0})
+        Dim op = If(CStr(parts.GetValue(0)) = "RGB", "rg", If(CStr(parts.GetValue(0)) = "CMYK", "k", If(CStr(parts.GetValue(0)) = "G", "g", "")))
+        Dim color = If(op = "", "", " " & String.Join(" ", parts.Cast(Of Object)().Skip(1).Select(Function(v) CDbl(v).ToString(Globalization.CultureInfo.InvariantCulture))) & " " & op)
+        Return "/" & FontResource(doc, strFont) & " " & dblSize.ToString(Globalization.CultureInfo.InvariantCulture) & " Tf" & color
+    End Function
+    Friend Shared Function FromAppearance(ByVal strDA As String) As Tuple(Of String, Double, Object)
+        Dim font = Text.RegularExpressions.Regex.Match(If(strDA, ""), "/(\S+)\s+([-\d.]+)\s+Tf")
+        Dim color = Text.RegularExpressions.Regex.Match(If(strDA, ""), "((?:[-\d.]+\s+){1,4})(g|rg|k)\b")
+        Dim values = color.Groups(1).Value.Split({" "c}, StringSplitOptions.RemoveEmptyEntries).Select(Function(v) CObj(Double.Parse(v, Globalization.CultureInfo.InvariantCulture)))
+        Dim kind = If(color.Groups(2).Value = "rg", "RGB", If(color.Groups(2).Value = "k", "CMYK", "G"))
+        Return Tuple.Create(If(font.Success, font.Groups(1).Value, Nothing), If(font.Success, Double.Parse(font.Groups(2).Value, Globalization.CultureInfo.InvariantCulture), 0R),
+                            If(color.Success, CObj(New Object() {kind}.Concat(values).ToArray()), Nothing))
     End Function
 
     ' The fields that hold values, named in full ("form1[0].#subform[0].TextField1[0]").

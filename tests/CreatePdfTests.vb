@@ -590,6 +590,27 @@ Public Class ViewerFieldTests
         oDoc.CloseDoc()
     End Sub
 
+    ' As Form1's Create FreeText Annotation (Comment3) and FindAndOverwriteText: the fill is the
+    ' background, the colour, font and size those of the text, and they read back so.
+    <Fact>
+    Public Sub FreeTextIsSavedWithItsBackgroundTextAppearanceAndFlags()
+        Dim pdf = PagesPdf("freetext", 1)
+        Dim oDoc = Maker().OpenDocument(pdf)
+        oDoc.CreateFreeTextAnnot(1, New Object() {100, 700, 200, 600}, "replace this text", Nothing, "", "", "Comment3", True, True, GardeVel.AlignType.pdoAlignLeft, Nothing, GardeVel.FontType.pdoTimesRoman, 8, 5, GardeVel.RotationType.pdo_90)
+        oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
+        oDoc.CloseDoc()
+        Dim raw = PdfSource(pdf)
+        Assert.Matches("/C\s*\[1\]", raw)
+        Assert.Contains("/DA(/Times-Roman 8 Tf 0 g)", raw)
+        Assert.Matches("/BS\s*<</W 5>>", raw)
+        Assert.Matches("/F 192\b", raw)
+        oDoc = Maker().OpenDocument(pdf)
+        Dim props = oDoc.GetFreeTextAnnotProperties("Comment3", 1)
+        oDoc.CloseDoc()
+        Assert.Equal("G 1|G 0|Times-Roman|8|5|90|True|True", String.Join(" ", CType(props.FillColor, Object())) & "|" & String.Join(" ", CType(props.StrokeColor, Object())) & "|" &
+                     props.TextFont & "|" & props.TextSize & "|" & props.Width & "|" & props.Rotate & "|" & props.Locked & "|" & props.Read_Only)
+    End Sub
+
     ' As Form1's annotation buttons: a note read back and set again keeps its place and colour.
     <Fact>
     Public Sub AnnotationReadBackKeepsRectangleAndColourWhenSetAgain()
