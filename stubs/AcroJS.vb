@@ -550,8 +550,8 @@ Public Class AcroJSAnnot
         Dim box = Bounds()
         a.Elements("/Rect") = New PdfArray(Doc.Document, box.Select(Function(v) CType(New PdfReal(v), PdfItem)).ToArray())
         If TypeOf quads Is Array Then a.Elements("/QuadPoints") = Numbers(Flat(quads))
-        ' A colour array {"T"} (transparent) paints nothing, and no colour is written for it.
-        Dim painted = Function(v As Object) TypeOf v Is Array AndAlso CType(v, Array).Length > 1 AndAlso CStr(CType(v, Array).GetValue(0)) <> "T"
+        ' A colour array {"T"} (transparent), or one of no colour space, paints nothing.
+        Dim painted = Function(v As Object) TypeOf v Is Array AndAlso CType(v, Array).Length > 1 AndAlso Array.IndexOf({"G", "RGB", "CMYK"}, CStr(CType(v, Array).GetValue(0))) >= 0
         If Type = "FreeText" Then
             ' A free text's fill is its background (/C); its stroke colour is that of its text and
             ' border, which /DA holds with its font and size.

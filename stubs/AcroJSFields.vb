@@ -169,8 +169,8 @@ Partial Public Class AcroJSObject
     End Sub
 End Class
 
-' A form field. Value, DefaultValue, ReadOnly and Required are kept in the PDF; the other
-' properties describe its look and behaviour in the viewer and are only held.
+' A form field. Its properties are kept in the PDF where it keeps them: the field's value,
+' flags, default appearance and scripts, its widgets' looks.
 Public Class AcroJSField
     Friend ReadOnly Dictionary As PdfDictionary
     Private ReadOnly m_name As String
@@ -200,23 +200,52 @@ Public Class AcroJSField
         Set(ByVal v As Object)
             If v Is Nothing Then
                 Dictionary.Elements.Remove("/V")
+                ' With no value, every widget of a check box or radio group shows off.
+                If IsCheckable Then OnWidgets("", Sub(w) w.Elements.SetName("/AS", "/Off"))
             ElseIf IsCheckable Then
                 Dictionary.Elements.SetName("/V", "/" & CStr(v))
                 Dim widgets = Me.Widgets()
                 For i As Integer = 0 To widgets.Count - 1
                     Dim export = ExportValue(i)
+                    ' A widget keeps the appearances it has; one without gets its glyph for its
+                    ' export value, its "on" state, and an empty one for Off.
+                    If widgets(i).Elements.GetDictionary("/AP") Is Nothing Then widgets(i).Elements("/AP") = CheckAppearance(widgets(i), export)
                     widgets(i).Elements.SetName("/AS", If(export = CStr(v), "/" & export, "/Off"))
-                    ' The widget's appearance names its export value as its "on" state.
-                    Dim normal As New PdfDictionary(), appearance As New PdfDictionary()
-                    normal.Elements("/" & export) = New PdfDictionary()
-                    appearance.Elements("/N") = normal
-                    widgets(i).Elements("/AP") = appearance
                 Next
             Else
                 Dictionary.Elements.SetString("/V", CStr(v))
             End If
         End Set
     End Property
+    ' The normal appearances of a check box's or radio button's widget: its glyph (/MK /CA, a
+    ' check or, for a radio button, a dot) in ZapfDingbats for the on state, nothing for Off.
+    Private Function CheckAppearance(ByVal widget As PdfDictionary, ByVal strOn As String) As PdfDictionary
+        Dim doc = Dictionary.Owner
+        Dim r = widget.Elements.GetArray("/Rect").Elements.Select(Function(x) If(TypeOf x Is PdfInteger, CType(x, PdfInteger).Value, CType(x, PdfReal).Value)).ToArray()
+        Dim w = Math.Abs(r(2) - r(0)), h = Math.Abs(r(3) - r(1))
+        Dim glyph = widget.Elements.GetDictionary("/MK")?.Elements.GetString("/CA")
+        If String.IsNullOrEmpty(glyph) Then glyph = If((Dictionary.Elements.GetInteger("/Ff") And (1 << 15)) <> 0, "l", "4")
+        Dim size = h * 0.8, inv = Globalization.CultureInfo.InvariantCulture
+        Dim form = Function(strOps As String)
+                       Dim s As New PdfDictionary(doc)
+                       doc.Internals.AddObject(s)
+                       s.Elements.SetName("/Type", "/XObject")
+                       s.Elements.SetName("/Subtype", "/Form")
+                       s.Elements("/BBox") = New PdfArray(doc, New PdfReal(0), New PdfReal(0), New PdfReal(w), New PdfReal(h))
+                       Dim resources As New PdfDictionary(doc), fonts As New PdfDictionary(doc)
+                       fonts.Elements("/ZapfDingbats") = AcroJSObject.AcroForm(doc).Elements.GetDictionary("/DR").Elements.GetDictionary("/Font").Elements("/" & AcroJSObject.FontResource(doc, "ZapfDingbats"))
+                       resources.Elements("/Font") = fonts
+                       s.Elements("/Resources") = resources
+                       s.CreateStream(Text.Encoding.ASCII.GetBytes(strOps))
+                       Return s
+                   End Function
+        Dim normal As New PdfDictionary(doc)
+        normal.Elements("/" & strOn) = form(String.Format(inv, "q 0 g BT /ZapfDingbats {0:0.##} Tf {1:0.##} {2:0.##} Td ({3}) Tj ET Q", size, (w - size * 0.75) / 2, (h - size * 0.7) / 2, glyph)).Reference
+        normal.Elements("/Off") = form("").Reference
+        Dim appearance As New PdfDictionary(doc)
+        appearance.Elements("/N") = normal
+        Return appearance
+    End Function
     ' The widgets of the field: its kids, or the field itself where it is its own widget.
     Friend Function Widgets() As List(Of PdfDictionary)
         Dim kids = Dictionary.Elements.GetArray("/Kids")
@@ -232,9 +261,15 @@ Public Class AcroJSField
             Dictionary.Elements("/Opt") = New PdfArray(Dictionary.Owner, CType(v, Array).Cast(Of Object)().Select(Function(i) CType(New PdfString(CStr(i)), PdfItem)).ToArray())
         End Set
     End Property
+    ' A widget's export value: the field's /Opt entry for it, else the widget's own on state (its
+    ' appearance other than Off), else Yes for a lone widget or its index.
     Private Function ExportValue(ByVal nWidget As Integer) As String
         Dim values = Items()
-        Return If(nWidget < values.Count, values(nWidget), If(Widgets().Count = 1, "Yes", CStr(nWidget)))
+        If nWidget < values.Count Then Return values(nWidget)
+        Dim normal = Widgets()(nWidget).Elements.GetDictionary("/AP")?.Elements.GetDictionary("/N")
+        Dim onState = normal?.Elements.Keys.FirstOrDefault(Function(k) k <> "/Off")
+        If onState IsNot Nothing Then Return onState.TrimStart("/"c)
+        Return If(Widgets().Count = 1, "Yes", CStr(nWidget))
     End Function
     ' Checks or unchecks the widget nWidget.
     Public Sub checkThisBox(ByVal nWidget As Integer, Optional ByVal bCheckIt As Boolean = True)
@@ -273,18 +308,344 @@ Public Class AcroJSField
         Dictionary.Elements.SetInteger("/Ff", If(blnOn, ff Or bit, ff And Not bit))
     End Sub
 
-    Public Delay, Comb, DoNotSpellCheck, FileSelect, MultiLine, Password, RadiosInUnison, CommitOnSelChange, Editable, MultipleSelection, ButtonFitBounds As Boolean
-    Public Alignment, BorderStyle, SubmitName, TextFont, UserName, Style, Highlight As String
-    Public CharLimit, CalcOrderIndex, Display, LineWidth, TextSize, Rotation, ButtonAlignX, ButtonAlignY, buttonPosition As Integer
-    Public FillColor, StrokeColor, TextColor As Object
-    Private ReadOnly m_actions As New Dictionary(Of String, String)
+    Public Delay As Boolean
+    ' Field flags (/Ff) by property.
+    Public Property Comb() As Boolean
+        Get
+            Return Flag(1 << 24)
+        End Get
+        Set(ByVal v As Boolean)
+            SetFlag(1 << 24, v)
+        End Set
+    End Property
+    Public Property DoNotSpellCheck() As Boolean
+        Get
+            Return Flag(1 << 22)
+        End Get
+        Set(ByVal v As Boolean)
+            SetFlag(1 << 22, v)
+        End Set
+    End Property
+    Public Property FileSelect() As Boolean
+        Get
+            Return Flag(1 << 20)
+        End Get
+        Set(ByVal v As Boolean)
+            SetFlag(1 << 20, v)
+        End Set
+    End Property
+    Public Property MultiLine() As Boolean
+        Get
+            Return Flag(1 << 12)
+        End Get
+        Set(ByVal v As Boolean)
+            SetFlag(1 << 12, v)
+        End Set
+    End Property
+    Public Property Password() As Boolean
+        Get
+            Return Flag(1 << 13)
+        End Get
+        Set(ByVal v As Boolean)
+            SetFlag(1 << 13, v)
+        End Set
+    End Property
+    Public Property RadiosInUnison() As Boolean
+        Get
+            Return Flag(1 << 25)
+        End Get
+        Set(ByVal v As Boolean)
+            SetFlag(1 << 25, v)
+        End Set
+    End Property
+    Public Property CommitOnSelChange() As Boolean
+        Get
+            Return Flag(1 << 26)
+        End Get
+        Set(ByVal v As Boolean)
+            SetFlag(1 << 26, v)
+        End Set
+    End Property
+    Public Property Editable() As Boolean
+        Get
+            Return Flag(1 << 18)
+        End Get
+        Set(ByVal v As Boolean)
+            SetFlag(1 << 18, v)
+        End Set
+    End Property
+    Public Property MultipleSelection() As Boolean
+        Get
+            Return Flag(1 << 21)
+        End Get
+        Set(ByVal v As Boolean)
+            SetFlag(1 << 21, v)
+        End Set
+    End Property
+    Private Function Flag(ByVal bit As Integer) As Boolean
+        Return (Dictionary.Elements.GetInteger("/Ff") And bit) <> 0
+    End Function
 
+    ' The text's font, size and colour, in the field's default appearance (/DA).
+    Private Function DA() As Tuple(Of String, Double, Object)
+        Return AcroJSObject.FromAppearance(Dictionary.Elements.GetString("/DA"))
+    End Function
+    Private Sub SetDA(ByVal strFont As String, ByVal dblSize As Double, ByVal aColor As Object)
+        Dictionary.Elements.SetString("/DA", AcroJSObject.Appearance(Dictionary.Owner, strFont, dblSize, aColor))
+    End Sub
+    Public Property TextFont() As String
+        Get
+            Return DA().Item1
+        End Get
+        Set(ByVal v As String)
+            SetDA(v, DA().Item2, DA().Item3)
+        End Set
+    End Property
+    Public Property TextSize() As Integer
+        Get
+            Return CInt(DA().Item2)
+        End Get
+        Set(ByVal v As Integer)
+            SetDA(DA().Item1, v, DA().Item3)
+        End Set
+    End Property
+    Public Property TextColor() As Object
+        Get
+            Return DA().Item3
+        End Get
+        Set(ByVal v As Object)
+            SetDA(DA().Item1, DA().Item2, v)
+        End Set
+    End Property
+
+    Public Property UserName() As String
+        Get
+            Return Dictionary.Elements.GetString("/TU")
+        End Get
+        Set(ByVal v As String)
+            Dictionary.Elements.SetString("/TU", v)
+        End Set
+    End Property
+    Public Property SubmitName() As String
+        Get
+            Return Dictionary.Elements.GetString("/TM")
+        End Get
+        Set(ByVal v As String)
+            Dictionary.Elements.SetString("/TM", v)
+        End Set
+    End Property
+    Private Shared ReadOnly Alignments() As String = {"left", "center", "right"}
+    Public Property Alignment() As String
+        Get
+            Return Alignments(Dictionary.Elements.GetInteger("/Q"))
+        End Get
+        Set(ByVal v As String)
+            Dictionary.Elements.SetInteger("/Q", Math.Max(0, Array.IndexOf(Alignments, LCase(v))))
+        End Set
+    End Property
+    Public Property CharLimit() As Integer
+        Get
+            Return Dictionary.Elements.GetInteger("/MaxLen")
+        End Get
+        Set(ByVal v As Integer)
+            Dictionary.Elements.SetInteger("/MaxLen", v)
+        End Set
+    End Property
+
+    ' The order of calculation: the field's place in the form's /CO, which holds the fields that
+    ' have a calculation script.
+    Public Property CalcOrderIndex() As Integer
+        Get
+            Return AcroJSObject.AcroForm(Dictionary.Owner).Elements.GetArray("/CO")?.Elements.IndexOf(Dictionary.Reference)
+        End Get
+        Set(ByVal v As Integer)
+            Dim order = AcroJSObject.AcroForm(Dictionary.Owner).Elements.GetArray("/CO")
+            If order Is Nothing OrElse Not order.Elements.Contains(Dictionary.Reference) Then Return
+            order.Elements.Remove(Dictionary.Reference)
+            order.Elements.Insert(Math.Max(0, Math.Min(v, order.Elements.Count)), Dictionary.Reference)
+        End Set
+    End Property
+
+    ' The look of the widgets: display (/F), border (/BS), highlight (/H) and the appearance
+    ' characteristics (/MK).
+    Private Sub OnWidgets(ByVal strKey As String, ByVal setter As Action(Of PdfDictionary))
+        For Each w In Widgets()
+            If strKey = "" Then
+                setter(w)
+            Else
+                If w.Elements.GetDictionary(strKey) Is Nothing Then w.Elements(strKey) = New PdfDictionary(Dictionary.Owner)
+                setter(w.Elements.GetDictionary(strKey))
+            End If
+        Next
+    End Sub
+    Private Function FirstWidget(ByVal strKey As String) As PdfDictionary
+        Dim w = Widgets().First()
+        Return If(strKey = "", w, If(w.Elements.GetDictionary(strKey), New PdfDictionary()))
+    End Function
+    ' display: 0 visible, 1 hidden, 2 not printed, 3 not on screen; as the flags print (4),
+    ' hidden (2) and no view (32).
+    Private Shared ReadOnly DisplayFlags() As Integer = {4, 2, 0, 36}
+    Public Property Display() As Integer
+        Get
+            Return Math.Max(0, Array.IndexOf(DisplayFlags, FirstWidget("").Elements.GetInteger("/F") And 38))
+        End Get
+        Set(ByVal v As Integer)
+            OnWidgets("", Sub(w) w.Elements.SetInteger("/F", (w.Elements.GetInteger("/F") And Not 38) Or DisplayFlags(v)))
+        End Set
+    End Property
+    Private Shared ReadOnly BorderStyles As New Dictionary(Of String, String) From {{"solid", "/S"}, {"dashed", "/D"}, {"beveled", "/B"}, {"inset", "/I"}, {"underline", "/U"}}
+    Public Property BorderStyle() As String
+        Get
+            Return BorderStyles.FirstOrDefault(Function(s) s.Value = FirstWidget("/BS").Elements.GetName("/S")).Key
+        End Get
+        Set(ByVal v As String)
+            OnWidgets("/BS", Sub(bs) bs.Elements.SetName("/S", BorderStyles(LCase(v))))
+        End Set
+    End Property
+    Public Property LineWidth() As Integer
+        Get
+            Return FirstWidget("/BS").Elements.GetInteger("/W")
+        End Get
+        Set(ByVal v As Integer)
+            OnWidgets("/BS", Sub(bs) bs.Elements.SetInteger("/W", v))
+        End Set
+    End Property
+    Private Shared ReadOnly Highlights() As String = {"none", "invert", "push", "outline"}
+    Public Property Highlight() As String
+        Get
+            Return Highlights(Math.Max(0, Array.IndexOf({"/N", "/I", "/P", "/O"}, FirstWidget("").Elements.GetName("/H"))))
+        End Get
+        Set(ByVal v As String)
+            Dim i = If(IsNumeric(v), CInt(v), Array.IndexOf(Highlights, LCase(v)))
+            OnWidgets("", Sub(w) w.Elements.SetName("/H", {"/N", "/I", "/P", "/O"}(Math.Max(0, i))))
+        End Set
+    End Property
+    Public Property Rotation() As Integer
+        Get
+            Return FirstWidget("/MK").Elements.GetInteger("/R")
+        End Get
+        Set(ByVal v As Integer)
+            OnWidgets("/MK", Sub(mk) mk.Elements.SetInteger("/R", v))
+        End Set
+    End Property
+    ' Colours (JavaScript colour arrays) of the background (/BG) and border (/BC); transparent
+    ' ({"T"}) is none, and an array of no colour space changes nothing.
+    Private Sub SetColour(ByVal strKey As String, ByVal aColor As Object)
+        Dim parts = TryCast(aColor, Array)
+        If parts Is Nothing OrElse Array.IndexOf({"T", "G", "RGB", "CMYK"}, CStr(parts.GetValue(0))) < 0 Then Return
+        OnWidgets("/MK", Sub(mk)
+                             If parts.Length < 2 OrElse CStr(parts.GetValue(0)) = "T" Then
+                                 mk.Elements.Remove(strKey)
+                             Else
+                                 mk.Elements(strKey) = New PdfArray(Dictionary.Owner, parts.Cast(Of Object)().Skip(1).Select(Function(x) CType(New PdfReal(CDbl(x)), PdfItem)).ToArray())
+                             End If
+                         End Sub)
+    End Sub
+    Private Function Colour(ByVal strKey As String) As Object
+        Dim values = FirstWidget("/MK").Elements.GetArray(strKey)
+        If values Is Nothing Then Return New Object() {"T"}
+        Dim numbers = values.Elements.Select(Function(x) CObj(If(TypeOf x Is PdfInteger, CType(x, PdfInteger).Value, CType(x, PdfReal).Value))).ToArray()
+        Return New Object() {If(numbers.Length = 1, "G", If(numbers.Length = 4, "CMYK", "RGB"))}.Concat(numbers).ToArray()
+    End Function
+    Public Property FillColor() As Object
+        Get
+            Return Colour("/BG")
+        End Get
+        Set(ByVal v As Object)
+            SetColour("/BG", v)
+        End Set
+    End Property
+    Public Property StrokeColor() As Object
+        Get
+            Return Colour("/BC")
+        End Get
+        Set(ByVal v As Object)
+            SetColour("/BC", v)
+        End Set
+    End Property
+    ' The glyph of a check box or radio button: its ZapfDingbats character (/MK /CA).
+    Private Shared ReadOnly Glyphs As New Dictionary(Of String, String) From {{"check", "4"}, {"cross", "8"}, {"diamond", "u"}, {"circle", "l"}, {"star", "H"}, {"square", "n"}}
+    Public Property Style() As String
+        Get
+            Return Glyphs.FirstOrDefault(Function(g) g.Value = FirstWidget("/MK").Elements.GetString("/CA")).Key
+        End Get
+        Set(ByVal v As String)
+            OnWidgets("/MK", Sub(mk) mk.Elements.SetString("/CA", Glyphs(LCase(v))))
+        End Set
+    End Property
+    ' A button's layout: 0 caption only (/MK /TP), and where its icon sits (/MK /IF).
+    Public Property buttonPosition() As Integer
+        Get
+            Return FirstWidget("/MK").Elements.GetInteger("/TP")
+        End Get
+        Set(ByVal v As Integer)
+            OnWidgets("/MK", Sub(mk) mk.Elements.SetInteger("/TP", v))
+        End Set
+    End Property
+    Private Function IconFit() As PdfDictionary
+        Return If(FirstWidget("/MK").Elements.GetDictionary("/IF"), New PdfDictionary())
+    End Function
+    Private Sub SetIconFit(ByVal dblX As Double, ByVal dblY As Double, ByVal blnFit As Boolean)
+        OnWidgets("/MK", Sub(mk)
+                             Dim fit As New PdfDictionary(Dictionary.Owner)
+                             fit.Elements("/A") = New PdfArray(Dictionary.Owner, New PdfReal(dblX / 100), New PdfReal(dblY / 100))
+                             fit.Elements.SetBoolean("/FB", blnFit)
+                             mk.Elements("/IF") = fit
+                         End Sub)
+    End Sub
+    Private Function IconAlign(ByVal i As Integer) As Integer
+        Dim a = IconFit().Elements.GetArray("/A")
+        Return If(a Is Nothing, 50, CInt(100 * a.Elements.GetReal(i)))
+    End Function
+    Public Property ButtonAlignX() As Integer
+        Get
+            Return IconAlign(0)
+        End Get
+        Set(ByVal v As Integer)
+            SetIconFit(v, ButtonAlignY, ButtonFitBounds)
+        End Set
+    End Property
+    Public Property ButtonAlignY() As Integer
+        Get
+            Return IconAlign(1)
+        End Get
+        Set(ByVal v As Integer)
+            SetIconFit(ButtonAlignX, v, ButtonFitBounds)
+        End Set
+    End Property
+    Public Property ButtonFitBounds() As Boolean
+        Get
+            Return IconFit().Elements.GetBoolean("/FB")
+        End Get
+        Set(ByVal v As Boolean)
+            SetIconFit(ButtonAlignX, ButtonAlignY, v)
+        End Set
+    End Property
+
+    ' Scripts run as JavaScript actions: the mouse and focus triggers on the widgets' additional
+    ' actions (/AA), keystroke, validation, calculation and format on the field's; a calculated
+    ' field joins the form's calculation order (/CO).
+    Private Shared ReadOnly Triggers As New Dictionary(Of String, String) From {
+        {"MouseUp", "/U"}, {"MouseDown", "/D"}, {"MouseEnter", "/E"}, {"MouseExit", "/X"}, {"OnFocus", "/Fo"}, {"OnBlur", "/Bl"},
+        {"Keystroke", "/K"}, {"Validate", "/V"}, {"Calculate", "/C"}, {"Format", "/F"}}
     Public Sub setAction(ByVal cTrigger As String, ByVal cScript As String)
-        m_actions(cTrigger) = cScript
+        Dim key = Triggers(cTrigger)
+        Dim action As New PdfDictionary(Dictionary.Owner)
+        action.Elements.SetName("/S", "/JavaScript")
+        action.Elements.SetString("/JS", cScript)
+        Dim addTo = Sub(d As PdfDictionary)
+                        If d.Elements.GetDictionary("/AA") Is Nothing Then d.Elements("/AA") = New PdfDictionary(Dictionary.Owner)
+                        d.Elements.GetDictionary("/AA").Elements(key) = action
+                    End Sub
+        If Array.IndexOf({"/K", "/V", "/C", "/F"}, key) >= 0 Then addTo(Dictionary) Else OnWidgets("", addTo)
+        If key = "/C" Then
+            Dim form = AcroJSObject.AcroForm(Dictionary.Owner)
+            If form.Elements.GetArray("/CO") Is Nothing Then form.Elements("/CO") = New PdfArray(Dictionary.Owner)
+            If Not form.Elements.GetArray("/CO").Elements.Contains(Dictionary.Reference) Then form.Elements.GetArray("/CO").Elements.Add(Dictionary.Reference)
+        End If
     End Sub
     Public Sub buttonSetCaption(ByVal cCaption As String, Optional ByVal nFace As Integer = 0)
-        Dictionary.Elements.SetValue("/MK", New PdfDictionary())
-        Dictionary.Elements.GetDictionary("/MK").Elements.SetString("/CA", cCaption)
+        OnWidgets("/MK", Sub(mk) mk.Elements.SetString("/CA", cCaption))
     End Sub
     ' Items of a list or combo box, kept in the field's options (/Opt): a name, or an
     ' [export value, name] pair.

@@ -331,7 +331,7 @@ Public Class FormFieldTests
         Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
             Dim form As UglyToad.PdfPig.AcroForms.AcroForm = Nothing
             Assert.True(doc.TryGetForm(form))
-            Assert.Equal(New String() {"John Doe", "27560"}, Terminal(form.Fields).Select(Function(f) CType(f, UglyToad.PdfPig.AcroForms.Fields.AcroTextField).Value).ToArray())
+            Assert.Equal(New String() {"John Doe", "27560"}, Terminal(form.Fields).OfType(Of UglyToad.PdfPig.AcroForms.Fields.AcroTextField)().Select(Function(f) f.Value).ToArray())
         End Using
     End Sub
 
@@ -504,6 +504,59 @@ Public Class ViewerFieldTests
         Dim raw = PdfSource(pdf)
         Assert.Single(Text.RegularExpressions.Regex.Matches(raw, "/T\s*\(MyField\)").Cast(Of Object)())
         Assert.Equal(New String() {"/Off", "/Off", "/Off", "/Tomato"}, Text.RegularExpressions.Regex.Matches(raw, "/AS\s*(/\w+)").Cast(Of Text.RegularExpressions.Match)().Select(Function(m) m.Groups(1).Value).ToArray())
+    End Sub
+
+    ' As Form1's Fill form fields with data: the form's own check box and radio button keep their
+    ' appearance streams, and the first widget's own "on" state is the value set.
+    <Fact>
+    Public Sub FormsCheckBoxAndRadioKeepTheirAppearancesWhenChecked()
+        Dim pdf = OutFile("filled.pdf")
+        File.Copy(Path.Combine(Samples, "fields.pdf"), pdf, True)
+        Dim oDoc = Maker().OpenDocument(pdf)
+        oDoc.GetField("form1[0].#subform[0].CheckBox1[0]").SetCheckBox(0, True)
+        oDoc.GetField("form1[0].#subform[0].RadioButtonList[0]").SetCheckBox(0, True)
+        oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
+        oDoc.CloseDoc()
+        Dim raw = PdfSource(pdf)
+        Assert.Matches("/AP<</N<</Yes \d+ 0 R/Off \d+ 0 R>>>>", raw)
+        Assert.Matches("/AP<</N<</1 \d+ 0 R/Off \d+ 0 R>>>>", raw)
+        Assert.Equal(New String() {"/Yes", "/1", "/Off"}, Text.RegularExpressions.Regex.Matches(raw, "/AS(/\w+)").Cast(Of Text.RegularExpressions.Match)().Select(Function(m) m.Groups(1).Value).ToArray())
+        Assert.Matches("/V/Yes\b", raw)
+        Assert.Matches("/V/1\b", raw)
+    End Sub
+
+    ' As the Calculated Fields Demo: the second call adds a widget to the group with no value, so
+    ' no widget shows on.
+    <Fact>
+    Public Sub RadioGroupWithoutValueShowsEveryWidgetOff()
+        Dim pdf = PagesPdf("novalue", 1)
+        Dim oDoc = Maker().OpenDocument(pdf)
+        Dim values As Object() = {"Add", "Subtract"}
+        oDoc.CreateRadioButtonField("Radio", 1, New Object() {200, 520, 220, 500}, values, GardeVel.FieldBorderType.pdoFieldBorderSolid, "Add", GardeVel.FieldDisplayType.pdoFieldDisplayVisible, Nothing, 2, False, False, Nothing, "", Nothing, 8, "", "Add", False, GardeVel.FieldTriggerType.pdoNone, "", 0, GardeVel.GlyphStyleType.pdoCircle)
+        oDoc.CreateRadioButtonField("Radio", 1, New Object() {200, 490, 220, 470}, values, GardeVel.FieldBorderType.pdoFieldBorderSolid, "Subtract", GardeVel.FieldDisplayType.pdoFieldDisplayVisible, Nothing, 2, False, False, Nothing, "", Nothing, 8, "", Nothing, False, GardeVel.FieldTriggerType.pdoNone, "", 0, GardeVel.GlyphStyleType.pdoCross)
+        oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
+        oDoc.CloseDoc()
+        Dim raw = PdfSource(pdf)
+        Assert.Equal(New String() {"/Off", "/Off"}, Text.RegularExpressions.Regex.Matches(raw, "/AS(/\w+)").Cast(Of Text.RegularExpressions.Match)().Select(Function(m) m.Groups(1).Value).ToArray())
+        Assert.DoesNotMatch("/V/", raw)
+    End Sub
+
+    ' As the Calculated Fields Demo: a created field keeps its text appearance and its script.
+    <Fact>
+    Public Sub CreatedTextFieldIsSavedWithItsAppearanceAndCalculationScript()
+        Dim pdf = PagesPdf("calculated", 1)
+        Dim oDoc = Maker().OpenDocument(pdf)
+        oDoc.CreateTextField("Result", 1, New Object() {50, 600, 250, 560}, GardeVel.AlignType.pdoAlignRight, GardeVel.FieldBorderType.pdoFieldBorderSolid, 0, False, 0, "", GardeVel.FieldDisplayType.pdoFieldDisplayVisible, False, False, Nothing, GardeVel.FieldLineWidthType.pdoFieldLineWidthThin, False, False, False, False, Nothing, "", New Object() {"RGB", 1, 0, 0}, GardeVel.FontType.pdoCourier, 24, "The sum", "5", GardeVel.FieldTriggerType.pdoCalculate, "event.value = 2 + 3;", GardeVel.RotationType.pdo__0)
+        oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
+        oDoc.CloseDoc()
+        Dim raw = PdfSource(pdf)
+        Assert.Contains("/DA(/Courier 24 Tf 1 0 0 rg)", raw)
+        Assert.Matches("/DR<</Font<<[^>]*/Courier \d+ 0 R", raw)
+        Assert.Matches("/BaseFont/Courier\b", raw)
+        Assert.Contains("/AA<</C<</S/JavaScript/JS(event.value = 2 + 3;)>>>>", raw)
+        Assert.Matches("/CO\[\d+ 0 R\]", raw)
+        Assert.Contains("/TU(The sum)", raw)
+        Assert.Contains("/Q 2", raw)
     End Sub
 
     ' As the List and Combo Box Demos: items replace the list, and export values are kept with their names.
