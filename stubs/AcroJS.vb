@@ -551,16 +551,16 @@ Public Class AcroJSAnnot
         a.Elements("/Rect") = New PdfArray(Doc.Document, box.Select(Function(v) CType(New PdfReal(v), PdfItem)).ToArray())
         If TypeOf quads Is Array Then a.Elements("/QuadPoints") = Numbers(Flat(quads))
         ' A colour array {"T"} (transparent), or one of no colour space, paints nothing.
-        Dim painted = Function(v As Object) TypeOf v Is Array AndAlso CType(v, Array).Length > 1 AndAlso Array.IndexOf({"G", "RGB", "CMYK"}, CStr(CType(v, Array).GetValue(0))) >= 0
+        Dim stroke = AcroJSObject.ToPdfColour(Doc.Document, StrokeColor), fill = AcroJSObject.ToPdfColour(Doc.Document, FillColor)
         If Type = "FreeText" Then
             ' A free text's fill is its background (/C); its stroke colour is that of its text and
             ' border, which /DA holds with its font and size.
-            If painted(FillColor) Then a.Elements("/C") = Numbers(CType(FillColor, Array), 1)
+            If fill IsNot Nothing Then a.Elements("/C") = fill
             a.Elements.SetString("/DA", AcroJSObject.Appearance(Doc.Document, TextFont, TextSize, StrokeColor))
             a.Elements.SetInteger("/Q", CInt(Val(Alignment)))
         Else
-            If painted(StrokeColor) Then a.Elements("/C") = Numbers(CType(StrokeColor, Array), 1)
-            If painted(FillColor) Then a.Elements("/IC") = Numbers(CType(FillColor, Array), 1)
+            If stroke IsNot Nothing Then a.Elements("/C") = stroke
+            If fill IsNot Nothing Then a.Elements("/IC") = fill
         End If
         Dim border As New PdfDictionary(Doc.Document)
         border.Elements.SetReal("/W", Width)
@@ -597,16 +597,16 @@ Public Class AcroJSAnnot
         Return CType(values, Array).Cast(Of Object)().SelectMany(Function(v) If(TypeOf v Is Array, Flat(v).Cast(Of Object)(), {v})).ToArray()
     End Function
 
-    Private Function Numbers(ByVal values As Array, Optional ByVal skip As Integer = 0) As PdfArray
-        Return New PdfArray(Doc.Document, values.Cast(Of Object)().Skip(skip).Select(Function(v) CType(New PdfReal(CDbl(v)), PdfItem)).ToArray())
+    Private Function Numbers(ByVal values As Array) As PdfArray
+        Return New PdfArray(Doc.Document, values.Cast(Of Object)().Select(Function(v) CType(New PdfReal(CDbl(v)), PdfItem)).ToArray())
     End Function
 
     ' An annotation as the file holds it: its rectangle, point (top left), colour, icon and quads
     ' (one 8-number list a quad) come back as they were set.
     Friend Shared Function FromPdf(ByVal doc As AcroPDDoc, ByVal nPage As Integer, ByVal a As PdfSharp.Pdf.Annotations.PdfAnnotation) As AcroJSAnnot
-        Dim values = Function(key As String) a.Elements.GetArray(key)?.Elements.Select(Function(v) CObj(If(TypeOf v Is PdfInteger, CType(v, PdfInteger).Value, CType(v, PdfReal).Value))).ToArray()
+        Dim values = Function(key As String) AcroJSObject.NumberValues(a.Elements.GetArray(key))
         Dim rect = values("/Rect"), quads = values("/QuadPoints")
-        Dim colour = Function(key As String) If(values(key) Is Nothing, Nothing, CObj(New Object() {If(values(key).Length = 1, "G", If(values(key).Length = 4, "CMYK", "RGB"))}.Concat(values(key)).ToArray()))
+        Dim colour = Function(key As String) AcroJSObject.FromPdfColour(values(key))
         Dim icon = a.Elements.GetName("/Name")
         Dim flags = a.Elements.GetInteger("/F")
         Dim read As New AcroJSAnnot With {.Doc = doc, .m_written = a, .m_page = nPage, .page = nPage,

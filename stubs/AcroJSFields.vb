@@ -56,9 +56,25 @@ Partial Public Class AcroJSObject
         Dim font = Text.RegularExpressions.Regex.Match(If(strDA, ""), "/(\S+)\s+([-\d.]+)\s+Tf")
         Dim color = Text.RegularExpressions.Regex.Match(If(strDA, ""), "((?:[-\d.]+\s+){1,4})(g|rg|k)\b")
         Dim values = color.Groups(1).Value.Split({" "c}, StringSplitOptions.RemoveEmptyEntries).Select(Function(v) CObj(Double.Parse(v, Globalization.CultureInfo.InvariantCulture)))
-        Dim kind = If(color.Groups(2).Value = "rg", "RGB", If(color.Groups(2).Value = "k", "CMYK", "G"))
         Return Tuple.Create(If(font.Success, font.Groups(1).Value, Nothing), If(font.Success, Double.Parse(font.Groups(2).Value, Globalization.CultureInfo.InvariantCulture), 0R),
-                            If(color.Success, CObj(New Object() {kind}.Concat(values).ToArray()), Nothing))
+                            If(color.Success, FromPdfColour(values), Nothing))
+    End Function
+
+    ' JavaScript colour arrays ({"G", grey}, {"RGB", r, g, b}, {"CMYK", c, m, y, k}) and the PDF
+    ' arrays of their numbers: {"T"} (transparent) and an array of no colour space have none.
+    Friend Shared Function ToPdfColour(ByVal doc As PdfDocument, ByVal aColor As Object) As PdfArray
+        Dim parts = TryCast(aColor, Array)
+        If parts Is Nothing OrElse parts.Length < 2 OrElse Array.IndexOf({"G", "RGB", "CMYK"}, CStr(parts.GetValue(0))) < 0 Then Return Nothing
+        Return New PdfArray(doc, parts.Cast(Of Object)().Skip(1).Select(Function(x) CType(New PdfReal(CDbl(x)), PdfItem)).ToArray())
+    End Function
+    Friend Shared Function FromPdfColour(ByVal values As IEnumerable(Of Object)) As Object
+        If values Is Nothing Then Return Nothing
+        Dim numbers = values.ToArray()
+        Return New Object() {If(numbers.Length = 1, "G", If(numbers.Length = 4, "CMYK", "RGB"))}.Concat(numbers).ToArray()
+    End Function
+    ' The numbers of a PDF array, as the integers and reals it holds; Nothing for no array.
+    Friend Shared Function NumberValues(ByVal values As PdfArray) As Object()
+        Return values?.Elements.Select(Function(v) CObj(If(TypeOf v Is PdfInteger, CType(v, PdfInteger).Value, CType(v, PdfReal).Value))).ToArray()
     End Function
 
     ' The fields that hold values, named in full ("form1[0].#subform[0].TextField1[0]").
@@ -221,8 +237,8 @@ Public Class AcroJSField
     ' check or, for a radio button, a dot) in ZapfDingbats for the on state, nothing for Off.
     Private Function CheckAppearance(ByVal widget As PdfDictionary, ByVal strOn As String) As PdfDictionary
         Dim doc = Dictionary.Owner
-        Dim r = widget.Elements.GetArray("/Rect").Elements.Select(Function(x) If(TypeOf x Is PdfInteger, CType(x, PdfInteger).Value, CType(x, PdfReal).Value)).ToArray()
-        Dim w = Math.Abs(r(2) - r(0)), h = Math.Abs(r(3) - r(1))
+        Dim r = AcroJSObject.NumberValues(widget.Elements.GetArray("/Rect"))
+        Dim w = Math.Abs(CDbl(r(2)) - CDbl(r(0))), h = Math.Abs(CDbl(r(3)) - CDbl(r(1)))
         Dim glyph = widget.Elements.GetDictionary("/MK")?.Elements.GetString("/CA")
         If String.IsNullOrEmpty(glyph) Then glyph = If((Dictionary.Elements.GetInteger("/Ff") And (1 << 15)) <> 0, "l", "4")
         Dim size = h * 0.8, inv = Globalization.CultureInfo.InvariantCulture
@@ -398,7 +414,8 @@ Public Class AcroJSField
             Return DA().Item1
         End Get
         Set(ByVal v As String)
-            SetDA(v, DA().Item2, DA().Item3)
+            Dim held = DA()
+            SetDA(v, held.Item2, held.Item3)
         End Set
     End Property
     Public Property TextSize() As Integer
@@ -406,7 +423,8 @@ Public Class AcroJSField
             Return CInt(DA().Item2)
         End Get
         Set(ByVal v As Integer)
-            SetDA(DA().Item1, v, DA().Item3)
+            Dim held = DA()
+            SetDA(held.Item1, v, held.Item3)
         End Set
     End Property
     Public Property TextColor() As Object
@@ -414,7 +432,8 @@ Public Class AcroJSField
             Return DA().Item3
         End Get
         Set(ByVal v As Object)
-            SetDA(DA().Item1, DA().Item2, v)
+            Dim held = DA()
+            SetDA(held.Item1, held.Item2, v)
         End Set
     End Property
 
@@ -534,18 +553,12 @@ Public Class AcroJSField
         Dim parts = TryCast(aColor, Array)
         If parts Is Nothing OrElse Array.IndexOf({"T", "G", "RGB", "CMYK"}, CStr(parts.GetValue(0))) < 0 Then Return
         OnWidgets("/MK", Sub(mk)
-                             If parts.Length < 2 OrElse CStr(parts.GetValue(0)) = "T" Then
-                                 mk.Elements.Remove(strKey)
-                             Else
-                                 mk.Elements(strKey) = New PdfArray(Dictionary.Owner, parts.Cast(Of Object)().Skip(1).Select(Function(x) CType(New PdfReal(CDbl(x)), PdfItem)).ToArray())
-                             End If
+                             Dim values = AcroJSObject.ToPdfColour(Dictionary.Owner, aColor)
+                             If values Is Nothing Then mk.Elements.Remove(strKey) Else mk.Elements(strKey) = values
                          End Sub)
     End Sub
     Private Function Colour(ByVal strKey As String) As Object
-        Dim values = FirstWidget("/MK").Elements.GetArray(strKey)
-        If values Is Nothing Then Return New Object() {"T"}
-        Dim numbers = values.Elements.Select(Function(x) CObj(If(TypeOf x Is PdfInteger, CType(x, PdfInteger).Value, CType(x, PdfReal).Value))).ToArray()
-        Return New Object() {If(numbers.Length = 1, "G", If(numbers.Length = 4, "CMYK", "RGB"))}.Concat(numbers).ToArray()
+        Return If(AcroJSObject.FromPdfColour(AcroJSObject.NumberValues(FirstWidget("/MK").Elements.GetArray(strKey))), New Object() {"T"})
     End Function
     Public Property FillColor() As Object
         Get
