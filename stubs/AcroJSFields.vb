@@ -47,9 +47,8 @@ Partial Public Class AcroJSObject
     ' A default appearance (/DA): the font, its size and the colour (a JavaScript colour array)
     ' of the text; and back, the font, size and colour that one holds.
     Friend Shared Function Appearance(ByVal doc As PdfDocument, ByVal strFont As String, ByVal dblSize As Double, ByVal aColor As Object) As String
-        Dim parts = If(TryCast(aColor, Array), New Object() {"G", 0})
-        Dim op = If(CStr(parts.GetValue(0)) = "RGB", "rg", If(CStr(parts.GetValue(0)) = "CMYK", "k", If(CStr(parts.GetValue(0)) = "G", "g", "")))
-        Dim color = If(op = "", "", " " & String.Join(" ", parts.Cast(Of Object)().Skip(1).Select(Function(v) CDbl(v).ToString(Globalization.CultureInfo.InvariantCulture))) & " " & op)
+        Dim color = ColourOperator(If(TryCast(aColor, Array), New Object() {"G", 0}), False)
+        If color <> "" Then color = " " & color
         Return "/" & FontResource(doc, strFont) & " " & dblSize.ToString(Globalization.CultureInfo.InvariantCulture) & " Tf" & color
     End Function
     Friend Shared Function FromAppearance(ByVal strDA As String) As Tuple(Of String, Double, Object)
@@ -62,10 +61,25 @@ Partial Public Class AcroJSObject
 
     ' JavaScript colour arrays ({"G", grey}, {"RGB", r, g, b}, {"CMYK", c, m, y, k}) and the PDF
     ' arrays of their numbers: {"T"} (transparent) and an array of no colour space have none.
-    Friend Shared Function ToPdfColour(ByVal doc As PdfDocument, ByVal aColor As Object) As PdfArray
+    ' A colour space takes as many numbers as it has components (the callers' arrays may hold
+    ' more slots, or fewer, which are 0).
+    Friend Shared Function ColourNumbers(ByVal aColor As Object) As Double()
         Dim parts = TryCast(aColor, Array)
-        If parts Is Nothing OrElse parts.Length < 2 OrElse Array.IndexOf({"G", "RGB", "CMYK"}, CStr(parts.GetValue(0))) < 0 Then Return Nothing
-        Return New PdfArray(doc, parts.Cast(Of Object)().Skip(1).Select(Function(x) CType(New PdfReal(CDbl(x)), PdfItem)).ToArray())
+        Dim count = If(parts Is Nothing OrElse parts.Length < 2, -1, Array.IndexOf({"", "G", "", "RGB", "CMYK"}, CStr(parts.GetValue(0))))
+        If count < 1 Then Return Nothing
+        Return Enumerable.Range(1, count).Select(Function(i) If(i < parts.Length, CDbl(parts.GetValue(i)), 0R)).ToArray()
+    End Function
+    ' The operator that sets a colour for filling (g, rg, k) or stroking (G, RG, K); "" for none.
+    Friend Shared Function ColourOperator(ByVal aColor As Object, ByVal blnStroke As Boolean) As String
+        Dim numbers = ColourNumbers(aColor)
+        If numbers Is Nothing Then Return ""
+        Dim op = {"g", "", "rg", "k"}(numbers.Length - 1)
+        Return String.Join(" ", numbers.Select(Function(v) v.ToString(Globalization.CultureInfo.InvariantCulture))) & " " & If(blnStroke, op.ToUpper(), op)
+    End Function
+    Friend Shared Function ToPdfColour(ByVal doc As PdfDocument, ByVal aColor As Object) As PdfArray
+        Dim numbers = ColourNumbers(aColor)
+        If numbers Is Nothing Then Return Nothing
+        Return New PdfArray(doc, numbers.Select(Function(x) CType(New PdfReal(x), PdfItem)).ToArray())
     End Function
     Friend Shared Function FromPdfColour(ByVal values As IEnumerable(Of Object)) As Object
         If values Is Nothing Then Return Nothing
@@ -119,6 +133,7 @@ Partial Public Class AcroJSObject
         widget.Elements("/Rect") = New PdfArray(Doc, CType(oCoords, Array).Cast(Of Object)().Select(Function(v) CType(New PdfReal(CDbl(v)), PdfItem)).ToArray())
         Doc.Pages(nPageNum).Annotations.Add(widget)
         field.Dictionary.Elements.GetArray("/Kids").Elements.Add(widget.Reference)
+        field.ShowChecks(widget)
         Return field
     End Function
 
@@ -215,33 +230,60 @@ Public Class AcroJSField
         End Get
         Set(ByVal v As Object)
             If v Is Nothing Then
-                Dictionary.Elements.Remove("/V")
                 ' With no value, every widget of a check box or radio group shows off.
-                If IsCheckable Then OnWidgets("", Sub(w) w.Elements.SetName("/AS", "/Off"))
+                Dictionary.Elements.Remove("/V")
             ElseIf IsCheckable Then
                 Dictionary.Elements.SetName("/V", "/" & CStr(v))
-                Dim widgets = Me.Widgets()
-                For i As Integer = 0 To widgets.Count - 1
-                    Dim export = ExportValue(i)
-                    ' A widget keeps the appearances it has; one without gets its glyph for its
-                    ' export value, its "on" state, and an empty one for Off.
-                    If widgets(i).Elements.GetDictionary("/AP") Is Nothing Then widgets(i).Elements("/AP") = CheckAppearance(widgets(i), export)
-                    widgets(i).Elements.SetName("/AS", If(export = CStr(v), "/" & export, "/Off"))
-                Next
             Else
                 Dictionary.Elements.SetString("/V", CStr(v))
             End If
+            ShowChecks()
         End Set
     End Property
-    ' The normal appearances of a check box's or radio button's widget: its glyph (/MK /CA, a
-    ' check or, for a radio button, a dot) in ZapfDingbats for the on state, nothing for Off.
+    ' The widgets of check boxes and radio buttons whose appearances this stand-in made: those the
+    ' library created (addField) and those that had none. Their appearances are made again when
+    ' the field's look changes; a form's own appearances are kept.
+    Private Shared ReadOnly Made As New Runtime.CompilerServices.ConditionalWeakTable(Of PdfDictionary, Object)
+    Private Shared Function IsMade(ByVal widget As PdfDictionary) As Boolean
+        Dim mark As Object = Nothing
+        Return Made.TryGetValue(widget, mark)
+    End Function
+    ' A check box's or radio group's widgets show checked (/AS) where the value is their export
+    ' value, their "on" state, and Off elsewhere; a widget made by the library (newWidget) or one
+    ' without appearances gets them, and those made here are made again.
+    Friend Sub ShowChecks(Optional ByVal newWidget As PdfDictionary = Nothing)
+        If Not IsCheckable Then Return
+        If newWidget IsNot Nothing AndAlso Not IsMade(newWidget) Then Made.Add(newWidget, Nothing)
+        Dim widgets = Me.Widgets()
+        For i As Integer = 0 To widgets.Count - 1
+            Dim export = ExportValue(i)
+            If widgets(i).Elements.GetDictionary("/AP") Is Nothing AndAlso Not IsMade(widgets(i)) Then Made.Add(widgets(i), Nothing)
+            If IsMade(widgets(i)) Then widgets(i).Elements("/AP") = CheckAppearance(widgets(i), export)
+            widgets(i).Elements.SetName("/AS", If(export = CStr(Value), "/" & export, "/Off"))
+        Next
+    End Sub
+    ' The normal appearances of a check box's or radio button's widget: both states paint its
+    ' background (/MK /BG) and border (/MK /BC, width and style from /BS); the on state adds its
+    ' glyph (/MK /CA, a check or, for a radio button, a dot) in ZapfDingbats in the text colour.
     Private Function CheckAppearance(ByVal widget As PdfDictionary, ByVal strOn As String) As PdfDictionary
         Dim doc = Dictionary.Owner
         Dim r = AcroJSObject.NumberValues(widget.Elements.GetArray("/Rect"))
         Dim w = Math.Abs(CDbl(r(2)) - CDbl(r(0))), h = Math.Abs(CDbl(r(3)) - CDbl(r(1)))
-        Dim glyph = widget.Elements.GetDictionary("/MK")?.Elements.GetString("/CA")
+        Dim mk = If(widget.Elements.GetDictionary("/MK"), New PdfDictionary())
+        Dim glyph = mk.Elements.GetString("/CA")
         If String.IsNullOrEmpty(glyph) Then glyph = If((Dictionary.Elements.GetInteger("/Ff") And (1 << 15)) <> 0, "l", "4")
         Dim size = h * 0.8, inv = Globalization.CultureInfo.InvariantCulture
+        Dim colour = Function(strKey As String, blnStroke As Boolean) AcroJSObject.ColourOperator(AcroJSObject.FromPdfColour(AcroJSObject.NumberValues(mk.Elements.GetArray(strKey))), blnStroke)
+        Dim look = ""
+        If colour("/BG", False) <> "" Then look = String.Format(inv, "q {0} 0 0 {1:0.##} {2:0.##} re f Q ", colour("/BG", False), w, h)
+        If colour("/BC", True) <> "" Then
+            Dim bs = If(widget.Elements.GetDictionary("/BS"), New PdfDictionary())
+            Dim bw = If(bs.Elements.ContainsKey("/W"), bs.Elements.GetReal("/W"), 1)
+            Dim dash = If(bs.Elements.GetName("/S") = "/D", "[3] 0 d ", "")
+            Dim path = If(bs.Elements.GetName("/S") = "/U", String.Format(inv, "0 {0:0.##} m {1:0.##} {0:0.##} l", bw / 2, w), String.Format(inv, "{0:0.##} {0:0.##} {1:0.##} {2:0.##} re", bw / 2, w - bw, h - bw))
+            If bw > 0 Then look &= String.Format(inv, "q {0} {1:0.##} w {2}{3} S Q ", colour("/BC", True), bw, dash, path)
+        End If
+        Dim textColour = AcroJSObject.ColourOperator(If(TryCast(DA().Item3, Array), New Object() {"G", 0}), False)
         Dim form = Function(strOps As String)
                        Dim s As New PdfDictionary(doc)
                        doc.Internals.AddObject(s)
@@ -249,15 +291,16 @@ Public Class AcroJSField
                        s.Elements.SetName("/Subtype", "/Form")
                        s.Elements("/BBox") = New PdfArray(doc, New PdfReal(0), New PdfReal(0), New PdfReal(w), New PdfReal(h))
                        Dim resources As New PdfDictionary(doc), fonts As New PdfDictionary(doc)
-                       fonts.Elements("/ZapfDingbats") = AcroJSObject.AcroForm(doc).Elements.GetDictionary("/DR").Elements.GetDictionary("/Font").Elements("/" & AcroJSObject.FontResource(doc, "ZapfDingbats"))
+                       Dim font = "/" & AcroJSObject.FontResource(doc, "ZapfDingbats")
+                       fonts.Elements("/ZapfDingbats") = AcroJSObject.AcroForm(doc).Elements.GetDictionary("/DR").Elements.GetDictionary("/Font").Elements(font)
                        resources.Elements("/Font") = fonts
                        s.Elements("/Resources") = resources
                        s.CreateStream(Text.Encoding.ASCII.GetBytes(strOps))
                        Return s
                    End Function
         Dim normal As New PdfDictionary(doc)
-        normal.Elements("/" & strOn) = form(String.Format(inv, "q 0 g BT /ZapfDingbats {0:0.##} Tf {1:0.##} {2:0.##} Td ({3}) Tj ET Q", size, (w - size * 0.75) / 2, (h - size * 0.7) / 2, glyph)).Reference
-        normal.Elements("/Off") = form("").Reference
+        normal.Elements("/" & strOn) = form(look & String.Format(inv, "q {4} BT /ZapfDingbats {0:0.##} Tf {1:0.##} {2:0.##} Td ({3}) Tj ET Q", size, (w - size * 0.75) / 2, (h - size * 0.7) / 2, glyph, textColour)).Reference
+        normal.Elements("/Off") = form(look).Reference
         Dim appearance As New PdfDictionary(doc)
         appearance.Elements("/N") = normal
         Return appearance
@@ -275,14 +318,16 @@ Public Class AcroJSField
         End Get
         Set(ByVal v As Object)
             Dictionary.Elements("/Opt") = New PdfArray(Dictionary.Owner, CType(v, Array).Cast(Of Object)().Select(Function(i) CType(New PdfString(CStr(i)), PdfItem)).ToArray())
+            ShowChecks()
         End Set
     End Property
     ' A widget's export value: the field's /Opt entry for it, else the widget's own on state (its
-    ' appearance other than Off), else Yes for a lone widget or its index.
+    ' appearance other than Off, unless this stand-in made it), else Yes for a lone widget or its
+    ' index.
     Private Function ExportValue(ByVal nWidget As Integer) As String
         Dim values = Items()
         If nWidget < values.Count Then Return values(nWidget)
-        Dim normal = Widgets()(nWidget).Elements.GetDictionary("/AP")?.Elements.GetDictionary("/N")
+        Dim normal = If(IsMade(Widgets()(nWidget)), Nothing, Widgets()(nWidget).Elements.GetDictionary("/AP")?.Elements.GetDictionary("/N"))
         Dim onState = normal?.Elements.Keys.FirstOrDefault(Function(k) k <> "/Off")
         If onState IsNot Nothing Then Return onState.TrimStart("/"c)
         Return If(Widgets().Count = 1, "Yes", CStr(nWidget))
@@ -434,6 +479,7 @@ Public Class AcroJSField
         Set(ByVal v As Object)
             Dim held = DA()
             SetDA(held.Item1, held.Item2, v)
+            ShowChecks()
         End Set
     End Property
 
@@ -519,6 +565,7 @@ Public Class AcroJSField
         End Get
         Set(ByVal v As String)
             OnWidgets("/BS", Sub(bs) bs.Elements.SetName("/S", BorderStyles(LCase(v))))
+            ShowChecks()
         End Set
     End Property
     Public Property LineWidth() As Integer
@@ -527,6 +574,7 @@ Public Class AcroJSField
         End Get
         Set(ByVal v As Integer)
             OnWidgets("/BS", Sub(bs) bs.Elements.SetInteger("/W", v))
+            ShowChecks()
         End Set
     End Property
     Private Shared ReadOnly Highlights() As String = {"none", "invert", "push", "outline"}
@@ -556,6 +604,7 @@ Public Class AcroJSField
                              Dim values = AcroJSObject.ToPdfColour(Dictionary.Owner, aColor)
                              If values Is Nothing Then mk.Elements.Remove(strKey) Else mk.Elements(strKey) = values
                          End Sub)
+        ShowChecks()
     End Sub
     Private Function Colour(ByVal strKey As String) As Object
         Return If(AcroJSObject.FromPdfColour(AcroJSObject.NumberValues(FirstWidget("/MK").Elements.GetArray(strKey))), New Object() {"T"})
@@ -584,6 +633,7 @@ Public Class AcroJSField
         End Get
         Set(ByVal v As String)
             OnWidgets("/MK", Sub(mk) mk.Elements.SetString("/CA", Glyphs(LCase(v))))
+            ShowChecks()
         End Set
     End Property
     ' A button's layout: 0 caption only (/MK /TP), and where its icon sits (/MK /IF).

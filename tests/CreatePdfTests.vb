@@ -290,7 +290,7 @@ End Class
 
 Public Class FormFieldTests
 
-    Private Shared Sub AddField(ByVal oDoc As GardeVel.Document, ByVal strName As String, ByVal intTop As Integer, ByVal varValue As Object)
+    Friend Shared Sub AddField(ByVal oDoc As GardeVel.Document, ByVal strName As String, ByVal intTop As Integer, ByVal varValue As Object)
         Dim rect() As Object = {50, intTop, 150, intTop - 50}
         oDoc.CreateTextField(strName, 1, rect, GardeVel.AlignType.pdoAlignCenter, GardeVel.FieldBorderType.pdoFieldBorderSolid, 0, False, 0, "", GardeVel.FieldDisplayType.pdoFieldDisplayVisible, True, False, Nothing, GardeVel.FieldLineWidthType.pdoFieldLineWidthThin, False, False, True, False, Nothing, "", Nothing, GardeVel.FontType.pdoHelvetica, 24, "", varValue, GardeVel.FieldTriggerType.pdoNone, "", GardeVel.RotationType.pdo__0)
     End Sub
@@ -539,6 +539,62 @@ Public Class ViewerFieldTests
         Dim raw = PdfSource(pdf)
         Assert.Equal(New String() {"/Off", "/Off"}, Text.RegularExpressions.Regex.Matches(raw, "/AS(/\w+)").Cast(Of Text.RegularExpressions.Match)().Select(Function(m) m.Groups(1).Value).ToArray())
         Assert.DoesNotMatch("/V/", raw)
+    End Sub
+
+    ' As Form1's Create form fields (Command52): SetColor fills the caller's one-dimensional
+    ' four-slot array, and the field is saved with that colour.
+    <Fact>
+    Public Sub ColourSetThroughSetColorIsSavedOnTheField()
+        Dim pdf = PagesPdf("setcolor", 1)
+        Dim oDoc = Maker().OpenDocument(pdf)
+        FormFieldTests.AddField(oDoc, "Field1", 700, "")
+        Dim RGB(3) As Object
+        oDoc.SetColor(GardeVel.ColorType.pdoLightGray, RGB)
+        oDoc.GetField("Field1").FillColor = RGB
+        oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
+        oDoc.CloseDoc()
+        Assert.Matches("/MK<<[^>]*/BG\[0.75\]", PdfSource(pdf))
+    End Sub
+
+    ' A grey colour takes one number, whatever slots the caller's array has: as a border colour
+    ' and as the text colour in /DA.
+    <Fact>
+    Public Sub FourSlotGreyIsSavedAsOneNumber()
+        Dim pdf = PagesPdf("grey", 1)
+        Dim oDoc = Maker().OpenDocument(pdf)
+        FormFieldTests.AddField(oDoc, "Label1", 700, "")
+        Dim field = oDoc.GetField("Label1")
+        field.StrokeColor = New Object() {"G", 1, 0, 0}
+        field.TextColor = New Object() {"G", 1, 0, 0}
+        oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
+        oDoc.CloseDoc()
+        Dim raw = PdfSource(pdf)
+        Assert.Matches("/BC\[1\]", raw)
+        Assert.Matches("/DA\(/Helvetica 24 Tf 1 g\)", raw)
+    End Sub
+
+    ' As the Radio Button Demo: the created group's unchecked widgets paint their background and
+    ' border, and each widget's on state is its export value.
+    <Fact>
+    Public Sub CreatedRadioWidgetsShowTheirColoursAndBorderWhenOff()
+        Dim pdf = PagesPdf("radiolook", 1)
+        Dim oDoc = Maker().OpenDocument(pdf)
+        Dim fruits As Object() = {"Lemon", "Apple"}
+        For i As Integer = 0 To 1
+            oDoc.CreateRadioButtonField("MyField", 1, New Object() {200, 520 - 30 * i, 220, 500 - 30 * i}, fruits, GardeVel.FieldBorderType.pdoFieldBorderSolid, fruits(i), GardeVel.FieldDisplayType.pdoFieldDisplayVisible, Nothing, 2, False, False, Nothing, "", Nothing, 8, "Select a fruit", Nothing, False, 10, "", 0, 4)
+        Next
+        oDoc.GetField("MyField").FillColor = New Object() {"RGB", 0, 0.7, 1}
+        oDoc.GetField("MyField").Value = "Apple"
+        oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
+        oDoc.CloseDoc()
+        Dim raw = PdfSource(pdf)
+        Dim looks = Text.RegularExpressions.Regex.Matches(raw, "/AP<</N<</(\w+) (\d+) 0 R/Off (\d+) 0 R>>>>").Cast(Of Text.RegularExpressions.Match)().ToList()
+        Assert.Equal(New String() {"Lemon", "Apple"}, looks.Select(Function(m) m.Groups(1).Value).ToArray())
+        Dim content = Function(strObject As String) Text.RegularExpressions.Regex.Match(raw, "\b" & strObject & " 0 obj.*?stream\r?\n(.*?)endstream", Text.RegularExpressions.RegexOptions.Singleline).Groups(1).Value
+        Dim off = content(looks(0).Groups(3).Value)
+        Assert.Contains("0 0.7 1 rg 0 0 20 20 re f", off)
+        Assert.Matches("0 G 2 w [\d.]+ [\d.]+ [\d.]+ [\d.]+ re S", off)
+        Assert.Contains("Tj", content(looks(1).Groups(2).Value))
     End Sub
 
     ' As the Calculated Fields Demo: a created field keeps its text appearance and its script.

@@ -89,69 +89,69 @@ Partial Public Class Document
 
     End Function
     ''' <summary>
-    ''' varColor must be two-dimensional with indexes 0 to 3 in the first dimension. Row 0 holds the
-    ''' colour space and rows 1 to 3 hold the components.
+    ''' varColor must be one-dimensional with indexes 0 to 3. Slot 0 holds the colour space and
+    ''' slots 1 to 3 hold the components.
     ''' </summary>
     Public Sub SetColor(ByVal lngColor As ColorType, ByRef varColor As Array)
 
         On Error GoTo Err_Handler
 
         'initialize
-        varColor(1, 0) = 0
-        varColor(2, 0) = 0
-        varColor(3, 0) = 0
+        varColor(1) = 0
+        varColor(2) = 0
+        varColor(3) = 0
 
         Select Case lngColor
 
             Case ColorType.pdoTransparent
-                varColor(0, 0) = "T"
+                varColor(0) = "T"
 
             Case ColorType.pdoBlack
-                varColor(0, 0) = "G"
+                varColor(0) = "G"
 
             Case ColorType.pdoWhite
-                varColor(0, 0) = "G"
-                varColor(1, 0) = 1
+                varColor(0) = "G"
+                varColor(1) = 1
 
             Case ColorType.pdoRed
-                varColor(0, 0) = "RGB"
-                varColor(1, 0) = 1
+                varColor(0) = "RGB"
+                varColor(1) = 1
 
             Case ColorType.pdoGreen
-                varColor(0, 0) = "RGB"
-                varColor(2, 0) = 1
+                varColor(0) = "RGB"
+                varColor(2) = 1
 
             Case ColorType.pdoBlue
-                varColor(0, 0) = "RGB"
-                varColor(3, 0) = 1
+                varColor(0) = "RGB"
+                varColor(3) = 1
 
             Case ColorType.pdoCyan
-                varColor(0, 0) = "CMYK"
-                varColor(1, 0) = 1
+                varColor(0) = "CMYK"
+                varColor(1) = 1
 
             Case ColorType.pdoMagenta
-                varColor(0, 0) = "CMYK"
-                varColor(2, 0) = 1
+                varColor(0) = "CMYK"
+                varColor(2) = 1
 
             Case ColorType.pdoYellow
-                varColor(0, 0) = "CMYK"
-                varColor(3, 0) = 1
+                varColor(0) = "CMYK"
+                varColor(3) = 1
 
             Case ColorType.pdoDarkGray
-                varColor(0, 0) = "G"
-                varColor(1, 0) = 0.25
+                varColor(0) = "G"
+                varColor(1) = 0.25
 
             Case ColorType.pdoGray
-                varColor(0, 0) = "G"
-                varColor(1, 0) = 0.5
+                varColor(0) = "G"
+                varColor(1) = 0.5
 
             Case ColorType.pdoLightGray
-                varColor(0, 0) = "G"
-                varColor(1, 0) = 0.75
+                varColor(0) = "G"
+                varColor(1) = 0.75
 
             ' Any unknown colour becomes transparent.
             Case Else
-                varColor(0, 0) = "T"
+                varColor(0) = "T"
 
         End Select
 
