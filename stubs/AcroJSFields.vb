@@ -27,11 +27,7 @@ Partial Public Class AcroJSObject
     ' the form's default resources (/DR) under its own name, which /DA strings name.
     Friend Shared Function FontResource(ByVal doc As PdfDocument, ByVal strFont As String) As String
         Dim name = If(String.IsNullOrEmpty(strFont), "Helvetica", strFont)
-        Dim form = AcroForm(doc)
-        If form.Elements.GetDictionary("/DR") Is Nothing Then form.Elements("/DR") = New PdfDictionary(doc)
-        Dim resources = form.Elements.GetDictionary("/DR")
-        If resources.Elements.GetDictionary("/Font") Is Nothing Then resources.Elements("/Font") = New PdfDictionary(doc)
-        Dim fonts = resources.Elements.GetDictionary("/Font")
+        Dim fonts = FormFonts(doc)
         If Not fonts.Elements.ContainsKey("/" & name) Then
             Dim font As New PdfDictionary(doc)
             font.Elements.SetName("/Type", "/Font")
@@ -42,6 +38,15 @@ Partial Public Class AcroJSObject
             fonts.Elements("/" & name) = font.Reference
         End If
         Return name
+    End Function
+
+    ' The fonts of the form's default resources (/DR /Font), made where it has none.
+    Friend Shared Function FormFonts(ByVal doc As PdfDocument) As PdfDictionary
+        Dim form = AcroForm(doc)
+        If form.Elements.GetDictionary("/DR") Is Nothing Then form.Elements("/DR") = New PdfDictionary(doc)
+        Dim resources = form.Elements.GetDictionary("/DR")
+        If resources.Elements.GetDictionary("/Font") Is Nothing Then resources.Elements("/Font") = New PdfDictionary(doc)
+        Return resources.Elements.GetDictionary("/Font")
     End Function
 
     ' A default appearance (/DA): the font, its size and the colour (a JavaScript colour array)
@@ -291,8 +296,7 @@ Public Class AcroJSField
                        s.Elements.SetName("/Subtype", "/Form")
                        s.Elements("/BBox") = New PdfArray(doc, New PdfReal(0), New PdfReal(0), New PdfReal(w), New PdfReal(h))
                        Dim resources As New PdfDictionary(doc), fonts As New PdfDictionary(doc)
-                       Dim font = "/" & AcroJSObject.FontResource(doc, "ZapfDingbats")
-                       fonts.Elements("/ZapfDingbats") = AcroJSObject.AcroForm(doc).Elements.GetDictionary("/DR").Elements.GetDictionary("/Font").Elements(font)
+                       fonts.Elements("/ZapfDingbats") = AcroJSObject.FormFonts(doc).Elements("/" & AcroJSObject.FontResource(doc, "ZapfDingbats"))
                        resources.Elements("/Font") = fonts
                        s.Elements("/Resources") = resources
                        s.CreateStream(Text.Encoding.ASCII.GetBytes(strOps))

@@ -335,17 +335,67 @@ Public Class AcroPDDoc
         Return True
     End Function
     ' Inserts pages nStartPage .. nStartPage+nNumPages-1 of the source after page nInsertPageAfter
-    ' (-1 puts them first).
+    ' (-1 puts them first). The form fields of the inserted pages become fields of this document,
+    ' with the source form's default appearance and fonts; with bBookmarks, the source's
+    ' bookmarks are added to the outline, going to the inserted pages.
     Public Function InsertPages(ByVal nInsertPageAfter As Integer, ByVal iPDDocSource As Object, ByVal nStartPage As Integer, ByVal nNumPages As Integer, ByVal bBookmarks As Integer) As Boolean
         Changed()
         Dim src As PdfDocument = CType(iPDDocSource, AcroPDDoc).ForImport()
-        Dim at As Integer = nInsertPageAfter + 1
-        For i As Integer = nStartPage To Math.Min(nStartPage + nNumPages, src.PageCount) - 1
-            Document.InsertPage(at, src.Pages(i))
-            at += 1
+        Dim last = Math.Min(nStartPage + nNumPages, src.PageCount) - 1
+        If last < nStartPage Then Return True
+        ' The source form's /DA and /DR travel in the first page's resources, which PDFsharp copies
+        ' into this document with the page (and the fonts they name); they are taken off again below.
+        Dim srcForm = src.Internals.Catalog.Elements.GetDictionary("/AcroForm")
+        If srcForm IsNot Nothing Then
+            Dim carried As New PdfDictionary(src)
+            For Each key In {"/DA", "/DR"}
+                If srcForm.Elements.ContainsKey(key) Then carried.Elements(key) = srcForm.Elements(key)
+            Next
+            src.Pages(nStartPage).Resources.Elements(CarriedForm) = carried
+        End If
+        Dim copies As New Dictionary(Of PdfPage, PdfPage)
+        For i As Integer = nStartPage To last
+            copies(src.Pages(i)) = Document.InsertPage(nInsertPageAfter + 1 + i - nStartPage, src.Pages(i))
         Next
+        Dim first = copies(src.Pages(nStartPage))
+        Dim form = first.Resources.Elements.GetDictionary(CarriedForm)
+        first.Resources.Elements.Remove(CarriedForm)
+        For Each page In copies.Values
+            Dim annots = page.Elements.GetArray("/Annots")
+            If annots Is Nothing Then Continue For
+            For Each annot In annots.Elements
+                Dim field = TryCast(If(TryCast(annot, Advanced.PdfReference)?.Value, annot), PdfDictionary)
+                If field Is Nothing OrElse field.Elements.GetName("/Subtype") <> "/Widget" Then Continue For
+                While field.Elements.GetDictionary("/Parent") IsNot Nothing
+                    field = field.Elements.GetDictionary("/Parent")
+                End While
+                Dim fields = AcroJSObject.AcroForm(Document).Elements.GetArray("/Fields")
+                If Not fields.Elements.Contains(field.Reference) Then fields.Elements.Add(field.Reference)
+            Next
+        Next
+        Dim target = Document.Internals.Catalog.Elements.GetDictionary("/AcroForm")
+        If form IsNot Nothing AndAlso target IsNot Nothing Then
+            If Not target.Elements.ContainsKey("/DA") AndAlso form.Elements.ContainsKey("/DA") Then target.Elements("/DA") = form.Elements("/DA")
+            Dim fonts = form.Elements.GetDictionary("/DR")?.Elements.GetDictionary("/Font")
+            If fonts IsNot Nothing Then
+                Dim targetFonts = AcroJSObject.FormFonts(Document)
+                For Each key In fonts.Elements.Keys
+                    If Not targetFonts.Elements.ContainsKey(key) Then targetFonts.Elements(key) = fonts.Elements(key)
+                Next
+            End If
+        End If
+        If bBookmarks <> 0 Then CopyOutlines(src.Outlines, Document.Outlines, copies)
         Return True
     End Function
+    Private Const CarriedForm As String = "/GardeVelCarriedForm"
+    Private Shared Sub CopyOutlines(ByVal items As PdfOutlineCollection, ByVal into As PdfOutlineCollection, ByVal copies As Dictionary(Of PdfPage, PdfPage))
+        For Each o As PdfOutline In items
+            Dim copy As New PdfOutline With {.Title = o.Title, .TextColor = o.TextColor, .Style = o.Style, .Opened = o.Opened}
+            into.Add(copy)
+            If o.DestinationPage IsNot Nothing AndAlso copies.ContainsKey(o.DestinationPage) Then copy.DestinationPage = copies(o.DestinationPage)
+            CopyOutlines(o.Outlines, copy.Outlines, copies)
+        Next
+    End Sub
     Public Function DeletePages(ByVal nStartPage As Integer, ByVal nEndPage As Integer) As Boolean
         If nStartPage < 0 OrElse nEndPage >= Document.PageCount OrElse nStartPage > nEndPage Then Return False
         Changed()

@@ -17,6 +17,10 @@ Public Class PdfDistiller
     Public Function FileToPDF(ByVal strInputPostScript As String, ByVal strOutputPDF As String, ByVal strJobOptions As String) As Short
         If Not File.Exists(strInputPostScript) Then Return 0
         Dim builder As New PdfDocumentBuilder()
+        ' A distilled PDF carries the time it was made as its creation and modification dates.
+        Dim made = "D:" & Date.Now.ToString("yyyyMMddHHmmsszzz", Globalization.CultureInfo.InvariantCulture).Replace(":", "'") & "'"
+        builder.DocumentInformation.CreationDate = made
+        builder.DocumentInformation.ModifiedDate = made
         Dim font = builder.AddStandard14Font(Standard14Font.Courier)
         For Each lines In PostScript.ReadPages(strInputPostScript)
             Dim page = builder.AddPage(PageSize.A4)

@@ -142,6 +142,27 @@ Public Class MergeTests
         End Using
     End Sub
 
+    ' As Form1's Command20: an inserted file's filled field and bookmarks come along with its pages.
+    <Fact>
+    Public Sub InsertedPdfBringsItsFormFieldAndBookmarks()
+        Dim src = PagesPdf("withform", 2)
+        Dim oDoc = Maker().OpenDocument(src)
+        FormFieldTests.AddField(oDoc, "Name", 700, "Filled")
+        oDoc.CreateBookmarksFromArray(New Object(,) {{"A", 1, 1, 30, 500}, {"A.1", 2, 2, 30, 500}})
+        oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
+        oDoc.CloseDoc()
+        Dim pdf = OutFile("mergedform.pdf")
+        Maker().CreatePDFfromMultiPDF(pdf, New String() {PagesPdf("front", 1), src})
+        oDoc = Maker().OpenDocument(pdf)
+        Assert.Equal("Filled", oDoc.GetField("Name").Value)
+        oDoc.CloseDoc()
+        Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
+            Dim marks As UglyToad.PdfPig.Outline.Bookmarks = Nothing
+            Assert.True(doc.TryGetBookmarks(marks))
+            Assert.Equal("A>2[A.1>3]", BookmarkTests.Tree(marks.Roots))
+        End Using
+    End Sub
+
 End Class
 
 Public Class PageTests
@@ -222,6 +243,16 @@ Public Class PageTests
         oDoc.CloseDoc()
         oDoc = Maker().OpenDocument(Path.Combine(Samples, "blank.pdf"))
         Assert.Equal(Date.MinValue & "|" & Date.MinValue, oDoc.CreationDate & "|" & oDoc.ModDate)
+        oDoc.CloseDoc()
+    End Sub
+
+    ' As Form1's Document Properties on a PDF it has just made: the distiller dates it.
+    <Fact>
+    Public Sub DistilledPdfCarriesTheTimeItWasMadeAsBothDates()
+        Dim before = Date.Now.AddSeconds(-1)
+        Dim oDoc = Maker().OpenDocument(PagesPdf("distilled", 1))
+        Assert.Equal(oDoc.CreationDate, oDoc.ModDate)
+        Assert.InRange(CDate(oDoc.CreationDate), before, Date.Now)
         oDoc.CloseDoc()
     End Sub
 
@@ -364,7 +395,7 @@ End Class
 Public Class BookmarkTests
 
     ' The tree of titles, each as "title>page", children in brackets.
-    Private Shared Function Tree(ByVal nodes As IEnumerable(Of UglyToad.PdfPig.Outline.BookmarkNode)) As String
+    Friend Shared Function Tree(ByVal nodes As IEnumerable(Of UglyToad.PdfPig.Outline.BookmarkNode)) As String
         Return String.Join(",", nodes.Select(Function(n) n.Title & ">" & CType(n, UglyToad.PdfPig.Outline.DocumentBookmarkNode).PageNumber & If(n.Children.Count > 0, "[" & Tree(n.Children) & "]", "")))
     End Function
 
