@@ -279,14 +279,14 @@ Public Class AcroJSField
         If String.IsNullOrEmpty(glyph) Then glyph = If((Dictionary.Elements.GetInteger("/Ff") And (1 << 15)) <> 0, "l", "4")
         Dim size = h * 0.8, inv = Globalization.CultureInfo.InvariantCulture
         Dim colour = Function(strKey As String, blnStroke As Boolean) AcroJSObject.ColourOperator(AcroJSObject.FromPdfColour(AcroJSObject.NumberValues(mk.Elements.GetArray(strKey))), blnStroke)
-        Dim look = ""
-        If colour("/BG", False) <> "" Then look = String.Format(inv, "q {0} 0 0 {1:0.##} {2:0.##} re f Q ", colour("/BG", False), w, h)
-        If colour("/BC", True) <> "" Then
+        Dim look = "", fill = colour("/BG", False), stroke = colour("/BC", True)
+        If fill <> "" Then look = String.Format(inv, "q {0} 0 0 {1:0.##} {2:0.##} re f Q ", fill, w, h)
+        If stroke <> "" Then
             Dim bs = If(widget.Elements.GetDictionary("/BS"), New PdfDictionary())
             Dim bw = If(bs.Elements.ContainsKey("/W"), bs.Elements.GetReal("/W"), 1)
             Dim dash = If(bs.Elements.GetName("/S") = "/D", "[3] 0 d ", "")
             Dim path = If(bs.Elements.GetName("/S") = "/U", String.Format(inv, "0 {0:0.##} m {1:0.##} {0:0.##} l", bw / 2, w), String.Format(inv, "{0:0.##} {0:0.##} {1:0.##} {2:0.##} re", bw / 2, w - bw, h - bw))
-            If bw > 0 Then look &= String.Format(inv, "q {0} {1:0.##} w {2}{3} S Q ", colour("/BC", True), bw, dash, path)
+            If bw > 0 Then look &= String.Format(inv, "q {0} {1:0.##} w {2}{3} S Q ", stroke, bw, dash, path)
         End If
         Dim textColour = AcroJSObject.ColourOperator(If(TryCast(DA().Item3, Array), New Object() {"G", 0}), False)
         Dim form = Function(strOps As String)
