@@ -258,11 +258,10 @@ Public Class AcroJSField
     ' without appearances gets them, and those made here are made again.
     Friend Sub ShowChecks(Optional ByVal newWidget As PdfDictionary = Nothing)
         If Not IsCheckable Then Return
-        If newWidget IsNot Nothing AndAlso Not IsMade(newWidget) Then Made.Add(newWidget, Nothing)
         Dim widgets = Me.Widgets()
         For i As Integer = 0 To widgets.Count - 1
+            If (widgets(i) Is newWidget OrElse widgets(i).Elements.GetDictionary("/AP") Is Nothing) AndAlso Not IsMade(widgets(i)) Then Made.Add(widgets(i), Nothing)
             Dim export = ExportValue(i)
-            If widgets(i).Elements.GetDictionary("/AP") Is Nothing AndAlso Not IsMade(widgets(i)) Then Made.Add(widgets(i), Nothing)
             If IsMade(widgets(i)) Then widgets(i).Elements("/AP") = CheckAppearance(widgets(i), export)
             widgets(i).Elements.SetName("/AS", If(export = CStr(Value), "/" & export, "/Off"))
         Next
