@@ -408,13 +408,14 @@ Partial Friend Class Form1
         ufield.Value = "27560"
         udoc.Save(GardeVel.SaveType.pdoSaveEntireFile, newpdffile) 'Save as new file and return the filename in last argument
         udoc.CloseDoc()
+        ustream.Close()
         oPDFmaker.OpenPDF(newpdffile)
     End Sub
 
 
     ''' <summary>
     ''' Builds one letter per row of the query. Each letter goes to report&lt;c&gt;.pdf, and c
-    ''' starts at 0. nd has three slots, indices 0 to 2, and each row read takes the next one.
+    ''' starts at 0. nd starts with three slots, indices 0 to 2, and grows as needed. Each row read takes the next one.
     ''' </summary>
     Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button7.Click
         'Create a series of personalized form letters from database queries
@@ -445,6 +446,7 @@ Partial Friend Class Form1
 
             While dr.Read()
                 FileName = AppPath & "\report" & c & ".pdf"
+                If c >= nd.Length Then ReDim Preserve nd(c)
                 nd(c) = New GardeVel.NewDocument(1, 1, 1, 1)
                 nd(c).AddImage(AppPath & "\logo.jpg", 0, 0, 0, 0)
                 nd(c).NewLine(10)
