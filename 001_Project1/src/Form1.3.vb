@@ -322,13 +322,13 @@ Partial Friend Class Form1
 
         'Create the PS File
         oPDFmaker.CreatePSfromExcel(strPSFFile, strExcelFile, 1, SheetName)
-        ' This check does not exit, and nothing clears Err before the checks that follow, so an
-        ' Excel failure is reported again at the Word check and at the final check, and the merged
-        ' PDF is then not opened.
+        ' This check does not exit; it clears Err, so the Word check and the final check report
+        ' only their own failures.
         If Err.Number Then
 
             MsgBox(Err.Number & " : " & Err.Description, MsgBoxStyle.Exclamation, "Error Message")
             MsgBox("Excel must be installed on this machine.", MsgBoxStyle.Information, "Message")
+            Err.Clear()
 
         End If
 
@@ -597,9 +597,15 @@ Partial Friend Class Form1
         'Assign values to variables
         strPDFFile = AppPath & "\multiple.pdf"
         strImgPDF = AppPath & "\image.pdf"
-        ' The image conversion is not checked on its own; a failure here stays in Err and shows up
-        ' in the Excel check below.
+        ' The image conversion is checked on its own and Err is cleared, so a failure here is not
+        ' reported by the Excel check below.
         oPDFmaker.CreatePDFfromImageFile(strImgPDF, AppPath & "\image1.jpg", "My PDF file", "Jane Sample", "Cute girl", "keywords go here")
+        If Err.Number Then
+
+            MsgBox(Err.Number & " : " & Err.Description, MsgBoxStyle.Exclamation, "Error Message")
+            Err.Clear()
+
+        End If
         strExcelFile = AppPath & "\sample.xls"
         SheetName = "October"
         strPDFExcel = AppPath & "\sample.pdf"
@@ -815,8 +821,8 @@ Partial Friend Class Form1
 
     ''' <summary>
     ''' The merge scans AppPath for "*.pdf" and writes all.pdf into that same folder, so the pattern
-    ''' also matches all.pdf; after one run, the earlier all.pdf is among the files found by the
-    ''' next merge, along with every other sample output.
+    ''' also matches all.pdf; any earlier all.pdf is deleted first so it is not among the files
+    ''' found by the merge, which takes every other sample output.
     ''' </summary>
     Private Sub Command20_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Command20.Click
 
@@ -836,6 +842,9 @@ Partial Friend Class Form1
 
         'Assign values to variables
         strPDFFile = AppPath & "\all.pdf"
+
+        'Remove the previous merged output so it is not merged again
+        File.Delete(strPDFFile)
 
         'Merge all PDF files into one file
         oPDFmaker.CreatePDFfromMultiPDFinDir(strPDFFile, AppPath, "*.pdf", 1, 0)
