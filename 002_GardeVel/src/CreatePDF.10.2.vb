@@ -53,7 +53,7 @@ Partial Public NotInheritable Class CreatePDF
 
                 If Val(AcrobatVersion()) < 6 Then
                     objRegistry = Registry.CurrentUser.OpenSubKey(EncodedText.Decoder.Decode("UwBvAGYAdAB3AGEAcgBlAFwAXABBAGQAbwBiAGUAXABcAEEAYwByAG8AYgBhAHQAIABQAEQARgBXAHIAaQB0AGUAcgA="), True)
-                    objRegistry.SetValue(EncodedText.Decoder.Decode("UABEAEYARgBpAGwAZQBuAGEAbQBlAA=="), strPDFFile)
+                    objRegistry.SetValue(EncodedText.Decoder.Decode("UABEAEYARgBpAGwAZQBuAGEAbQBlAA=="), strFile)
                     objRegistry.Close()
                     objRegistry = Nothing
                 End If
