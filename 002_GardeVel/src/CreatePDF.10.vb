@@ -103,7 +103,9 @@ Partial Public NotInheritable Class CreatePDF
                     ' fit in a Short.
                     iLast = objPDFDocOriginal.GetNumPages() - 1
                     objPDFDocInsert = CreateObject("AcroExch.PDDoc")
-                    objPDFDocInsert.Open(strDirectoryTemp & varArrayPDFDocs(i, 0))
+                    If objPDFDocInsert.Open(strDirectoryTemp & varArrayPDFDocs(i, 0)) = False Then
+                        Err.Raise(APP_ERROR, , "Unable to open document " & varArrayPDFDocs(i, 0) & ".")
+                    End If
                     iLastPageforInsert = objPDFDocInsert.GetNumPages()
                     ' Copies pages starting at 0 for the source's full page count, so the whole
                     ' source is appended after iLast; the final True asks Acrobat to carry the
