@@ -106,7 +106,8 @@ ErrorHandler:
 			If Trim(strKeywords) <> "" Then objPDDoc.SetInfo("Keywords", strKeywords)
 			If objPDDoc.Save(37, strPDFFile) <> True Then
 				objPDDoc.Close
-				GoTo ErrorHandler
+				objPDDoc = Nothing
+				Err.Raise(APP_ERROR, Assembly.GetExecutingAssembly.GetName.Name, "File " & strPDFFile & " could not be saved.")
 			End If
 			objPDDoc.Close
 		End If
@@ -151,12 +152,13 @@ ErrorHandler:
 					strTempFiles(intTempFileCount) = TempFilePath & "_temp_" & CStr(intTempFileCount) & ".pdf"
 					If File.Exists(strTempFiles(intTempFileCount)) Then Kill(strTempFiles(intTempFileCount))
 					Me.CreatePDFfromImageFile(strTempFiles(intTempFileCount), varImageFiles(intFileCount))
-					intTempFileCount = intTempFileCount + 1
+					If File.Exists(strTempFiles(intTempFileCount)) Then intTempFileCount = intTempFileCount + 1
 				End If
 			Next
 			' When no image exists, nothing is written and an existing target file is left in
 			' place.
 			If intTempFileCount <> 0 Then
+				ReDim Preserve strTempFiles(0 To intTempFileCount - 1)
 				If File.Exists(strPDFFile) Then Kill(strPDFFile)
 				Me.CreatePDFfromMultiPDF(strPDFFile, strTempFiles)
 				' Temporaries are deleted only after the merge returns. If the merge throws, they
