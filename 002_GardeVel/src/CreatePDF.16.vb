@@ -317,6 +317,10 @@ Partial Public NotInheritable Class CreatePDF
                 '//We need to check if the Postscript file exists. If not exit loop and wait for file creation
                 WaitForFileCreation(strPSFile)
 
+                '//Release the Active Sheet
+                Marshal.ReleaseComObject(objWorkSheet)
+                objWorkSheet = Nothing
+
             Next i
 
             ' Excel is released before the PostScript files are combined, as in the single-sheet
@@ -362,8 +366,8 @@ Partial Public NotInheritable Class CreatePDF
             If Not objWorkbooks Is Nothing Then
                 '//Release the Active Sheet
                 objWorkbooks.Close(False)
-                ' Only the worksheet from the last pass is held here; earlier sheets were replaced
-                ' in the loop without being released.
+                ' Only a worksheet still held when a pass failed is released here; each finished
+                ' pass releases its own sheet in the loop.
                 If Not objWorkSheet Is Nothing Then
                     Marshal.ReleaseComObject(objWorkSheet)
                 End If
