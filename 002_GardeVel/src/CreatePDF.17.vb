@@ -88,6 +88,8 @@ Partial Public NotInheritable Class CreatePDF
 
                 ' Called after each print and before the next sheet is handled.
                 WaitForFileCreation(strPSFile)
+                Marshal.ReleaseComObject(rngItem)
+                rngItem = Nothing
             Next
 
             objXL.DisplayAlerts = True
@@ -212,6 +214,8 @@ Partial Public NotInheritable Class CreatePDF
                 End Select
 
                 WaitForFileCreation(strPSFile)
+                Marshal.ReleaseComObject(rngItem)
+                rngItem = Nothing
             Next
 
             objXL.DisplayAlerts = True
