@@ -139,6 +139,8 @@ Partial Public NotInheritable Class CreatePDF
                     Collate:=True, PrToFilename:=strKillString, ActivePrinter:=strDistiller)
                 End If
                 WaitForFileCreation(strKillString)   'This is needed or you'll possibly get a trappable error.
+                Marshal.ReleaseComObject(objXLSheet)
+                objXLSheet = Nothing
             Next i
 
             ' Close(False) discards the page-setup changes made above, such as PrintGridlines
@@ -299,6 +301,8 @@ Partial Public NotInheritable Class CreatePDF
                     Collate:=True, PrToFilename:=strKillString, ActivePrinter:=strDistiller)
                 End If
                 WaitForFileCreation(strKillString)   'This is needed or you'll possibly get a trappable error.
+                Marshal.ReleaseComObject(objXLSheet)
+                objXLSheet = Nothing
             Next i
 
             objXlApp.DisplayAlerts = True
