@@ -134,6 +134,9 @@ Partial Public NotInheritable Class CreatePDF
                 'make sure PS file is created - wait if need be
                 WaitForFileCreation((strTempFile))
 
+                Marshal.ReleaseComObject(objExcelSheet)
+                objExcelSheet = Nothing
+
             Next
 
             'close and release Excel objects
@@ -294,6 +297,9 @@ Partial Public NotInheritable Class CreatePDF
 
                 'make sure PS file is created - wait if need be
                 WaitForFileCreation((strTempFile))
+
+                Marshal.ReleaseComObject(objExcelSheet)
+                objExcelSheet = Nothing
 
             Next
 
