@@ -124,6 +124,9 @@ Partial Public NotInheritable Class CreatePDF
 
             objAppXL.DisplayAlerts = True
 
+            If Not (objWS Is Nothing) Then Marshal.ReleaseComObject(objWS)
+            objWS = Nothing
+
             ' Closing without saving keeps the PageSetup changes, gridlines and first page number,
             ' out of the workbook on disk.
             objWb.Close(False)
@@ -257,6 +260,9 @@ Partial Public NotInheritable Class CreatePDF
             Next i
 
             objAppXL.DisplayAlerts = True
+
+            If Not (objWS Is Nothing) Then Marshal.ReleaseComObject(objWS)
+            objWS = Nothing
 
             objWb.Close(False)
             Marshal.ReleaseComObject(objWb)
