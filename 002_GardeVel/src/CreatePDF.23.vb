@@ -70,6 +70,12 @@ Partial Public NotInheritable Class CreatePDF
             objWordApp.ActivePrinter = strCurrentPrinter
             objWordApp.DisplayAlerts = -1
         Catch Ex As Exception
+            If objWordApp IsNot Nothing AndAlso strCurrentPrinter IsNot Nothing Then
+                Try
+                    objWordApp.ActivePrinter = strCurrentPrinter
+                Catch
+                End Try
+            End If
             ' Ex.ToString puts the original type and stack trace in the message, and Ex stays
             ' as InnerException.
             Throw New System.Exception(Ex.ToString, Ex)
@@ -128,6 +134,12 @@ Partial Public NotInheritable Class CreatePDF
             objWordApp.ActivePrinter = strCurrentPrinter
             objWordApp.DisplayAlerts = -1
         Catch Ex As Exception
+            If objWordApp IsNot Nothing AndAlso strCurrentPrinter IsNot Nothing Then
+                Try
+                    objWordApp.ActivePrinter = strCurrentPrinter
+                Catch
+                End Try
+            End If
             Throw New System.Exception(Ex.ToString, Ex)
         Finally
             If objMiscFile IsNot Nothing Then
@@ -180,6 +192,12 @@ Partial Public NotInheritable Class CreatePDF
             objWordApp.ActivePrinter = strCurrentPrinter
             objWordApp.DisplayAlerts = -1
         Catch Ex As Exception
+            If objWordApp IsNot Nothing AndAlso strCurrentPrinter IsNot Nothing Then
+                Try
+                    objWordApp.ActivePrinter = strCurrentPrinter
+                Catch
+                End Try
+            End If
             Throw New System.Exception(Ex.ToString, Ex)
         Finally
             If objMiscFile IsNot Nothing Then
@@ -216,6 +234,8 @@ Partial Public NotInheritable Class CreatePDF
         Dim intRet As Integer
         Dim blnOpenOK As Boolean
         Dim objPDFDoc, objAcrApp, objAcrAVDoc As Object
+        Dim intErrNumber As Integer
+        Dim strErrDescription As String
 
         If Not File.Exists(strPDFFile) = True Then
             Err.Raise(APP_ERROR, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, "File " & strPDFFile & " does not exist.")
@@ -260,17 +280,19 @@ Partial Public NotInheritable Class CreatePDF
             blnOpenOK = True
         Else
             intRet = objPDFDoc.Open(strPDFFile)
-            ' Val reads the leading number of the version text, so "6.0" gives 6 and takes
-            ' this branch.
-            If Val(AcrobatVersion()) > 5 Then
-                ' The view title is the file name after the last backslash. For
-                ' "C:\Docs\a.pdf", InStrRev gives 8 and Mid from 9 gives "a.pdf"; with no
-                ' backslash the whole path is used.
-                objAcrAVDoc = objPDFDoc.OpenAVDoc(Mid$(strPDFFile, InStrRev(strPDFFile, "\") + 1))
-            Else
-                objAcrAVDoc = objPDFDoc.OpenAVDoc("")
+            blnOpenOK = (intRet <> 0)
+            If blnOpenOK Then
+                ' Val reads the leading number of the version text, so "6.0" gives 6 and takes
+                ' this branch.
+                If Val(AcrobatVersion()) > 5 Then
+                    ' The view title is the file name after the last backslash. For
+                    ' "C:\Docs\a.pdf", InStrRev gives 8 and Mid from 9 gives "a.pdf"; with no
+                    ' backslash the whole path is used.
+                    objAcrAVDoc = objPDFDoc.OpenAVDoc(Mid$(strPDFFile, InStrRev(strPDFFile, "\") + 1))
+                Else
+                    objAcrAVDoc = objPDFDoc.OpenAVDoc("")
+                End If
             End If
-            blnOpenOK = True
         End If
 
         If blnOpenOK Then
@@ -303,6 +325,8 @@ Partial Public NotInheritable Class CreatePDF
         Exit Sub
 
 CPDF_Error:
+        intErrNumber = Err.Number
+        strErrDescription = Err.Description
         ' Resume Next lets every cleanup step run even when an earlier one fails or an object
         ' is Nothing.
         On Error Resume Next
@@ -320,9 +344,9 @@ CPDF_Error:
             Marshal.ReleaseComObject(objAcrApp)
             objAcrApp = Nothing
         End If
-        ' Raises again with the current Err number and description, using the assembly name as
+        ' Raises again with the saved Err number and description, using the assembly name as
         ' the source.
-        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description)
+        Err.Raise(intErrNumber, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, strErrDescription)
 
     End Sub
 #End Region
