@@ -355,7 +355,7 @@ Partial Public NotInheritable Class CreatePDF
 			' reports as active.
 			objAcroAVDoc = objAcroApp.GetActiveDoc
 
-			' When no valid active document exists, nothing is saved and no error is raised, and
+			' When no valid active document exists or the save fails, an error is raised, and
 			' the PDF deleted earlier stays absent.
 			If objAcroAVDoc.IsValid() Then
 				objAcroPDDoc = objAcroAVDoc.GetPDDoc
@@ -363,9 +363,13 @@ Partial Public NotInheritable Class CreatePDF
 				' If we saved successfully then wait until file is created
 				If objAcroPDDoc.Save(37, strPDFFile) = True Then
 					WaitForFileCreation(strPDFFile)
+				Else
+					Err.Raise(APP_ERROR, Nothing, "Acrobat could not save " & strPDFFile & ".")
 				End If
 
 				objAcroPDDoc.Close()
+			Else
+				Err.Raise(APP_ERROR, Nothing, "Acrobat has no valid active document.")
 			End If
 
 		Catch ex As Exception
