@@ -85,6 +85,8 @@ Partial Public NotInheritable Class CreatePDF
         objAcr = Nothing
         Exit Sub
 CreateBookmarksInPDF_Error:
+        Dim lngErrNum As Integer = Err.Number
+        Dim strErrDesc As String = Err.Description
         ' Resume Next lets cleanup go on even if a Close or Exit call fails, so every object is
         ' still released.
         On Error Resume Next
@@ -104,7 +106,7 @@ CreateBookmarksInPDF_Error:
         End If
         ' Passes the original error number and description on to the caller, with the source set
         ' to this assembly.
-        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description)
+        Err.Raise(lngErrNum, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, strErrDesc)
     End Sub
 
     ''' <summary>
@@ -164,6 +166,8 @@ CreateBookmarksInPDF_Error:
         objAcr = Nothing
         Exit Sub
 CreateBookmarksInPDF_Error:
+        Dim lngErrNum As Integer = Err.Number
+        Dim strErrDesc As String = Err.Description
         On Error Resume Next
         If Not objAcrAVDoc Is Nothing Then
             objAcrAVDoc.Close(True)
@@ -179,6 +183,6 @@ CreateBookmarksInPDF_Error:
             Marshal.ReleaseComObject(objAcr)
             objAcr = Nothing
         End If
-        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description)
+        Err.Raise(lngErrNum, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, strErrDesc)
     End Sub
 End Class
