@@ -62,17 +62,17 @@ Partial Public NotInheritable Class CreatePDF
             ' Without a password the PDDoc opens the file directly, then a view is made so
             ' FindText and the menu commands have a window to work in.
             lngCount = objDoc.Open(strPDFFile)
+            blnOpened = (lngCount <> 0)
             ' Val reads the leading number of the version string, e.g. "6.0" gives 6 and takes the
             ' file-name branch, while "5.1" gives 5 and passes an empty title.
-            If Val(AcrobatVersion()) > 5 Then
+            If blnOpened AndAlso Val(AcrobatVersion()) > 5 Then
                 ' E.g. "C:\Docs\Report.pdf" gives "Report.pdf"; a path with no backslash is used
                 ' whole, because InStrRev returns 0 and Mid starts at 1.
                 strTempStr = Mid(strPDFFile, InStrRev(strPDFFile, "\") + 1)
                 objAVDoc = objDoc.OpenAVDoc(strTempStr)
-            Else
+            ElseIf blnOpened Then
                 objAVDoc = objDoc.OpenAVDoc("")
             End If
-            blnOpened = True
         End If
 
         If blnOpened Then
@@ -119,6 +119,7 @@ Partial Public NotInheritable Class CreatePDF
         objApp = Nothing
         Exit Sub
 ErrRtn:
+        Dim lngErrNum As Integer = Err.Number, strErrDesc As String = Err.Description
         ' Keeps the cleanup going if any close or exit call itself fails.
         On Error Resume Next
         ' The view closes without saving, so bookmarks added before the failure are lost unless
@@ -131,7 +132,8 @@ ErrRtn:
             Marshal.ReleaseComObject(objApp)
             objApp = Nothing
         End If
-        Err.Raise(Err.Number, Assembly.GetExecutingAssembly.GetName.Name, Err.Description)
+        On Error GoTo 0
+        Err.Raise(lngErrNum, Assembly.GetExecutingAssembly.GetName.Name, strErrDesc)
     End Sub
 
     ''' <summary>
@@ -184,15 +186,15 @@ ErrRtn:
             blnOpened = True
         Else
             lngCount = objDoc.Open(strPDFFile)
+            blnOpened = (lngCount <> 0)
             ' Same version test as the other overload: 6 or above passes the file name as the view
             ' title.
-            If Val(AcrobatVersion()) > 5 Then
+            If blnOpened AndAlso Val(AcrobatVersion()) > 5 Then
                 strTempStr = Mid(strPDFFile, InStrRev(strPDFFile, "\") + 1)
                 objAVDoc = objDoc.OpenAVDoc(strTempStr)
-            Else
+            ElseIf blnOpened Then
                 objAVDoc = objDoc.OpenAVDoc("")
             End If
-            blnOpened = True
         End If
 
         If blnOpened Then
@@ -232,6 +234,7 @@ ErrRtn:
         objApp = Nothing
         Exit Sub
 ErrRtn:
+        Dim lngErrNum As Integer = Err.Number, strErrDesc As String = Err.Description
         On Error Resume Next
         ' Closing without saving discards bookmarks added before the failure unless Save had
         ' already run.
@@ -243,6 +246,7 @@ ErrRtn:
             Marshal.ReleaseComObject(objApp)
             objApp = Nothing
         End If
-        Err.Raise(Err.Number, Assembly.GetExecutingAssembly.GetName.Name, Err.Description)
+        On Error GoTo 0
+        Err.Raise(lngErrNum, Assembly.GetExecutingAssembly.GetName.Name, strErrDesc)
     End Sub
 End Class
