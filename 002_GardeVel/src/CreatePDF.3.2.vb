@@ -97,6 +97,8 @@ Partial Public NotInheritable Class CreatePDF
 
                 'Check the created temp file
                 Call IsSaveAsPDF(strTempPDFFile)
+                Marshal.ReleaseComObject(xlSheets)
+                xlSheets = Nothing
             Next i
 
             xlApp.DisplayAlerts = True
