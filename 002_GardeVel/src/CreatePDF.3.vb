@@ -102,6 +102,7 @@ Partial Public NotInheritable Class CreatePDF
 ' The handler rewinds the recordset so the caller's cursor is on the first row, just as after a
 ' successful run.
 CloseFileError:
+        FileClose(intFreeFile)
         objRecd.MoveFirst()
         RecordsetToTextFile = -1
         Exit Function
@@ -276,6 +277,7 @@ CloseFileError:
         'so, if varArray is dimmed as Array instead of an Object, varArray will be dimmed as a one D array
         'in such a case, we wouldn't get a trappable error.  This error is for .NET
         If VarType(varArray).ToString <> "Object" Then
+            FileClose(intFreeFile)
             TextFileToOneDArray = -2
             Exit Function
         End If
