@@ -119,6 +119,7 @@ Partial Public NotInheritable Class CreatePDF
         Exit Sub
 
 CreatePDFError:
+        Dim intErrNumber As Integer = Err.Number, strErrDescription As String = Err.Description
         ' Resume Next keeps the cleanup going when a Close or Exit fails on a half-open document.
         On Error Resume Next
 
@@ -139,8 +140,9 @@ CreatePDFError:
             objAvPDFApp = Nothing
         End If
 
-        ' Raises Err's current number and description again, with this assembly as the source.
-        Err.Raise(Err.Number, Assembly.GetExecutingAssembly().GetName().Name, Err.Description)
+        ' Raises the saved number and description again, with this assembly as the source.
+        On Error GoTo 0
+        Err.Raise(intErrNumber, Assembly.GetExecutingAssembly().GetName().Name, strErrDescription)
     End Sub
 
     ''' <summary>
@@ -202,6 +204,7 @@ CreatePDFError:
         Exit Sub
 
 CreatePDFError:
+        Dim intErrNumber As Integer = Err.Number, strErrDescription As String = Err.Description
         On Error Resume Next
 
         If Not objAvAVDoc Is Nothing Then
@@ -222,7 +225,8 @@ CreatePDFError:
         End If
 
         ' After cleanup the error reaches the caller, as in the multi-title method.
-        Err.Raise(Err.Number, Assembly.GetExecutingAssembly().GetName().Name, Err.Description)
+        On Error GoTo 0
+        Err.Raise(intErrNumber, Assembly.GetExecutingAssembly().GetName().Name, strErrDescription)
     End Sub
 
 End Class
