@@ -17,6 +17,8 @@ Partial Public NotInheritable Class CreatePDF
         Dim objAcrobatAVDoc As Object
         Dim intRetVal As Integer
         Dim blnFileOpen As Boolean
+        Dim lngErrNum As Integer
+        Dim strErrDesc As String
 
         If Not File.Exists(strPDFFile) Then
             Err.Raise(APP_ERROR, Assembly.GetExecutingAssembly().GetName().Name, "File " & strPDFFile & " does not exist.")
@@ -105,6 +107,8 @@ Partial Public NotInheritable Class CreatePDF
         Exit Sub
 
 ErrProc:
+        lngErrNum = Err.Number
+        strErrDesc = Err.Description
         On Error Resume Next
         If Not objAcrobatAVDoc Is Nothing Then
             objAcrobatAVDoc.Close(True)
@@ -120,7 +124,7 @@ ErrProc:
             Marshal.ReleaseComObject(objAcrobatApp)
             objAcrobatApp = Nothing
         End If
-        Err.Raise(Err.Number, Assembly.GetExecutingAssembly().GetName().Name, Err.Description)
+        Err.Raise(lngErrNum, Assembly.GetExecutingAssembly().GetName().Name, strErrDesc)
 
     End Sub
 
@@ -136,6 +140,8 @@ ErrProc:
         Dim intRetVal As Integer
         Dim blnFileOpen As Boolean
         Dim FileName As String
+        Dim lngErrNum As Integer
+        Dim strErrDesc As String
 
         On Error GoTo ErrProc
 
@@ -143,13 +149,15 @@ ErrProc:
         objAcrobatPDFDoc = CreateObject("AcroExch.PDDoc")
 
         intRetVal = objAcrobatPDFDoc.Open(strPDFFile)
-        If Val(AcrobatVersion()) > 5 Then
-            FileName = Mid$(strPDFFile, InStrRev(strPDFFile, "\") + 1)
-            objAcrobatAVDoc = objAcrobatPDFDoc.OpenAVDoc(FileName)
-        Else
-            objAcrobatAVDoc = objAcrobatPDFDoc.OpenAVDoc("")
+        If intRetVal <> 0 Then
+            If Val(AcrobatVersion()) > 5 Then
+                FileName = Mid$(strPDFFile, InStrRev(strPDFFile, "\") + 1)
+                objAcrobatAVDoc = objAcrobatPDFDoc.OpenAVDoc(FileName)
+            Else
+                objAcrobatAVDoc = objAcrobatPDFDoc.OpenAVDoc("")
+            End If
+            blnFileOpen = True
         End If
-        blnFileOpen = True
 
         If blnFileOpen Then
             If lngPageAlign < 0 Or lngPageAlign > 2 Then
@@ -219,6 +227,8 @@ ErrProc:
         Exit Sub
 
 ErrProc:
+        lngErrNum = Err.Number
+        strErrDesc = Err.Description
 
         On Error Resume Next
         If Not objAcrobatAVDoc Is Nothing Then
@@ -237,7 +247,7 @@ ErrProc:
             objAcrobatApp = Nothing
         End If
 
-        Err.Raise(Err.Number, Assembly.GetExecutingAssembly().GetName().Name, Err.Description)
+        Err.Raise(lngErrNum, Assembly.GetExecutingAssembly().GetName().Name, strErrDesc)
     End Sub
 
 End Class
