@@ -97,6 +97,8 @@ Partial Public NotInheritable Class CreatePDF
         Dim bAcroOpen As Boolean
         Dim lngRC As Integer
         Dim strPDFFileShort As String
+        Dim lngErrNumber As Integer
+        Dim strErrDescription As String
 
         ' Late-bound Acrobat automation objects; the App is needed for menu commands and for Exit.
         objAcroApp = CreateObject("AcroExch.App")
@@ -138,6 +140,7 @@ Partial Public NotInheritable Class CreatePDF
             ' Opens the file without a window; OpenAVDoc then shows it so Acrobat's menu commands
             ' can act on it.
             lngRC = objAcroPDDoc.Open(strPDFFile)
+            If lngRC = 0 Then Err.Raise(APP_ERROR, , "Can't open file " & strPDFFile & ".")
             ' Val reads the leading number of the version string, e.g. "7.0" gives 7, so only
             ' Acrobat 6 and later get a window title.
             If Val(AcrobatVersion()) > 5 Then
@@ -233,6 +236,8 @@ Partial Public NotInheritable Class CreatePDF
 
         Exit Sub
 Error_Handle:
+        lngErrNumber = Err.Number
+        strErrDescription = Err.Description
         ' Resume Next lets every cleanup step run even when a close fails or an object is already
         ' gone.
         On Error Resume Next
@@ -251,7 +256,8 @@ Error_Handle:
             Marshal.ReleaseComObject(objAcroApp)
             objAcroApp = Nothing
         End If
-        Err.Raise(Err.Number, Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description)
+        On Error GoTo 0
+        Err.Raise(lngErrNumber, Reflection.Assembly.GetExecutingAssembly.GetName.Name, strErrDescription)
 
     End Sub
 
