@@ -104,6 +104,8 @@ Partial Public NotInheritable Class CreatePDF
         Dim objPDFAcroPD As Object
         objPDFAcroPD = CreateObject("AcroExch.PDDoc")
         Dim strShortName As String
+        Dim lngErrNumber As Integer
+        Dim strErrDescription As String
 
         If Trim(strOpenPassword) <> "" Then
 
@@ -123,8 +125,10 @@ Partial Public NotInheritable Class CreatePDF
 
             objPDFAcroAV = CreateObject("AcroExch.AVDoc")
             objPDFAcroAV.Open(strPDFFile, "")
+            Call Marshal.ReleaseComObject(objPDFAcroAV)
 
             objPDFAcroAV = objPDFAcroApp.GetActiveDoc
+            Call Marshal.ReleaseComObject(objPDFAcroPD)
             objPDFAcroPD = objPDFAcroAV.GetPDDoc
             blnOpen = True
 
@@ -132,17 +136,17 @@ Partial Public NotInheritable Class CreatePDF
 
             lngResult = objPDFAcroPD.Open(strPDFFile)
 
-            If Val(AcrobatVersion()) > 5 Then
+            If lngResult <> 0 And Val(AcrobatVersion()) > 5 Then
 
                 strShortName = Mid$(strPDFFile, InStrRev(strPDFFile, "\") + 1)
 
                 objPDFAcroAV = objPDFAcroPD.OpenAVDoc(strShortName)
-            Else
+            ElseIf lngResult <> 0 Then
 
                 objPDFAcroAV = objPDFAcroPD.OpenAVDoc("")
 
             End If
-            blnOpen = True
+            blnOpen = (lngResult <> 0)
 
         End If
 
@@ -218,6 +222,10 @@ Partial Public NotInheritable Class CreatePDF
                             lngCustomTextAlign & "~" & _
                             "7" & "~", AppWinStyle.Hide)
                 End If
+            Else
+
+                Err.Raise(APP_ERROR, , PDFSEND_MSG)
+
             End If
 
             objPDFAcroApp.MenuItemExecute("COMP:AddHeadFoot")
@@ -242,6 +250,8 @@ Partial Public NotInheritable Class CreatePDF
 
 ErrHandler:
 
+        lngErrNumber = Err.Number
+        strErrDescription = Err.Description
         On Error Resume Next
 
         If Not objPDFAcroAV Is Nothing Then
@@ -266,7 +276,8 @@ ErrHandler:
 
         End If
 
-        Err.Raise(Err.Number, Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description)
+        On Error GoTo 0
+        Err.Raise(lngErrNumber, Reflection.Assembly.GetExecutingAssembly.GetName.Name, strErrDescription)
 
     End Sub
 
