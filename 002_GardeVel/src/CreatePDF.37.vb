@@ -76,8 +76,8 @@ Partial Public NotInheritable Class CreatePDF
             If (lngDateAlign < 0 Or lngDateAlign > 2) Then lngDateAlign = AlignType.pdoAlignLeft
             If (lngCustomTextAlign < 0 Or lngCustomTextAlign > 2) Then lngCustomTextAlign = AlignType.pdoAlignLeft
 
-            ' Unlike the password branch, a missing helper raises nothing here, and the menu
-            ' command below still runs.
+            ' As in the password branch, a missing helper raises an error here, and the menu
+            ' command below does not run.
             If System.IO.File.Exists(m_strWinSysDir & "\pdfosend.exe") Then
                 ' The final field passes 6 for Acrobat versions below 7 and 7 for any later one;
                 ' all other fields are the same in both calls.
@@ -92,6 +92,8 @@ Partial Public NotInheritable Class CreatePDF
                 Else
                     ret = Shell(m_strAppPath & "\pdfosend.exe add headers & footers~" & IIf(strHeaderWindowCaption = "", "add headers & footers", strHeaderWindowCaption) & "~" & CStr(intFontName) & "~" & CStr(intFontSize) & "~" & CStr(intPageStyle) & "~" & CStr(lngPageAlign) & "~" & CStr(intDateStyle) & "~" & CStr(lngDateAlign) & "~" & strCustomText & "~" & CStr(lngCustomTextAlign) & "~7~", AppWinStyle.Hide)
                 End If
+            Else
+                Err.Raise(APP_ERROR, , PDFSEND_MSG)
             End If
 
             ' This command opens the dialog that the already started helper fills in, so it must
@@ -119,6 +121,8 @@ Partial Public NotInheritable Class CreatePDF
 ErrHandler:
         ' Each cleanup step runs even if an earlier one fails. Only objects that were actually
         ' created are closed.
+        Dim lngErrNumber As Integer = Err.Number
+        Dim strErrDescription As String = Err.Description
         On Error Resume Next
         If Not AVDoc Is Nothing Then
             AVDoc.Close(True)
@@ -137,7 +141,7 @@ ErrHandler:
         End If
 
         ' Raises again with the assembly name as the source.
-        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, Err.Description)
+        Err.Raise(lngErrNumber, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, strErrDescription)
     End Sub
 
     ''' <summary>
@@ -160,6 +164,7 @@ ErrHandler:
         PDDoc = CreateObject("AcroExch.PDDoc")
         ' Same open sequence as the header method uses when no password is given.
         ret = PDDoc.Open(strPDFFile)
+        If ret = 0 Then Err.Raise(APP_ERROR, , "Can't open file " & strPDFFile & ".")
 
         If Val(AcrobatVersion) > 5.0 Then
             Dim shortPDFFileName As String
@@ -198,6 +203,8 @@ ErrHandler:
         Exit Sub
 ErrHandler:
         ' Same guarded cleanup as the header method, so a partly opened document is still closed.
+        Dim lngErrNumber As Integer = Err.Number
+        Dim strErrDescription As String = Err.Description
         On Error Resume Next
         If Not AVDoc Is Nothing Then
             AVDoc.Close(True)
@@ -216,7 +223,7 @@ ErrHandler:
         End If
 
         ' Raises again with the assembly name as the source, as the header method does.
-        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, Err.Description)
+        Err.Raise(lngErrNumber, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, strErrDescription)
     End Sub
 
 End Class
