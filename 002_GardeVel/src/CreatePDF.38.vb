@@ -15,6 +15,8 @@ Imports System.Reflection
 Partial Public NotInheritable Class CreatePDF
 
     Public Sub CreateLinksInPDF(ByVal strPDFFile As String, ByVal strOpenPassword As String)
+        Dim iErrNumber As Integer
+        Dim strErrDescription As String
         Dim objAcroApp As Object
         Dim objAcroDoc As Object
         Dim objAcroAVDoc As Object
@@ -68,6 +70,7 @@ Partial Public NotInheritable Class CreatePDF
             bOK = True
         Else
             iPID = objAcroDoc.Open(strPDFFile)
+            If iPID = 0 Then Err.Raise(APP_ERROR, , "Can't open file " & strPDFFile & ".")
             ' Val takes the leading number of the version string, so "7.0" gives 7 and only
             ' versions above 5 pass a title.
             If Val(AcrobatVersion()) > 5 Then
@@ -106,6 +109,8 @@ Partial Public NotInheritable Class CreatePDF
         End If
         Exit Sub
 PDFError:
+        iErrNumber = Err.Number
+        strErrDescription = Err.Description
         ' Resume Next keeps cleanup going if a close or exit call itself fails, so each object
         ' still set gets its close attempted.
         On Error Resume Next
@@ -122,14 +127,16 @@ PDFError:
             Marshal.ReleaseComObject(objAcroApp)
             objAcroApp = Nothing
         End If
-        ' Re-raises with Err's current number and description, with this assembly as source.
-        Err.Raise(Err.Number, Assembly.GetExecutingAssembly.GetName.Name, Err.Description)
+        ' Re-raises with the number and description saved on entry, with this assembly as source.
+        Err.Raise(iErrNumber, Assembly.GetExecutingAssembly.GetName.Name, strErrDescription)
     End Sub
     ''' <summary>
     ''' Same sequence as the two-argument overload, except that the caption field sent to the open
     ''' helper can be chosen.
     ''' </summary>
     Public Sub CreateLinksInPDF(ByVal strPDFFile As String, ByVal strOpenPassword As String, ByVal strOpenWindowCaption As String)
+        Dim iErrNumber As Integer
+        Dim strErrDescription As String
         Dim objAcroApp As Object
         Dim objAcroDoc As Object
         Dim objAcroAVDoc As Object
@@ -210,6 +217,8 @@ PDFError:
 ' Same cleanup as the other overload: close the view, then the document, then the application, and
 ' re-raise.
 PDFError:
+        iErrNumber = Err.Number
+        strErrDescription = Err.Description
         On Error Resume Next
         If Not (objAcroAVDoc Is Nothing) Then
             objAcroAVDoc.Close(True)
@@ -224,7 +233,7 @@ PDFError:
             Marshal.ReleaseComObject(objAcroApp)
             objAcroApp = Nothing
         End If
-        Err.Raise(Err.Number, Assembly.GetExecutingAssembly.GetName.Name, Err.Description)
+        Err.Raise(iErrNumber, Assembly.GetExecutingAssembly.GetName.Name, strErrDescription)
     End Sub
 
 End Class
