@@ -100,6 +100,8 @@ Partial Public NotInheritable Class CreatePDF
 RestoreState:
 		' Resume Next lets every cleanup step run even if an object is half-opened or already
 		' closed.
+		Dim lngErrNumber As Integer = Err.Number
+		Dim strErrDescription As String = Err.Description
 		On Error Resume Next
 		'Release the objects and close the application even though an error occurred
 		If Not (objAVDoc Is Nothing) Then
@@ -120,7 +122,7 @@ RestoreState:
 
 		' Re-raises the original number and description with this assembly as source, after
 		' Acrobat has been shut down.
-		Err.Raise(Err.Number, Assembly.GetExecutingAssembly.GetName().Name, Err.Description)
+		Err.Raise(lngErrNumber, Assembly.GetExecutingAssembly.GetName().Name, strErrDescription)
 	End Sub
 
 	Public Sub CreatePDFfromWord(ByVal strPDFFile As String, ByVal strWordDocument As String)
@@ -162,6 +164,9 @@ RestoreState:
 		Catch ex As Exception
 			Throw New Exception(ex.ToString, ex)
 		Finally
+			If Not (objWDApp Is Nothing) AndAlso Not String.IsNullOrEmpty(strActivePrinter) Then
+				objWDApp.ActivePrinter = strActivePrinter
+			End If
 			If Not (objDoc Is Nothing) Then
 				' Close(False) discards changes, so the source document is not modified.
 				objDoc.Close(False)
