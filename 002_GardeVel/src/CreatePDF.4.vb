@@ -54,6 +54,7 @@ Partial Public NotInheritable Class CreatePDF
 		
 		If VarType(varArray).ToString <> "Object" Then
 			'---varArray is not an array---
+			FileClose(shtFile)
 			TextFileToArray = -2
 			Exit Function
 		End If
@@ -111,7 +112,7 @@ Partial Public NotInheritable Class CreatePDF
 					' delimiter inside quotes still splits the field.
 					If blnRemoveQuotes Then
 						'remove encapsulating quotes if any
-						If Left(strField, 1) = """" And Right(strField, 1) = """" Then
+						If Len(strField) > 1 And Left(strField, 1) = """" And Right(strField, 1) = """" Then
 							strField = Mid(strField, 2, Len(strField) - 2)
 						End If
 					End If
@@ -208,6 +209,7 @@ ErrorHandler:
 		Exit Function
 		
 ErrorHandler: 
+		FileClose(shtFile)
 		TwoDArrayToTextFile = -2
 		
 	End Function
