@@ -44,7 +44,7 @@ Partial Public NotInheritable Class CreatePDF
         Dim objWordDoc As Object = Nothing
         Dim objWordApp As Object = Nothing
         Dim strPSFile As String
-        Dim strOldPrinter As String
+        Dim strOldPrinter As String = Nothing
 
         Try
 
@@ -101,6 +101,7 @@ Partial Public NotInheritable Class CreatePDF
             End If
 
             If (Not objWordApp Is Nothing) Then
+                If strOldPrinter IsNot Nothing Then objWordApp.ActivePrinter = strOldPrinter
                 objWordApp.Quit()
                 ' Releasing the COM reference lets the Word process end instead of lingering after
                 ' Quit.
@@ -135,7 +136,7 @@ Partial Public NotInheritable Class CreatePDF
         Dim objWordDoc As Object = Nothing
         Dim objWordApp As Object = Nothing
         Dim strPSFile As String
-        Dim strOldPrinter As String
+        Dim strOldPrinter As String = Nothing
 
         Try
 
@@ -179,6 +180,7 @@ Partial Public NotInheritable Class CreatePDF
             End If
 
             If (Not objWordApp Is Nothing) Then
+                If strOldPrinter IsNot Nothing Then objWordApp.ActivePrinter = strOldPrinter
                 objWordApp.Quit()
                 Marshal.ReleaseComObject(objWordApp) : objWordApp = Nothing
             End If
@@ -212,7 +214,7 @@ Partial Public NotInheritable Class CreatePDF
         Dim objWordDoc As Object = Nothing
         Dim objWordApp As Object = Nothing
         Dim strPSFile As String
-        Dim strOldPrinter As String
+        Dim strOldPrinter As String = Nothing
 
         Try
 
@@ -259,6 +261,7 @@ Partial Public NotInheritable Class CreatePDF
             End If
 
             If (Not objWordApp Is Nothing) Then
+                If strOldPrinter IsNot Nothing Then objWordApp.ActivePrinter = strOldPrinter
                 objWordApp.Quit()
                 Marshal.ReleaseComObject(objWordApp) : objWordApp = Nothing
             End If
