@@ -181,7 +181,7 @@ Partial Public NotInheritable Class CreatePDF
         Finally
             ' Still holds an object only when an error came before the normal cleanup above.
             If Not objDrwDoc Is Nothing Then
-                objDrwDoc.Close()
+                objDrwDoc.Close(False)
                 Marshal.ReleaseComObject(objDrwDoc)
                 objDrwDoc = Nothing
             End If
