@@ -131,10 +131,10 @@ Partial Public NotInheritable Class CreatePDF
                     WaitForFileCreation(m_pdfURL)
                 End If
 
-                ' The index mirrors the layout index, so layout names indexed 0 and 1 leave two
-                ' temporary paths in the same order.
-                ReDim Preserve arrayPDFFile(i)
-                arrayPDFFile(i) = m_pdfURL
+                ' The index is the layout's offset from the lower bound, so layout names indexed 0
+                ' and 1 leave two temporary paths in the same order.
+                ReDim Preserve arrayPDFFile(i - LBound(varLayouts))
+                arrayPDFFile(i - LBound(varLayouts)) = m_pdfURL
             Next
 
             ' Closing and quitting here, then setting both references to Nothing, makes the
@@ -167,7 +167,7 @@ Partial Public NotInheritable Class CreatePDF
             ' Reached with live references only when the Try failed part-way, so AutoCAD is not
             ' left running in the background.
             If (objActiveDocument Is Nothing = False) Then
-                objActiveDocument.Close()
+                objActiveDocument.Close(False)
                 Marshal.ReleaseComObject(objActiveDocument)
                 objActiveDocument = Nothing
             End If
@@ -257,8 +257,8 @@ Partial Public NotInheritable Class CreatePDF
                     If blnCloseAcrobat Then CloseAcrobat()
                 End If
 
-                ReDim Preserve arrayPDFFile(i)
-                arrayPDFFile(i) = m_pdfURL
+                ReDim Preserve arrayPDFFile(i - LBound(varLayouts))
+                arrayPDFFile(i - LBound(varLayouts)) = m_pdfURL
             Next
 
             objActiveDocument.Close(False)
@@ -281,7 +281,7 @@ Partial Public NotInheritable Class CreatePDF
             Throw New System.Exception(ex.ToString(), ex)
         Finally
             If (objActiveDocument Is Nothing = False) Then
-                objActiveDocument.Close()
+                objActiveDocument.Close(False)
                 Marshal.ReleaseComObject(objActiveDocument)
                 objActiveDocument = Nothing
             End If
@@ -374,8 +374,8 @@ Partial Public NotInheritable Class CreatePDF
                     If blnCloseAcrobat Then CloseAcrobat()
                 End If
 
-                ReDim Preserve arrayPDFFile(i)
-                arrayPDFFile(i) = m_pdfURL
+                ReDim Preserve arrayPDFFile(i - LBound(varLayouts))
+                arrayPDFFile(i - LBound(varLayouts)) = m_pdfURL
             Next
 
             objActiveDocument.Close(False)
@@ -402,7 +402,7 @@ Partial Public NotInheritable Class CreatePDF
             Throw New System.Exception(ex.ToString(), ex)
         Finally
             If (objActiveDocument Is Nothing = False) Then
-                objActiveDocument.Close()
+                objActiveDocument.Close(False)
                 Marshal.ReleaseComObject(objActiveDocument)
                 objActiveDocument = Nothing
             End If
