@@ -120,7 +120,7 @@ Partial Public NotInheritable Class CreatePDF
             ' References are still set here only when a failure came before the normal shutdown
             ' finished, so the drawing and AutoCAD are closed and released on that path too.
             If AcadDoc IsNot Nothing Then
-                AcadDoc.Close()
+                AcadDoc.Close(False)
                 Marshal.ReleaseComObject(AcadDoc)
                 AcadDoc = Nothing
             End If
@@ -128,6 +128,11 @@ Partial Public NotInheritable Class CreatePDF
                 AcadApp.Quit()
                 Marshal.ReleaseComObject(AcadApp)
                 AcadApp = Nothing
+            End If
+            If astrDistPS IsNot Nothing Then
+                For intI = LBound(astrDistPS) To UBound(astrDistPS)
+                    If File.Exists(astrDistPS(intI)) Then Kill(astrDistPS(intI))
+                Next
             End If
         End Try
 
@@ -210,7 +215,7 @@ Partial Public NotInheritable Class CreatePDF
             Throw New Exception(ex.ToString(), ex)
         Finally
             If AcadDoc IsNot Nothing Then
-                AcadDoc.Close()
+                AcadDoc.Close(False)
                 Marshal.ReleaseComObject(AcadDoc)
                 AcadDoc = Nothing
             End If
@@ -218,6 +223,11 @@ Partial Public NotInheritable Class CreatePDF
                 AcadApp.Quit()
                 Marshal.ReleaseComObject(AcadApp)
                 AcadApp = Nothing
+            End If
+            If astrDistPS IsNot Nothing Then
+                For intI = LBound(astrDistPS) To UBound(astrDistPS)
+                    If File.Exists(astrDistPS(intI)) Then Kill(astrDistPS(intI))
+                Next
             End If
         End Try
     End Sub
@@ -302,7 +312,7 @@ Partial Public NotInheritable Class CreatePDF
             Throw New Exception(ex.ToString(), ex)
         Finally
             If AcadDoc IsNot Nothing Then
-                AcadDoc.Close()
+                AcadDoc.Close(False)
                 Marshal.ReleaseComObject(AcadDoc)
                 AcadDoc = Nothing
             End If
@@ -310,6 +320,11 @@ Partial Public NotInheritable Class CreatePDF
                 AcadApp.Quit()
                 Marshal.ReleaseComObject(AcadApp)
                 AcadApp = Nothing
+            End If
+            If astrDistPS IsNot Nothing Then
+                For intI = LBound(astrDistPS) To UBound(astrDistPS)
+                    If File.Exists(astrDistPS(intI)) Then Kill(astrDistPS(intI))
+                Next
             End If
         End Try
     End Sub
