@@ -155,7 +155,7 @@ Partial Public NotInheritable Class CreatePDF
             If Not objAcadDWG Is Nothing Then
                 ' Live objects reach this point only when an error stopped the run before the
                 ' normal close, so AutoCAD is not left running.
-                objAcadDWG.Close()
+                objAcadDWG.Close(False)
                 Marshal.ReleaseComObject(objAcadDWG)
                 objAcadDWG = Nothing
             End If
@@ -273,7 +273,7 @@ Partial Public NotInheritable Class CreatePDF
         Finally
             ' there is a risk that the AutoCAD file could be left open
             If Not objAcadDWG Is Nothing Then
-                objAcadDWG.Close()
+                objAcadDWG.Close(False)
                 Marshal.ReleaseComObject(objAcadDWG)
                 objAcadDWG = Nothing
             End If
