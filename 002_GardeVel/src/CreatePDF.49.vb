@@ -219,7 +219,7 @@ Partial Public NotInheritable Class CreatePDF
             Throw New Exception(err.ToString, err)
         Finally
             If Not varDoc Is Nothing Then
-                varDoc.Close()
+                varDoc.Close(False)
                 Marshal.ReleaseComObject(varDoc)
                 varDoc = Nothing
             End If
@@ -277,7 +277,7 @@ Partial Public NotInheritable Class CreatePDF
             ' Cleanup runs even when the plot or the wait fails, so AutoCAD is quit on every path
             ' that created it.
             If Not varDoc Is Nothing Then
-                varDoc.Close()
+                varDoc.Close(False)
                 Marshal.ReleaseComObject(varDoc)
                 varDoc = Nothing
             End If
