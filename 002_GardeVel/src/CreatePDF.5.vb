@@ -39,6 +39,7 @@ Partial Public NotInheritable Class CreatePDF
                                      Optional ByVal strWriteResPassword As String = "") As Short
 
         Dim objExcel As Object
+        Dim blnStartedExcel As Boolean
         Dim objWorkbook As Object
         Dim objWorksheet As Object
         Dim varType As Short
@@ -70,13 +71,15 @@ Partial Public NotInheritable Class CreatePDF
 
             End If
 
+            blnStartedExcel = True
+
         End If
 
         ' varArray must come in as an object-typed value such as Nothing; a String or numeric
         ' argument has another VariantType and ends the call with -2 after Excel is quit.
         If VB.VarType(varArray).ToString() <> "Object" Then
 
-            objExcel.Quit()
+            If blnStartedExcel Then objExcel.Quit()
             Marshal.ReleaseComObject(objExcel)
             objExcel = Nothing
 
@@ -90,7 +93,7 @@ Partial Public NotInheritable Class CreatePDF
 
         If Err.Number Then
 
-            objExcel.Quit()
+            If blnStartedExcel Then objExcel.Quit()
             Marshal.ReleaseComObject(objExcel)
             objExcel = Nothing
 
@@ -137,7 +140,7 @@ Partial Public NotInheritable Class CreatePDF
                 Marshal.ReleaseComObject(objWorkbook)
                 objWorkbook = Nothing
 
-                objExcel.Quit()
+                If blnStartedExcel Then objExcel.Quit()
                 Marshal.ReleaseComObject(objExcel)
                 objExcel = Nothing
 
@@ -154,7 +157,7 @@ Partial Public NotInheritable Class CreatePDF
             Marshal.ReleaseComObject(objWorkbook)
             objWorkbook = Nothing
 
-            objExcel.Quit()
+            If blnStartedExcel Then objExcel.Quit()
             Marshal.ReleaseComObject(objExcel)
             objExcel = Nothing
 
@@ -188,13 +191,13 @@ Partial Public NotInheritable Class CreatePDF
 
         Next lngRow
 
-        ' Quit runs on whichever instance was obtained, including one that was already running
-        ' when the call attached to it.
+        ' Quit runs only on an instance this call started; one that was already running when the
+        ' call attached to it is left open.
         objWorkbook.Close()
         Marshal.ReleaseComObject(objWorkbook)
         objWorkbook = Nothing
 
-        objExcel.Quit()
+        If blnStartedExcel Then objExcel.Quit()
         Marshal.ReleaseComObject(objExcel)
         objExcel = Nothing
 
@@ -351,6 +354,8 @@ Err_Handler_1:
         Dim objAcroPDDoc As Object
         Dim strSaveFile As String
         Dim blnFileOpened As Boolean
+        Dim lngErrNumber As Integer
+        Dim strErrDescription As String
         Dim iX As Integer
 
         ' Raised before the error handler is set, so the caller gets it without any Acrobat
@@ -415,12 +420,14 @@ Err_Handler_1:
 
             '  No Password
             iX = objAcroPDDoc.Open(strPDFFile)
-            ' Keeps the text after the last backslash as the window title, e.g. C:\Docs\report.pdf
-            ' gives report.pdf; with no backslash InStrRev returns 0 and the whole string is kept.
-            strSaveFile = VB.Mid(strPDFFile, InStrRev(strPDFFile, "\") + 1)
-            objAcroAVDoc = objAcroPDDoc.OpenAVDoc(strSaveFile)
+            If iX <> 0 Then
+                ' Keeps the text after the last backslash as the window title, e.g. C:\Docs\report.pdf
+                ' gives report.pdf; with no backslash InStrRev returns 0 and the whole string is kept.
+                strSaveFile = VB.Mid(strPDFFile, InStrRev(strPDFFile, "\") + 1)
+                objAcroAVDoc = objAcroPDDoc.OpenAVDoc(strSaveFile)
 
-            blnFileOpened = True
+                blnFileOpened = True
+            End If
 
         End If
 
@@ -500,6 +507,8 @@ Err_Handler_1:
         End If
 
 Err_Handler_1:
+        lngErrNumber = Err.Number
+        strErrDescription = Err.Description
         ' Cleanup runs under Resume Next so a failing Close or Exit does not stop the remaining
         ' releases.
         On Error Resume Next
@@ -526,9 +535,10 @@ Err_Handler_1:
 
         End If
 
-        Err.Raise(Err.Number, _
+        On Error GoTo 0
+        Err.Raise(lngErrNumber, _
                    Assembly.GetExecutingAssembly.GetName.Name, _
-                   Err.Description)
+                   strErrDescription)
 
         Exit Sub
 
