@@ -98,10 +98,10 @@ Partial Public NotInheritable Class CreatePDF
                 ' The path is recorded only after the wait returns, so the list holds one PS file
                 ' per report in report order.
                 WaitForFileCreation(strFilePS)
-                ' Grows the list to match the loop index: three reports indexed 0 to 2 leave an
-                ' array of three paths.
-                ReDim Preserve strFilePSs(iRptCnt)
-                strFilePSs(iRptCnt) = strFilePS
+                ' Grows the list in step with the loop, counted from the lower bound: three reports
+                ' leave an array of three paths indexed 0 to 2.
+                ReDim Preserve strFilePSs(iRptCnt - LBound(varReportNames))
+                strFilePSs(iRptCnt - LBound(varReportNames)) = strFilePS
             Next
             '//Close .mdb
             objAccess.CloseCurrentDatabase()
@@ -217,10 +217,10 @@ Partial Public NotInheritable Class CreatePDF
                 End If
                 objAccess.DoCmd.Close(3, varReportNames(iRptCnt), 2)
                 WaitForFileCreation(strFilePS)
-                ' Resizes in step with the loop so each report's PS path sits at the same index as
-                ' its report name.
-                ReDim Preserve strFilePSs(iRptCnt)
-                strFilePSs(iRptCnt) = strFilePS
+                ' Resizes in step with the loop so each report's PS path sits at its report's
+                ' position, counted from zero.
+                ReDim Preserve strFilePSs(iRptCnt - LBound(varReportNames))
+                strFilePSs(iRptCnt - LBound(varReportNames)) = strFilePS
             Next
 
             '//Close .mdb
