@@ -33,7 +33,7 @@ Partial Public NotInheritable Class CreatePDF
 		Dim intShellID As Integer
 		Dim strFile As String
 		Dim i As Short
-		' Filled by ReDim Preserve to index i, so each path sits at the same index as its report
+		' Filled by ReDim Preserve from index 0, so each path sits in the same order as its report
 		' name.
 		Dim varPostscriptFiles() As String
 		
@@ -95,8 +95,8 @@ Partial Public NotInheritable Class CreatePDF
 				' returns.
 				WaitForFileCreation(strFile)
 
-				ReDim Preserve varPostscriptFiles(i)
-				varPostscriptFiles(i) = strFile
+				ReDim Preserve varPostscriptFiles(i - LBound(varReportNames))
+				varPostscriptFiles(i - LBound(varReportNames)) = strFile
 			Next i
 			
             ' Quitting here and setting the reference to Nothing makes Finally skip the second
@@ -204,8 +204,8 @@ Partial Public NotInheritable Class CreatePDF
                 ' Blocks before the path is recorded, keeping the reports strictly one at a time.
                 WaitForFileCreation(strFile)
 
-                ReDim Preserve varPostscriptFiles(i)
-                varPostscriptFiles(i) = strFile
+                ReDim Preserve varPostscriptFiles(i - LBound(varReportNames))
+                varPostscriptFiles(i - LBound(varReportNames)) = strFile
             Next i
 
             objMsAccess.CloseCurrentDatabase()
