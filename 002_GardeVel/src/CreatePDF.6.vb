@@ -148,6 +148,10 @@ Partial Public NotInheritable Class CreatePDF
                         lngRet = Shell(m_strAppPath & "\pdfosend.exe save as8" & "~" & strSaveWindowCaption & "~" & strFile & "~" & CStr(lngFileType) & "~", AppWinStyle.Hide)
                     End If
 
+                Else
+
+                    Err.Raise(APP_ERROR, , PDFSEND_MSG)
+
                 End If
 
             End If
@@ -334,7 +338,7 @@ LabelError:
         FileClose(intFreeFile)
 
         If Not Doc Is Nothing Then
-            Doc.Close(True)
+            Doc.Close()
             Doc = Nothing
         End If
 
