@@ -125,9 +125,10 @@ Partial Public NotInheritable Class CreatePDF
                     Call WaitForFileCreation(strPDFfn)
                 End If
 
-                ' Grows the list by one on each pass, so the list index matches the report index.
-                ReDim Preserve astrPDF(iI)
-                astrPDF(iI) = strPDFfn
+                ' Grows the list by one on each pass, so the list starts at index zero whatever the
+                ' lower bound of the report array.
+                ReDim Preserve astrPDF(iI - LBound(varReportNames))
+                astrPDF(iI - LBound(varReportNames)) = strPDFfn
             Next
 
             ' The session is closed and released before the merge, and setting objApp to Nothing
@@ -207,7 +208,7 @@ Partial Public NotInheritable Class CreatePDF
             ' At 8 or below the password is not passed, so the database is opened with only its
             ' path.
             If m_AccVer > 8 Then
-                objApp.OpenCurrentDatabase(strDatabase, strPassword)
+                objApp.OpenCurrentDatabase(strDatabase, False, strPassword)
             Else
                 objApp.OpenCurrentDatabase(strDatabase)
             End If
@@ -252,9 +253,9 @@ Partial Public NotInheritable Class CreatePDF
                     Call WaitForFileCreation(strPDFfn)
                 End If
 
-                ' Same as above: the list index matches the report index.
-                ReDim Preserve astrPDF(iI)
-                astrPDF(iI) = strPDFfn
+                ' Same as above: the list starts at index zero.
+                ReDim Preserve astrPDF(iI - LBound(varReportNames))
+                astrPDF(iI - LBound(varReportNames)) = strPDFfn
             Next
 
             objApp.CloseCurrentDatabase()
