@@ -83,7 +83,7 @@ Partial Public NotInheritable Class CreatePDF
                     ' The older writer reads its output name from the PDFFilename value under the
                     ' current user, so it is written before each print.
                     regKey = Registry.CurrentUser.OpenSubKey("Software\\Adobe\\Acrobat PDFWriter", True)
-                    regKey.SetValue("PDFFilename", strPDFFile)
+                    regKey.SetValue("PDFFilename", strTempFile)
                     regKey.Close()
                     regKey = Nothing
                 End If
@@ -200,7 +200,7 @@ Partial Public NotInheritable Class CreatePDF
                 strTempFile &= UniqueFileName() & ".pdf"
                 If Val(AcrobatVersion()) < 6 Then
                     regKey = Registry.CurrentUser.OpenSubKey("Software\\Adobe\\Acrobat PDFWriter", True)
-                    regKey.SetValue("PDFFilename", strPDFFile)
+                    regKey.SetValue("PDFFilename", strTempFile)
                     regKey.Close()
                     regKey = Nothing
                 End If
