@@ -158,6 +158,10 @@ Partial Public NotInheritable Class CreatePDF
         Exit Sub
 
 MyErrHandle:
+        ' The original error is kept so that it can be raised again after cleanup.
+        Dim intErrNumber As Integer = Err.Number
+        Dim strErrDescription As String = Err.Description
+
         ' Errors raised while closing are ignored, so each object that exists still gets its own
         ' cleanup attempt.
         On Error Resume Next
@@ -177,8 +181,9 @@ MyErrHandle:
             Acrobat = Nothing
         End If
 
-        Err.Raise(Err.Number, Assembly.GetExecutingAssembly.GetName().Name, _
-                  Err.Description)
+        On Error GoTo 0
+        Err.Raise(intErrNumber, Assembly.GetExecutingAssembly.GetName().Name, _
+                  strErrDescription)
 
     End Sub
 
