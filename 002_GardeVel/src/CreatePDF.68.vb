@@ -84,7 +84,7 @@ Partial Public NotInheritable Class CreatePDF
             WaitForFileCreation(strTempPSFile)
 
             ' On the success path this is the only place the printer and alerts are restored; the
-            ' Finally block only closes the document and quits Word.
+            ' Finally block puts back only the printer before it quits Word.
             appWordpIdentity.ActivePrinter = OrigPrinterName
             ' -1 turns all of Word's alerts back on.
             appWordpIdentity.DisplayAlerts = -1
@@ -124,6 +124,13 @@ Partial Public NotInheritable Class CreatePDF
             ' If CreateObject succeeded but a later step failed, this quits the Word process so it
             ' does not keep running.
             If Not appWordpIdentity Is Nothing Then
+                ' Puts back the printer saved before the switch when a later step failed.
+                If Not OrigPrinterName Is Nothing Then
+                    Try
+                        appWordpIdentity.ActivePrinter = OrigPrinterName
+                    Catch
+                    End Try
+                End If
                 'Close the host application
                 appWordpIdentity.Quit()
                 Marshal.ReleaseComObject(appWordpIdentity)
@@ -212,6 +219,13 @@ Partial Public NotInheritable Class CreatePDF
             End If
 
             If Not appWordpIdentity Is Nothing Then
+                ' Puts back the printer saved before the switch when a later step failed.
+                If Not OrigPrinterName Is Nothing Then
+                    Try
+                        appWordpIdentity.ActivePrinter = OrigPrinterName
+                    Catch
+                    End Try
+                End If
                 'Close the host application
                 appWordpIdentity.Quit()
                 Marshal.ReleaseComObject(appWordpIdentity)
@@ -309,6 +323,13 @@ Partial Public NotInheritable Class CreatePDF
             End If
 
             If Not appWordpIdentity Is Nothing Then
+                ' Puts back the printer saved before the switch when a later step failed.
+                If Not OrigPrinterName Is Nothing Then
+                    Try
+                        appWordpIdentity.ActivePrinter = OrigPrinterName
+                    Catch
+                    End Try
+                End If
                 'Close the host application
                 appWordpIdentity.Quit()
                 Marshal.ReleaseComObject(appWordpIdentity)
@@ -401,6 +422,13 @@ Partial Public NotInheritable Class CreatePDF
             ' Quits the Word instance started above when a failure left it running, then releases
             ' the COM reference.
             If Not appWordpIdentity Is Nothing Then
+                ' Puts back the printer saved before the switch when a later step failed.
+                If Not OrigPrinterName Is Nothing Then
+                    Try
+                        appWordpIdentity.ActivePrinter = OrigPrinterName
+                    Catch
+                    End Try
+                End If
                 'Close the host application
                 appWordpIdentity.Quit()
                 Marshal.ReleaseComObject(appWordpIdentity)
