@@ -96,7 +96,7 @@ Partial Public NotInheritable Class CreatePDF
             ' Without a password the PDF is opened straight into the PDDoc, with no Acrobat window
             ' or dialog.
             pageCount = acroPDDoc.Open(strPDFFile)
-            blnOpenSuccess = True
+            blnOpenSuccess = (pageCount <> 0)
 
         End If
 
@@ -267,7 +267,7 @@ ErrorLabel:
 
         Else
             pageCount = acroPDDoc.Open(strPDFFile)
-            blnOpenSuccess = True
+            blnOpenSuccess = (pageCount <> 0)
 
         End If
 
