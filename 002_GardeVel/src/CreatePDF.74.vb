@@ -100,7 +100,10 @@ Partial Public NotInheritable Class CreatePDF
             ' so the application is still closed on that path.
             If Not objPB Is Nothing Then
                 'close Publisher
-                objPB.ActiveDocument.Close()
+                Try
+                    objPB.ActiveDocument.Close()
+                Catch
+                End Try
                 objPB.Quit()
                 Marshal.ReleaseComObject(objPB)
                 objPB = Nothing
@@ -164,7 +167,10 @@ Partial Public NotInheritable Class CreatePDF
         Finally
             If Not objPB Is Nothing Then
                 'close Publisher
-                objPB.ActiveDocument.Close()
+                Try
+                    objPB.ActiveDocument.Close()
+                Catch
+                End Try
                 objPB.Quit()
                 Marshal.ReleaseComObject(objPB)
                 objPB = Nothing
@@ -213,7 +219,10 @@ Partial Public NotInheritable Class CreatePDF
             ' objPub is never cleared inside the Try, so this block is the one shutdown path for
             ' both outcomes.
             If Not objPub Is Nothing Then
-                objPub.ActiveDocument.Close()
+                Try
+                    objPub.ActiveDocument.Close()
+                Catch
+                End Try
                 objPub.Quit()
                 Marshal.ReleaseComObject(objPub)
                 objPub = Nothing
@@ -261,7 +270,10 @@ Partial Public NotInheritable Class CreatePDF
             Throw New Exception(ex.ToString(), ex)
         Finally
             If Not objPub Is Nothing Then
-                objPub.ActiveDocument.Close()
+                Try
+                    objPub.ActiveDocument.Close()
+                Catch
+                End Try
                 objPub.Quit()
                 Marshal.ReleaseComObject(objPub)
                 objPub = Nothing
@@ -313,7 +325,10 @@ Partial Public NotInheritable Class CreatePDF
             ' because objPB is not cleared earlier in this method.
             If Not objPB Is Nothing Then
                 'close Publisher
-                objPB.ActiveDocument.Close()
+                Try
+                    objPB.ActiveDocument.Close()
+                Catch
+                End Try
                 objPB.Quit()
                 Marshal.ReleaseComObject(objPB)
                 objPB = Nothing
