@@ -201,6 +201,8 @@ Partial Public NotInheritable Class CreatePDF
             If Len(strTemp) <> 0 Then
                 inet.Password = strTemp
                 strURL = strURL & ":" & strTemp & "@"
+            ElseIf Len(Trim(strUsername)) <> 0 Then
+                strURL = strURL & "@"
             End If
 
             'Add Remote Host to url string
@@ -229,7 +231,7 @@ Partial Public NotInheritable Class CreatePDF
 
             ' Put usage: executes "PUT localfilename remoteFileName"
             'Execute file upload.
-            inet.Execute(strURL, "PUT " & strLocalFile & " " & strRemoteFile)
+            inet.Execute(strURL, "PUT " & Chr(34) & strLocalFile & Chr(34) & " " & Chr(34) & strRemoteFile & Chr(34))
 
             ' Looping until end of file transfer
             ' Otherwise the cmdExecute will stop transfer in midway
@@ -271,6 +273,8 @@ Partial Public NotInheritable Class CreatePDF
             If Len(strTemp) <> 0 Then
                 inet.Password = strTemp
                 strURL = strURL & ":" & strTemp & "@"
+            ElseIf Len(Trim(strUsername)) <> 0 Then
+                strURL = strURL & "@"
             End If
 
             'Add Remote Host to url string
@@ -295,7 +299,7 @@ Partial Public NotInheritable Class CreatePDF
 
             ' Get usage: executes "GET remoteFileName LocalFileName"
             'Execute file downoad.
-            inet.Execute(strURL, "GET " & strRemoteFile & " " & strLocalFile)
+            inet.Execute(strURL, "GET " & Chr(34) & strRemoteFile & Chr(34) & " " & Chr(34) & strLocalFile & Chr(34))
 
             ' Looping until end of file transfer
             ' Otherwise the cmdExecute will stop transfer in midway
@@ -496,7 +500,7 @@ Partial Public NotInheritable Class CreatePDF
                 iErr = Err.Number  'Get error value
                 If iErr = 0 Then Exit Do
             Else
-                Exit Do
+                Continue Do
             End If
         Loop
 
