@@ -100,6 +100,7 @@ Partial Public NotInheritable Class CreatePDF
             'bookmarks in a temp Array before to start
 
 
+            recoit1 = -1
             recoit1 = UBound(enreg)
             ' Counting pass: each top-level bookmark adds one and the helper's return becomes the
             ' running total that sizes the table below; varBMTemp is still unallocated here.
@@ -287,6 +288,7 @@ err888:
             avance = 1
 
             ' Store bookmarks in a temporary table
+            recoit1 = -1
             recoit1 = UBound(enreg)
             For akk = 0 To recoit1
                 k = k + 1
