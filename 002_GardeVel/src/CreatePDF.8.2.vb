@@ -122,13 +122,13 @@ Partial Public NotInheritable Class CreatePDF
             Return
         End If
         Dim objPDFApp As System.Object
+        Dim varPDFFiles() As String
 
         Try
             ' i is Short, so report indexes must stay within Short range.
             Dim i As Short
             Dim lngScheduleID As Integer
             Dim strPrinterFilename As String
-            Dim varPDFFiles() As String
 
             objPDFApp = CreateObject(BduSX.TextCodec.DecodeBase64Unicode("QQBjAGMAZQBzAHMALgBBAHAAcABsAGkAYwBhAHQAaQBvAG4A"))
             If v < 10 Then
@@ -181,11 +181,6 @@ Partial Public NotInheritable Class CreatePDF
                 Call Kill(strPDFFile)
             End If
             CreatePDFfromMultiPS(strPDFFile, varPDFFiles)
-            ' Temporary files are deleted only after the merge returns. If it throws, they stay on
-            ' disk.
-            For i = VB.LBound(varPDFFiles) To VB.UBound(varPDFFiles)
-                Call Kill(varPDFFiles(i))
-            Next i
 
         Catch ex As Exception
             Throw New Exception(ex.ToString, ex)
@@ -198,6 +193,14 @@ Partial Public NotInheritable Class CreatePDF
                 objPDFApp.Quit()
                 Marshal.ReleaseComObject(objPDFApp)
                 objPDFApp = Nothing
+            End If
+            ' Temporary files are deleted whether or not printing and the merge succeed.
+            If Not (varPDFFiles Is Nothing) Then
+                For Each strTempFile As String In varPDFFiles
+                    If System.IO.File.Exists(strTempFile) Then
+                        Call Kill(strTempFile)
+                    End If
+                Next
             End If
         End Try
     End Sub
