@@ -110,7 +110,7 @@ Partial Public NotInheritable Class CreatePDF
 ErrorHandler:
         ' Restores the printer before rethrowing, so a failure mid-batch does not leave the
         ' temporary printer in place.
-        If Trim(strPrinter) <> "" Then
+        If Trim(strPrinter) <> "" And strOldPrinter <> "" Then
             '   restore printer
             Call SetDefPrinter(strOldPrinter)
         End If
@@ -206,7 +206,7 @@ ErrorHandler:
         AcroApp = Nothing
         Exit Sub
 ErrorHandler:
-        If Trim(strPrinter) <> "" Then
+        If Trim(strPrinter) <> "" And strOldPrinter <> "" Then
             '   restore printer
             Call SetDefPrinter(strOldPrinter)
         End If
