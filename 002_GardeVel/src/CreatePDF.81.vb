@@ -96,7 +96,10 @@ Partial Public NotInheritable Class CreatePDF
         Finally
             ' This only has work to do when a step failed before the normal release above.
             If Not objExcelWorkbook Is Nothing Then
-                objExcelWorkbook.Close(False)
+                Try
+                    objExcelWorkbook.Close(False)
+                Catch
+                End Try
                 If Not objExcelWorksheet Is Nothing Then
                     Marshal.ReleaseComObject(objExcelWorksheet)
                 End If
