@@ -75,11 +75,6 @@ Partial Public NotInheritable Class CreatePDF
 			' Any existing output is deleted before merging.
 			If System.IO.File.Exists(strPDFFile) Then VB.FileSystem.Kill(strPDFFile)
 			CreatePDFfromMultiPS(strPDFFile, strPSFiles, "", blnApplySecurity, strJobOptionsFile, blnSpoolJobs)
-			' Temporary files are deleted only after the merge returns; if anything throws, they
-			' stay on disk.
-			For intReport = VB.Information.LBound(strPSFiles) To VB.Information.UBound(strPSFiles)
-				VB.FileSystem.Kill(strPSFiles(intReport))
-			Next intReport
 		Catch ex
 			' The original exception is kept as the inner exception.
 			Throw New Exception(ex.ToString, ex)
@@ -96,6 +91,12 @@ Partial Public NotInheritable Class CreatePDF
 				objAccess.Quit()
 				Marshal.ReleaseComObject(objAccess)
 				objAccess = Nothing
+			End If
+			' Temporary files produced so far are deleted whether or not the merge succeeded.
+			If Not strPSFiles Is Nothing Then
+				For intReport = VB.Information.LBound(strPSFiles) To VB.Information.UBound(strPSFiles)
+					If System.IO.File.Exists(strPSFiles(intReport)) Then VB.FileSystem.Kill(strPSFiles(intReport))
+				Next intReport
 			End If
 		End Try
 	End Sub
