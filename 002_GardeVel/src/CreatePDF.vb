@@ -104,6 +104,9 @@ Partial Public NotInheritable Class CreatePDF
             strImageFile = Left$(strPDF, InStrRev(strPDF, "."))
             strImageFile = strImageFile & "jpg"
             bmp1.Save(strImageFile, System.Drawing.Imaging.ImageFormat.Jpeg)
+            img.Dispose()
+            imgBorderless.Dispose()
+            bmp1.Dispose()
 
             'Close and Release memory and references
             dbo.Close()
@@ -177,8 +180,8 @@ ERROR_HANDLER:
             ' Trim$ makes a name made only of spaces count as blank.
             If Trim$(strFile) = "" Then
                 strFile = Left$(strPDF, InStrRev(strPDF, "."))
-            ElseIf InStr(strFile, ".") Then
-                strFile = Left$(strFile, InStrRev(strFile, "."))
+            Else
+                strFile = Path.ChangeExtension(strFile, "")
             End If
             strFile = strFile & "jpg"
             bmp1.Save(strFile, System.Drawing.Imaging.ImageFormat.Jpeg)
