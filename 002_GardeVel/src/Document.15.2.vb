@@ -78,6 +78,10 @@ Partial Public Class Document
 		On Error GoTo Err_BookmarkExists
 		avntBookmarks = jso.BookMarkRoot
 		GetAllBookmarkNames(avntBookmarks, strBMString)
+		If Len(strBMString) = 0 Then
+			BookmarkExists = False
+			Exit Function
+		End If
 		' Drops the trailing "~" so Split does not yield an empty last name.
 		avntNames = Split(Left(strBMString, Len(strBMString) - 1), "~")
 		For intPos = LBound(avntNames) To UBound(avntNames)
