@@ -136,8 +136,9 @@ Partial Public Class Document
 
         ' The code below expects a ~ after each name, because Left drops the last character before
         ' splitting. For example, "A~B/C~" becomes "A~B/C" and then the entries "A" and "B/C". If
-        ' the string is empty, Left gets length -1 and raises, which goes to the handler.
+        ' the string is empty, there are no bookmarks and False is returned before Left is reached.
         GetAllBookmarks(jso.BookMarkRoot, strBookmarks)
+        If Len(strBookmarks) = 0 Then Return False
         ' Great we have it in a string delimited by ~
 
         strBookmark2 = Split(Left(strBookmarks, Len(strBookmarks) - 1), "~")
@@ -182,6 +183,7 @@ BookmarkExists_error:
         On Error GoTo BookmarkExists_error
 
         GetAllBookmarks(jso.BookMarkRoot, strBookmarks)
+        If Len(strBookmarks) = 0 Then Return False
         'Great we have it in a string delimited by ~
         strBookmark2 = Split(Left(strBookmarks, Len(strBookmarks) - 1), "~")
         For i = LBound(strBookmark2) To UBound(strBookmark2)
