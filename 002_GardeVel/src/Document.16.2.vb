@@ -89,6 +89,7 @@ Partial Public Class Document
         ' Only an unassigned or plain object variable passes. An array or string already held in
         ' varArray returns -2.
         If Not VarType(varArray).ToString = "Object" Then
+            FileClose(nFileNumber)
             TextFileToArray = -2
             Exit Function
         End If
