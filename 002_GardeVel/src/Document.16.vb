@@ -34,6 +34,10 @@ Partial Public Class Document
         Dim s As String, j As Integer, bk As Object
         bk = jso.BookMarkRoot
         GetAllBookmarks(bk, s)
+        If Len(s) = 0 Then
+            GetBookmarks = 0
+            Exit Function
+        End If
         ' Drops the trailing tilde before splitting. For A with child B, then C, s is "A~B~C~" and
         ' the function returns 3.
         varBookmarks = Split(Left(s, Len(s) - 1), "~")
@@ -110,7 +114,7 @@ Err_GetBookmarks:
             ' stops one row short and the last row is created after it.
             If varArray(j + 1, 1) > varArray(j, 1) Then
                 n = rootBM.Children
-                tmp = UBound(n)
+                tmp = i - 1
                 rootBM = n(tmp)
                 i = 0
             End If
