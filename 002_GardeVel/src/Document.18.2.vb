@@ -29,9 +29,9 @@ Partial Public Class Document
                 Dim objPDFField As Object
                 Dim lngItem As Short
 
-                ' A failing step is skipped and the remaining steps still run, so the field can
-                ' end up only partly configured.
-                On Error Resume Next
+                ' A failing step raises its error to the caller and the remaining steps do not
+                ' run.
+                On Error GoTo 0
 
             ' The caller's page number is 1-based and the library's index is 0-based: page 1
             ' becomes 0.
