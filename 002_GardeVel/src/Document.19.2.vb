@@ -45,6 +45,7 @@ Partial Public Class Document
                     End If
                 End If
                 mblnFound = FindField(varFields(i), strName, blnCase, blnExact)
+                If mblnFound Then Exit For
 
             Next i
 
