@@ -237,7 +237,11 @@ err_Handler:
         Dim iRT As Integer
 
         iRT = -1
-        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, Err.Description)
+        Dim errNumber As Integer = Err.Number
+        Dim errDescription As String = Err.Description
+        If Fd <> 0 Then FileClose(Fd)
+        If System.IO.File.Exists(strFileName) Then Kill(strFileName)
+        Err.Raise(errNumber, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, errDescription)
         Return iRT
 
     End Function
