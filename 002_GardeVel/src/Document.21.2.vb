@@ -111,7 +111,7 @@ Partial Public Class Document
                     Next
                     ' Moves past the matched words so they are not matched again from a later
                     ' start position.
-                    varWordsPerPage = varWordsPerPage + varncWordsTmp + 1
+                    varWordsPerPage = varWordsPerPage + varncWordsTmp
                     ' Counts phrase matches, not annotations; each match adds varncWordsTmp + 1
                     ' annotations.
                     intTotalMatches = intTotalMatches + 1
