@@ -39,6 +39,8 @@ Partial Public Class Document
     Dim lmin As Short
     Dim lMax As Integer
     Dim s As String
+    Dim lngErrNum As Integer
+    Dim strErrDesc As String
 
     bmRoot = jso.BookMarkRoot
 
@@ -228,10 +230,24 @@ Partial Public Class Document
     Exit Function
 ErrHan:
     CreateBookmarksFromOutline = -1
+    lngErrNum = Err.Number
+    strErrDesc = Err.Description
+    CloseAndDeleteTempFile(lngFileOPen, strTempFile)
     ' The error is raised again with the assembly name as its source, so callers receive an
     ' exception.
-    Err.Raise(Err.Number, Assembly.GetExecutingAssembly.GetName.Name, Err.Description)
+    Err.Raise(lngErrNum, Assembly.GetExecutingAssembly.GetName.Name, strErrDesc)
 
   End Function
+
+  Private Sub CloseAndDeleteTempFile(ByVal lngFile As Short, ByVal strFile As String)
+    Try
+      If lngFile <> 0 Then FileClose(lngFile)
+    Catch
+    End Try
+    Try
+      If Len(strFile) > 0 AndAlso System.IO.File.Exists(strFile) Then Kill(strFile)
+    Catch
+    End Try
+  End Sub
 
 End Class
