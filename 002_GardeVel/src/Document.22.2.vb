@@ -26,7 +26,10 @@ Partial Public Class Document
             jso = Nothing
             ' On failure the caller gets an empty TextAnnotType, never a partly filled one.
             GetTextAnnotProperties = ta
-            Err.Raise(Err.Number, , Err.Description)
+            Dim lngErrNumber As Integer = Err.Number
+            Dim strErrDescription As String = Err.Description
+            On Error GoTo 0
+            Err.Raise(lngErrNumber, , strErrDescription)
             Exit Function
         End If
 
