@@ -197,7 +197,13 @@ Partial Public Class Document
 ' its source.
 ErrorHandler:
         CreateBookmarksFromOutline = -1
-        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description)
+        Dim lngErrNumber As Integer = Err.Number
+        Dim strErrDescription As String = Err.Description
+        On Error Resume Next
+        FileClose(intFileNum)
+        Kill(strOutFile)
+        On Error GoTo 0
+        Err.Raise(lngErrNumber, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, strErrDescription)
     End Function
     ''' <summary>
     ''' Creates one bookmark per page, named with the 1-based page number. Its action script sets
