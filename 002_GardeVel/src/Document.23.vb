@@ -4,7 +4,7 @@
 ' that change this.pageNum when the bookmark is clicked. The field methods create a field with
 ' jso.addField and attach its action. They then set its appearance properties between Delay = True
 ' and Delay = False. Bookmark failures are re-raised to the caller, while field methods carry on
-' past any failing step.
+' past any failing step, except that the button method re-raises a failure of addField.
 Imports ADODB
 Imports System.Runtime.InteropServices
 
@@ -128,13 +128,20 @@ sysError:
                                     ByVal lngTrigger As FieldTriggerType, ByVal strAction As String, Optional ByVal lngRotation As RotationType = RotationType.pdo__0)
 
         ' With Resume Next, a failing step is skipped and the remaining properties are still
-        ' applied. No error reaches the caller.
+        ' applied. Only a failure of addField reaches the caller.
         On Error Resume Next
 
         Dim objField
         ' lngPage is 1-based, while addField expects a 0-based page index, so page 1 becomes index
         ' 0. varCoords is passed through unchanged as the field rectangle.
         objField = jso.addField(strName, "button", lngPage - 1, varCoords)
+
+        If Err.Number <> 0 Then
+            Dim intErrNumber As Integer = Err.Number
+            Dim strErrDescription As String = Err.Description
+            On Error GoTo 0
+            Err.Raise(intErrNumber, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, strErrDescription)
+        End If
 
         ' No action is attached when the trigger is pdoNone, so strAction is ignored in that case.
         If lngTrigger <> FieldTriggerType.pdoNone Then
