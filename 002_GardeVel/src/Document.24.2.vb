@@ -51,6 +51,7 @@ ErrorHandler:
         If Err.Number <> 0 Then
             Err.Clear()
         Else
+            On Error GoTo ErrorHandler
             For ChildID = 0 To UBound(Child)
                 ' A blank or whitespace-only name matches every child, so every bookmark is
                 ' removed.
@@ -81,6 +82,10 @@ ErrorHandler:
             Next ChildID
         End If
         RemoveBookmarkItems = lngCount : lngCount = 0
+        Exit Function
+ErrorHandler:
+        lngCount = 0
+        Err.Raise(Err.Number, Err.Source, Err.Description)
     End Function
 #End Region
 
