@@ -31,8 +31,8 @@ Partial Public Class Document
     ' Returns:  Number of bookmarks added to the parent bookmark
     ' *********************************************************************'
     Private Function CreateChildBookmarks(ByRef bkm As Object, ByRef strChildBookmark As String, ByRef strBookmark As String, ByRef lngPageNumber As Integer, ByRef intIndex As Short, ByRef varColor As System.Array, ByRef lngStyle As Integer, ByRef blnCaseSensitive As Boolean, ByRef blnWholeWord As Boolean, ByRef intX As Short, ByRef intY As Short, ByRef blnExpand As Boolean, ByRef strAction As String) As Short
-        ' Any failing late-bound call below is skipped and the next line runs, so the only
-        ' explicit error check is the one right after reading Children. The parameters are ByRef,
+        ' Any failing late-bound call below is skipped and the next line runs; errors are checked
+        ' explicitly only after reading Children and after each createChild. The parameters are ByRef,
         ' but the method never assigns them, so the caller's values are unchanged.
         On Error Resume Next
         Dim objBookmarks As Object = bkm.Children
@@ -55,6 +55,7 @@ Partial Public Class Document
                     '         1 if strCompare1 > strCompare2
                     If StrComp(objBookmarks(intLoop).Name, strBookmark, IIf(blnCaseSensitive, CompareMethod.Binary, CompareMethod.Text)) = 0 Then
                         'add current bookmark as a child to the specified bookmark
+                        Err.Clear()
                         If Trim(strAction) = "" Then
                             ' With no custom action, a jump script is built. A zero intY means a
                             ' page jump only, even if intX is set. Otherwise the page is set and
@@ -70,6 +71,7 @@ Partial Public Class Document
                             ' and intY are ignored.
                             objBookmarks(intLoop).createChild(strChildBookmark, strAction, intIndex)
                         End If
+                        Dim blnCreated As Boolean = (Err.Number = 0)
 
                         ' Collapses the matched parent only when blnExpand is False; otherwise its
                         ' open state is left as it was.
@@ -93,7 +95,7 @@ Partial Public Class Document
                         ' The Exit For below also skips the recursion for this match and the rest
                         ' of its siblings, so at most one child is added directly within any one
                         ' sibling list.
-                        intCounter = intCounter + 1
+                        If blnCreated Then intCounter = intCounter + 1
 
                         'No need to search further
                         Exit For
@@ -106,6 +108,7 @@ Partial Public Class Document
                     'Instr = ( start, string1, string2 [, compare] )
                     If InStr(1, objBookmarks(intLoop).Name, strBookmark, IIf(blnCaseSensitive, CompareMethod.Binary, CompareMethod.Text)) Then 'Found bookmark match
                         'add current bookmark as a child to the specified bookmark
+                        Err.Clear()
                         If Trim(strAction) = "" Then
                             ' Same steps as the whole-name branch; InStr gives the 1-based
                             ' position of the text, so any non-zero result, such as 1 for
@@ -118,6 +121,7 @@ Partial Public Class Document
                         Else
                             objBookmarks(intLoop).createChild(strChildBookmark, strAction, intIndex)
                         End If
+                        Dim blnCreated As Boolean = (Err.Number = 0)
 
                         If blnExpand = False Then
                             objBookmarks(intLoop).Open = False
@@ -134,7 +138,7 @@ Partial Public Class Document
                             objBookmark(intIndex).Style = lngStyle
                         End If
 
-                        intCounter = intCounter + 1
+                        If blnCreated Then intCounter = intCounter + 1
 
                         'No need to search further
                         Exit For
