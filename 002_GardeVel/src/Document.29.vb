@@ -30,9 +30,9 @@ Partial Public Class Document
         ' run time.
         Dim objField
 
-        ' Any failing step is skipped and the method still returns normally; if addField fails,
-        ' objField stays Nothing and every later property assignment also fails silently.
-        On Error Resume Next
+        ' Any failing step raises its error to the caller, so no half-configured field is
+        ' reported as created.
+        On Error GoTo 0
 
         ' The page is one-based, so page 1 becomes index 0; varCoords is passed unchanged as the
         ' field's rectangle.
@@ -126,7 +126,7 @@ Partial Public Class Document
 
         Dim objField
 
-        On Error Resume Next
+        On Error GoTo 0
 
         ' Same sequence as the radio-button method, but with no glyph style, export values,
         ' default value or unison setting; the page is again made zero-based.
@@ -229,7 +229,7 @@ Partial Public Class Document
         Dim objPage8, objRect, objAnnot
 
 
-        On Error Resume Next
+        On Error GoTo 0
         ' AcquirePage takes a zero-based index, matching the page value set on the annotation
         ' further down.
         objPage8 = m_objDoc.AcquirePage(lngPage - 1)
