@@ -258,9 +258,8 @@ ErrorHandler:
             Marshal.ReleaseComObject(m_objDoc)
             m_objDoc = Nothing
         End If
-        ' Deletes every file in the temp folder matching the pattern, where each ? stands for one
-        ' character, not only a file made by this object.
-        Kill(System.IO.Path.GetTempPath & "_tmp_????????.pdf")
+        ' Deletes only the temp file this object wrote for a stream, if there is one.
+        If m_strTPath <> "" Then Kill(m_strTPath)
         m_strTPath = ""
     End Sub
     Public ReadOnly Property Path() As String
