@@ -98,6 +98,7 @@ Partial Public Class Document
 				End If
 				' The subtree's result is stored in d, which becomes this call's return value.
 				d = ExecuteBookmarks(varChildren(i), strBookmark, blnCaseSensitive, blnWholeWord)
+				If d Then Exit For
 			Next 
 		End If
 		ExecuteBookmarks = d
