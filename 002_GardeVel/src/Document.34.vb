@@ -213,10 +213,10 @@ Partial Public Class Document
                         Annot.setProps(s)
                     Next
 
-                    ' Moves the index beyond the matched words so none of them starts another
-                    ' match, because changing the For variable inside the loop shifts where the
-                    ' next iteration begins.
-                    lngWordCount = lngWordCount + lngTermNumSpaces + 1
+                    ' Moves the index to the last matched word so Next steps beyond them and none
+                    ' of them starts another match, because changing the For variable inside the
+                    ' loop shifts where the next iteration begins.
+                    lngWordCount = lngWordCount + lngTermNumSpaces
                     ' Track number of matches
                     lngResult += 1
                 End If
