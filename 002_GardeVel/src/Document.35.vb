@@ -159,9 +159,9 @@ Partial Public Class Document
                         annot.setProps(annotProps)
                     Next intWordHighLightIter
 
-                    ' Adds the match length to the counter and the For step adds one more, so a
-                    ' two-word match starting at word 10 makes word 13 the next start tried.
-                    intWordsIter = intWordsIter + intWordHighLightNum + 1
+                    ' Adds the match's last word index to the counter and the For step adds one
+                    ' more, so a two-word match starting at word 10 makes word 12 the next start tried.
+                    intWordsIter = intWordsIter + intWordHighLightNum
                     ' Counts occurrences, not annotations: three matches of a two-word phrase
                     ' return 3 with six underlines.
                     lngRet = lngRet + 1
