@@ -49,9 +49,10 @@ Partial Public Class Document
                 For j = 0 To int_spaces
                     ' Near the end of a page, intX + j can point past the last word; with errors
                     ' skipped, that word is simply not added.
+                    Err.Clear()
                     tmpWords = jso.getPageNthWord(ctr, intX + j, False)
                     'remove line returns so they can match to FindText
-                    If VarType(tmpWords) = 8 Then
+                    If Err.Number = 0 And VarType(tmpWords) = 8 Then
                         tmpWords = Replace(tmpWords, vbCr, "")
                         tmpWords = Replace(tmpWords, vbLf, "")
                         quadtmp(j) = jso.getPageNthWordQuads(ctr, intX + j)
@@ -182,6 +183,10 @@ Whoa:
         ' Brings the annotation list up to date before getAnnots reads it.
         jso.syncAnnotScan()
         textArry = jso.getAnnots()
+        If IsNothing(textArry) OrElse UBound(textArry) < 0 Then
+            GetAnnotations = 0
+            Exit Function
+        End If
 
         For lnCtr = 0 To UBound(textArry)
             mytextobject = textArry(lnCtr)
@@ -258,6 +263,10 @@ Whoa:
             ReDim Preserve strNames(i)
             strNames(i) = jso.getNthFieldName(i)
         Next i
+        If strNames Is Nothing Then
+            GetFieldsArray = 0
+            Exit Function
+        End If
 
         varFields = Support.CopyArray(strNames)
         GetFieldsArray = UBound(strNames) + 1
