@@ -45,10 +45,10 @@ Partial Public Class Document
         Dim blnFound As Boolean
 
         ' determine how many words on why
-        bytMaxNumWords = CountSpaces(strFindText)
+        bytMaxNumWords = CountSpaces(RTrim(strFindText))
 
-        ' The word count is taken before RTrim, so trailing spaces in the search text are still
-        ' seen by CountSpaces.
+        ' The word count is taken from the right-trimmed text, so trailing spaces in the search
+        ' text are not counted by CountSpaces.
         strFindText = RTrim(strFindText)
 
         ' handle page start
@@ -163,7 +163,7 @@ ErrorHandler:
         Dim blnFound As Boolean
 
         ' determine how many words on why
-        bytMaxNumWords = CountSpaces(strFindText)
+        bytMaxNumWords = CountSpaces(RTrim(strFindText))
 
         strFindText = RTrim(strFindText)
 
