@@ -73,12 +73,12 @@ Partial Public Class Document
     
     Public Property Keywords() As String
         Get
-            ' The getter and the setter both use the "KeyWords" key, so they read and write the
+            ' The getter and the setter both use the "Keywords" key, so they read and write the
             ' same entry.
-            Keywords = m_objDoc.GetInfo("KeyWords")
+            Keywords = m_objDoc.GetInfo("Keywords")
         End Get
         Set(value As String)
-            m_objDoc.SetInfo("KeyWords", value)
+            m_objDoc.SetInfo("Keywords", value)
         End Set
     End Property
     
@@ -220,6 +220,7 @@ ErrHandler:
 
         'Retrieves an array of all annotations in the document.
         oAnnots = jso.getAnnots()
+        If Not IsArray(oAnnots) Then Exit Function
 
         ' When the loop finishes, the counter equals UBound + 1, which is the number destroyed;
         ' three annotations use indexes 0 to 2 and leave 3.
@@ -261,6 +262,7 @@ ErrHandler:
         Else
             oAnnots = jso.getAnnots()
         End If
+        If Not IsArray(oAnnots) Then Exit Function
 
         For lngDeletedAnnots = 0 To UBound(oAnnots)
             oAnnots(lngDeletedAnnots).destroy()
