@@ -134,8 +134,9 @@ ErrorHandler:
     ''' end the search at the levels above.
     ''' </summary>
     Private Function SetBookmarkActions(ByRef bkm As Object, ByRef strAction As String, ByRef strBookmark As String, ByRef blnCaseSensitive As Boolean, ByRef blnWholeWord As Boolean, ByRef blnSearchAll As Boolean) As Integer
-        ' Errors in any late-bound step are passed over. Only the Children read is checked below,
-        ' where a failure is treated as having no children.
+        ' Errors in any late-bound step are passed over. Only the Children read and each setAction
+        ' call are checked below: a failed Children read is treated as having no children, and a
+        ' failed setAction is not counted.
         On Error Resume Next
 
         Dim arrChildren As Object
@@ -157,9 +158,10 @@ ErrorHandler:
                 If Trim(strBookmark) = "" Then
                     ' A search text that is empty or only spaces matches any child, whatever the
                     ' other flags are.
+                    Err.Clear()
                     arrChildren(counter).setAction(strAction)
 
-                    lngActionHits += 1
+                    If Err.Number = 0 Then lngActionHits += 1
 
                     ' GoTo NextIteration skips the match tests below and descends into this child.
                     ' Exit For instead returns at once with the count so far.
@@ -177,9 +179,10 @@ ErrorHandler:
                     'This tests for for whole word and case sensitivity
                     '===================================================
                     If StrComp(arrChildren(counter).Name, strBookmark, IIf(blnCaseSensitive, CompareMethod.Binary, CompareMethod.Text)) = 0 Then
+                        Err.Clear()
                         arrChildren(counter).setAction(strAction)
 
-                        lngActionHits += 1
+                        If Err.Number = 0 Then lngActionHits += 1
 
                         If blnSearchAll Then
                             GoTo NextIteration
@@ -195,9 +198,10 @@ ErrorHandler:
                         ' InStr gives the 1-based position of the text or 0. For example, "chap"
                         ' in "Chapter 1" gives 1 with Text comparison, a match, but 0 with Binary,
                         ' no match.
+                        Err.Clear()
                         arrChildren(counter).setAction(strAction)
 
-                        lngActionHits += 1
+                        If Err.Number = 0 Then lngActionHits += 1
 
                         If blnSearchAll Then
                             GoTo NextIteration
@@ -375,8 +379,9 @@ ErrorHandler:
                 '===================================================
 
                 If Trim(strBookmark) = "" Then
+                    Err.Clear()
                     arrChildren(counter).Color = varColor
-                    lngColorHits += 1
+                    If Err.Number = 0 Then lngColorHits += 1
                     If blnSearchAll Then
                         GoTo NextIteration
                     Else
@@ -391,8 +396,9 @@ ErrorHandler:
                     'This tests for for whole word and case sensitivity
                     '===================================================
                     If StrComp(arrChildren(counter).Name, strBookmark, IIf(blnCaseSensitive, CompareMethod.Binary, CompareMethod.Text)) = 0 Then
+                        Err.Clear()
                         arrChildren(counter).Color = varColor
-                        lngColorHits += 1
+                        If Err.Number = 0 Then lngColorHits += 1
                         If blnSearchAll Then
                             GoTo NextIteration
                         Else
@@ -404,8 +410,9 @@ ErrorHandler:
                     'This tests for whole or part word and case sensitivity
                     '==================================================
                     If InStr(1, arrChildren(counter).Name, strBookmark, IIf(blnCaseSensitive, CompareMethod.Binary, CompareMethod.Text)) <> 0 Then
+                        Err.Clear()
                         arrChildren(counter).Color = varColor
-                        lngColorHits += 1
+                        If Err.Number = 0 Then lngColorHits += 1
                         If blnSearchAll Then
                             GoTo NextIteration
                         Else
