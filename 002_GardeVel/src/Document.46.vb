@@ -30,10 +30,11 @@ Partial Public Class Document
         ' Only failures from the lookup and the first getProps are caught here; because Resume
         ' Next stays in effect, a failing assignment or setProps further down is skipped silently.
         If Err.Number <> 0 Then
-            jso = Nothing
-            ' The error is re-raised with this assembly's name as its source, after the shared
-            ' object has been cleared.
-            Err.Raise(Err.Number, Assembly.GetExecutingAssembly.GetName.Name, Err.Description)
+            ' The error is re-raised with this assembly's name as its source.
+            Dim lngErrNumber As Integer = Err.Number
+            Dim strErrDescription As String = Err.Description
+            On Error GoTo 0
+            Err.Raise(lngErrNumber, Assembly.GetExecutingAssembly.GetName.Name, strErrDescription)
             Exit Sub
         End If
 
