@@ -401,9 +401,9 @@ Public Class Field
     End Function
 
     ''' <summary>
-    ''' Fills the caller's array from the field's getArray and returns UBound of its first
-    ''' dimension. For a 0-based array of three names the result is 2; for a single name it is
-    ''' 0.
+    ''' Fills the caller's array from the field's getArray and returns the element count of its
+    ''' first dimension. For an array of three names the result is 3; for a single name it is
+    ''' 1.
     ''' </summary>
     Public Function GetChildFields(ByRef varFields As Array) As Int16
         ' Gets the names of the child fields.
@@ -413,9 +413,9 @@ Public Class Field
         ' fields,then the number of returned fields is one: the original field.
         On Error GoTo errGetChildFields
         ' varFields is ByRef, so the caller's variable receives the whole array, while the
-        ' function result is only its upper bound.
+        ' function result is only its element count.
         varFields = m_objField.getArray
-        GetChildFields = UBound(varFields, 1)
+        GetChildFields = UBound(varFields, 1) - LBound(varFields, 1) + 1
         Exit Function
 ' On any failure, -1 is assigned and the same error number and description are raised again with
 ' this assembly's name as the source. The caller therefore gets an error carrying the original
@@ -830,7 +830,7 @@ errGetChildFields:
             strField = m_jso.GetNthFieldName(i)
             ' With two fields A and B, this loop appends "var f0 = this.getField('A');" and
             ' "var f1 = this.getField('B');", each followed by CR LF.
-            strScript &= "var f" & CStr(i) & " = this.getField('" & strField & "');" & vbCrLf
+            strScript &= "var f" & CStr(i) & " = this.getField('" & strField.Replace("\", "\\").Replace("'", "\'") & "');" & vbCrLf
         Next i
         ' walk through fields and set readonly property
         For i = 0 To m_jso.NumFields - 1
@@ -933,12 +933,12 @@ errGetChildFields:
 
     ''' <summary>
     ''' Gets a security handler, logs in with the password and certificate file path, signs only
-    ''' when the field's status allows it, and logs out again. Errors are resumed past, so a
-    ''' failed step raises nothing and the method returns normally.
+    ''' when the field's status allows it, and logs out again. A failed step raises its error
+    ''' to the caller with this assembly's name as the source.
     ''' </summary>
     Public Sub SignDocument(ByVal strCertificateFile As String, ByVal strPassword As String)
         ' Signs the field using a certificate file (pfx, pf, or p12 file).
-        On Error Resume Next
+        On Error GoTo errSignDocument
         Dim pdpkLite As Object, pdsSig As Object
         ' The handler is requested by name from the document object's security member, which
         ' is why the constructor keeps m_jso.
@@ -958,6 +958,9 @@ errGetChildFields:
         ' failed and pdsSig was never assigned.
         pdsSig = Nothing
         pdpkLite = Nothing
+        Exit Sub
+errSignDocument:
+        Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description)
     End Sub
 
     Public Property StrokeColor() As Array
