@@ -214,6 +214,7 @@ PROC_ERR:
 
 TextFileErr:
 
+        FileClose(intFile)
         objRS.Close()
         objCN.Close()
         objRS = Nothing
@@ -361,6 +362,7 @@ TextFileErr:
         ' of the count calls.
         printtbl(objRS, 0, blnIncludeHeadings, varArray)
 
+        objRS.Close()
         objRS = Nothing
         XMLFileToArray = 1
         Exit Function
