@@ -14,14 +14,13 @@ Partial Public Class NewDocument
 
     ''' <summary>
     ''' Returns -1 if Excel cannot be obtained, -2 if the workbook does not open, -3 if the
-    ''' worksheet is invalid or missing, and 1 on success. For example, rows 2 to 5 and columns 1 to
+    ''' worksheet is invalid, missing or cannot be copied, and 1 on success. For example, rows 2 to 5 and columns 1 to
     ''' 3 give a 4 by 3 array with bounds (3, 2).
     ''' </summary>
     Public Function ExcelToTwoDArray(ByVal strWorkbook As String, ByVal objWorksheet As Object, ByVal intStartRow As Integer, ByVal intStartCol As Integer, ByVal intEndRow As Integer, ByVal intEndCol As Integer, ByRef objArray As Object, Optional ByVal blnCellValue As Boolean = False, Optional ByVal strPassword As String = "", Optional ByVal strWriteResPassword As String = "") As Short
 
         ' Failures fall through to the next line, so only the Err.Number checks below turn them
-        ' into return codes; errors inside the copy loop are not checked and the function still
-        ' returns 1.
+        ' into return codes; errors while sizing or filling the array return -3.
         On Error Resume Next
 
         ' Get a Excel application object, either opens a running instance of Excel or creates a new instance of Excel
@@ -102,6 +101,7 @@ Partial Public Class NewDocument
 
         ' Upper bounds are the row and column spans, so array index (0, 0) holds cell
         ' (intStartRow, intStartCol).
+        Err.Clear()
         ReDim objArray(intEndRow - intStartRow, intEndCol - intStartCol)
 
         ' Copy values from the required worksheet to the array
@@ -121,6 +121,15 @@ Partial Public Class NewDocument
             Next
             lngArrRow = lngArrRow + 1
         Next
+
+        If Err.Number <> 0 Then
+            objWBK.Close()
+            objWBK = Nothing
+            objExcel.Quit()
+            objExcel = Nothing
+            ExcelToTwoDArray = -3
+            Exit Function
+        End If
 
         ' Close the workbook and quit excel
         objWBK.Close()
