@@ -17,7 +17,7 @@ Partial Public Class NewDocument
         ' handler below.
         Me.m_strName = m_strPath & UniqueFileName() & ".doc"
         Try
-            If InstanceCount = 0 Then
+            If m_objWord Is Nothing Then
                 ' Started only for the first instance; later instances reuse this shared
                 ' application.
                 m_objWord = CreateObject("Word.Application")
@@ -45,6 +45,7 @@ Partial Public Class NewDocument
             Me.m_isOpen = True
             InstanceCount += 1
         Catch ex As Exception
+            CloseFailedDocument()
             ' The new exception's message is the full text of the original, which is kept as the
             ' inner exception.
             Throw New Exception(ex.ToString, ex)
@@ -54,7 +55,7 @@ Partial Public Class NewDocument
     Public Sub New(ByVal blnLandscape As Boolean, ByVal sngTopMargin As Single, ByVal sngLeftMargin As Single, ByVal sngRightMargin As Single, ByVal sngBottomMargin As Single)
         Me.m_strName = m_strPath & UniqueFileName() & ".doc"
         Try
-            If InstanceCount = 0 Then
+            If m_objWord Is Nothing Then
                 m_objWord = CreateObject("Word.Application")
                 m_objWord.visible = False
             End If
@@ -100,8 +101,26 @@ Partial Public Class NewDocument
             Me.m_isOpen = True
             InstanceCount += 1
         Catch ex As Exception
+            CloseFailedDocument()
             Throw New Exception(ex.ToString, ex)
         End Try
+    End Sub
+
+    Private Sub CloseFailedDocument()
+        If m_objDoc IsNot Nothing Then
+            Try
+                m_objDoc.Close(False)
+            Catch
+            End Try
+            m_objDoc = Nothing
+        End If
+        If InstanceCount = 0 AndAlso m_objWord IsNot Nothing Then
+            Try
+                m_objWord.Quit(False)
+            Catch
+            End Try
+            m_objWord = Nothing
+        End If
     End Sub
 #End Region
 
@@ -111,9 +130,8 @@ Partial Public Class NewDocument
     ''' saved.
     ''' </summary>
     Public Sub FindAndReplace(ByVal strTextToFind As String, ByVal strReplaceWithText As String, ByVal blnMatchCase As Boolean, ByVal blnMatchWholeWord As Boolean)
-        ' Errors are ignored, so if any step fails, the later calls still run and the method
-        ' returns silently.
-        On Error Resume Next
+        ' Errors are not handled here, so if any step fails, the error is raised to the caller.
+        On Error GoTo 0
         '-- Find Object --
         Dim objFind As Object = Me.m_objDoc.Content.Find
         objFind.ClearFormatting()
