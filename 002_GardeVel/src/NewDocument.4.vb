@@ -10,9 +10,9 @@ Partial Public Class NewDocument
 
     Public Sub Print(ByVal strText As String)
 
-        ' Because errors resume, a failure on any line, such as an unset m_objDoc, is swallowed
-        ' and the next line runs, so no Print overload raises an error to its caller.
-        On Error Resume Next
+        ' Errors are not trapped, so a failure on any line, such as an unset m_objDoc, stops
+        ' the call and each Print overload raises that error to its caller.
+        On Error GoTo 0
         ' The predefined \EndOfDoc bookmark gives a collapsed range at the very end of the
         ' document, so each call appends after everything printed before it.
         oRange = m_objDoc.Bookmarks("\EndOfDoc").Range
@@ -39,7 +39,7 @@ Partial Public Class NewDocument
 
     Public Sub Print(ByVal strText As String, ByVal intSize As Integer)
 
-        On Error Resume Next
+        On Error GoTo 0
         oRange = m_objDoc.Bookmarks("\EndOfDoc").Range
         oRange.InsertAfter(strText)
 
@@ -66,7 +66,7 @@ Partial Public Class NewDocument
 
     Public Sub Print(ByVal strText As String, ByVal intSize As Integer, ByVal strFont As String)
 
-        On Error Resume Next
+        On Error GoTo 0
         oRange = m_objDoc.Bookmarks("\EndOfDoc").Range
         oRange.InsertAfter(strText)
 
@@ -94,7 +94,7 @@ Partial Public Class NewDocument
 
     Public Sub Print(ByVal strText As String, ByVal strFont As String)
 
-        On Error Resume Next
+        On Error GoTo 0
         oRange = m_objDoc.Bookmarks("\EndOfDoc").Range
         oRange.InsertAfter(strText)
 
@@ -118,7 +118,7 @@ Partial Public Class NewDocument
 
 
     Public Sub Print(ByVal strText As String, ByVal intTextStyle As TextStyleType)
-        On Error Resume Next
+        On Error GoTo 0
         oRange = m_objDoc.Bookmarks("\EndOfDoc").Range
         oRange.InsertAfter(strText)
 
@@ -139,7 +139,7 @@ Partial Public Class NewDocument
 
     Public Sub Print(ByVal strText As String, ByVal intTextStyle As TextStyleType, ByVal strFont As String)
 
-        On Error Resume Next
+        On Error GoTo 0
         oRange = m_objDoc.Bookmarks("\EndOfDoc").Range
         oRange.InsertAfter(strText)
 
@@ -168,7 +168,7 @@ Partial Public Class NewDocument
     ''' </summary>
     Public Sub Print(ByVal strText As String, ByVal intTextStyle As TextStyleType, ByVal intColor As Integer)
 
-        On Error Resume Next
+        On Error GoTo 0
         oRange = m_objDoc.Bookmarks("\EndOfDoc").Range
         oRange.InsertAfter(strText)
 
@@ -187,7 +187,7 @@ Partial Public Class NewDocument
 
     Public Sub Print(ByVal strText As String, ByVal intTextStyle As TextStyleType, ByVal intColor As Integer, ByVal intSize As Integer)
 
-        On Error Resume Next
+        On Error GoTo 0
         oRange = m_objDoc.Bookmarks("\EndOfDoc").Range
         oRange.InsertAfter(strText)
 
@@ -210,7 +210,7 @@ Partial Public Class NewDocument
 
     Public Sub Print(ByVal strText As String, ByVal intColor As Integer, ByVal intTextStyle As TextStyleType)
 
-        On Error Resume Next
+        On Error GoTo 0
         oRange = m_objDoc.Bookmarks("\EndOfDoc").Range
         oRange.InsertAfter(strText)
 
@@ -232,7 +232,7 @@ Partial Public Class NewDocument
     ''' </summary>
     Public Sub Print(ByVal strText As String, ByVal intColor As Integer, ByVal intTextStyle As TextStyleType, ByVal intSize As Integer)
 
-        On Error Resume Next
+        On Error GoTo 0
         oRange = m_objDoc.Bookmarks("\EndOfDoc").Range
         oRange.InsertAfter(strText)
 
