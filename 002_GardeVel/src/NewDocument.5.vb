@@ -274,7 +274,7 @@ Partial Public Class NewDocument
 ' Errors raised by the recordset or by AddTextTable land here; the cursor is rewound and -2 is
 ' returned.
 Errorhandler: 
-		objRecd.MoveFirst()
+		If Not (objRecd.BOF And objRecd.EOF) Then objRecd.MoveFirst()
 		AddADORecordsetTable = -2
 	End Function
 
@@ -302,6 +302,10 @@ Errorhandler:
         ' convert the text file into a one dimensional array
         ' each line in the file is an element in the array
         AddTextFile = TextFileToOneDArray(strTextFile, varArray)
+        If AddTextFile <> 1 Then
+            AddTextFile = -1
+            Exit Function
+        End If
 
         ' write the array out to the word document as a series of single lines of text
         AddTextFile = AddOneDArray(varArray, blnBold, strFont, intSize, intSpaceAfter, lngParagraphAlign, lngColor, blnItalic, blnUnderline, lngAnimation, blnEmboss, blnEngrave, blnShadow, blnStrikeThrough)
