@@ -148,6 +148,7 @@ ErrHandler:
 		printtbl(objRecordset, 0, blnIncludeHeadings, varXMLTable)
 		intResult = Me.AddTwoDArrayTable(varXMLTable, lngTableType, blnBold, strFont, intSize, intSpaceAfter, lngParagraphAlign, intColumnWidth, blnBorders, blnShading, blnFont, blnColor, blnHeadingRows, blnLastRow, blnFirstColumn, blnLastColumn, blnAutoFit)
 
+		objRecordset.Close()
 		objRecordset = Nothing
 
 		' Any failure code from AddTwoDArrayTable, whether -1 or -2, is reported as -3, the same
@@ -161,6 +162,7 @@ ErrHandler:
 		Exit Function
 
 ErrHandler: 
+		If objRecordset.State <> 0 Then objRecordset.Close()
 		objRecordset = Nothing
 
 		AddXMLFileTable = - 3
