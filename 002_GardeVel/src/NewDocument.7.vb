@@ -69,21 +69,21 @@ Partial Public Class NewDocument
 
 				If blnQuotes Then
 					sb.Append("""")
-					sb.Append(CStr(objRecd(i).Value))
+					sb.Append(If(IsDBNull(objRecd(i).Value), "", CStr(objRecd(i).Value)))
 					sb.Append("""")
 					sb.Append(strDelimiter)
 				Else
-					sb.Append(CStr(objRecd(i).Value))
+					sb.Append(If(IsDBNull(objRecd(i).Value), "", CStr(objRecd(i).Value)))
 					sb.Append(strDelimiter)
 				End If
 			Next i
 
 			If blnQuotes Then
 				sb.Append("""")
-				sb.Append(CStr(objRecd(i).Value))
+				sb.Append(If(IsDBNull(objRecd(i).Value), "", CStr(objRecd(i).Value)))
 				sb.Append("""")
 			Else
-				sb.Append(CStr(objRecd(i).Value))
+				sb.Append(If(IsDBNull(objRecd(i).Value), "", CStr(objRecd(i).Value)))
 			End If
 
 			PrintLine(intFF, sb.ToString()) 'Data line
@@ -101,6 +101,7 @@ Partial Public Class NewDocument
 	' Any runtime error lands here and returns -1 after rewinding the recordset.
 	Err_ADORec: 
 
+		If intFF <> 0 Then FileClose(intFF)
 		sb = Nothing
 		objRecd.MoveFirst()
 		ADORecordsetToTextFile = -1
@@ -208,6 +209,7 @@ Partial Public Class NewDocument
 
 Err_Handler: 
 		'Return -2 if function failed
+		If intFileNum <> 0 Then FileClose(intFileNum)
 		TwoDArrayToTextFile = -2
 
 	End Function
