@@ -59,13 +59,13 @@ Partial Public Class NewDocument
             .HasTitle = True
             .ChartTitle.Text = strTitle
 
+            With .ChartTitle.Font
+
+               .Size = intChartTitleFontSize
+
+            End With
+
          End If
-
-         With .ChartTitle.Font
-
-            .Size = intChartTitleFontSize
-
-         End With
 
          If Len(Trim(strAxisTitle)) Then
 
@@ -256,6 +256,12 @@ ExitProcedure:
       ' i is reused to hold AddTextTable's return code.
       i = AddTextTable(strText, lngTableType, blnBold, strFont, intSize, intSpaceAfter, lngParagraphAlign, intColumnWidth, blnBorders, blnShading, blnFont, blnColor, blnHeadingRows, blnLastRow, blnFirstColumn, blnLastColumn, blnAutoFit)
       If i <> 1 Then
+
+         objRecordset.Close()
+         objConnection.Close()
+
+         objRecordset = Nothing
+         objConnection = Nothing
 
          AddDatabaseTable = -3
          Exit Function
