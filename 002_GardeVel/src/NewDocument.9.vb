@@ -166,11 +166,11 @@ ErrHandler:
 
 				If blnQuotes = True Then
 					stringbuilder.Append(Chr(34))
-					stringbuilder.Append(CStr(dr(colidx)))
+					stringbuilder.Append(CStr(IIf(IsDBNull(dr(colidx)), "", dr(colidx))))
 					stringbuilder.Append(Chr(34))
 					stringbuilder.Append(strDelimiter)
 				Else
-					stringbuilder.Append(CStr(dr(colidx)))
+					stringbuilder.Append(CStr(IIf(IsDBNull(dr(colidx)), "", dr(colidx))))
 					stringbuilder.Append(strDelimiter)
 				End If
 
@@ -180,10 +180,10 @@ ErrHandler:
 			' no delimiter.
 			If blnQuotes = True Then
 				stringbuilder.Append(Chr(34))
-				stringbuilder.Append(CStr(dr(colidx)))
+				stringbuilder.Append(CStr(IIf(IsDBNull(dr(colidx)), "", dr(colidx))))
 				stringbuilder.Append(Chr(34))
 			Else
-				stringbuilder.Append(CStr(dr(colidx)))
+				stringbuilder.Append(CStr(IIf(IsDBNull(dr(colidx)), "", dr(colidx))))
 			End If
 
 
@@ -202,6 +202,7 @@ ErrHandler:
 
 ErrHandler:
 
+		If outidx > 0 Then FileClose(outidx)
 		stringbuilder = Nothing
 		Return -1
 
