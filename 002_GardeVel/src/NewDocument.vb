@@ -1,6 +1,6 @@
 ' Creates a blank Word document through COM automation, applies page size, portrait orientation,
 ' margins and header/footer distances, and saves it under a unique name. All instances share one
-' hidden Word application held in a shared field. Only the first successful construction starts
+' hidden Word application held in a shared field. Only the first construction starts
 ' that application, and the shared instance counter records each successful construction. The
 ' parameterless constructor uses the default margin fields. The four-argument constructor uses
 ' each caller margin that passes its range check and the default for any that does not.
@@ -20,7 +20,7 @@ Partial Public Class NewDocument
     Private oPara As Object
     ''' <summary>
     ''' Increased only after a document has been saved. If a constructor throws before that point,
-    ''' the count stays at zero, and the next construction starts Word again.
+    ''' the count is not increased.
     ''' </summary>
     Private Shared InstanceCount As Integer
 #End Region
@@ -45,7 +45,7 @@ Partial Public Class NewDocument
         m_strName = (m_strPath & UniqueFileName() & ".doc")
 
         Try
-            If InstanceCount = 0 Then
+            If m_objWord Is Nothing Then
                 m_objWord = CreateObject("Word.Application", "")
                 m_objWord.visible = False
             End If
@@ -74,6 +74,7 @@ Partial Public Class NewDocument
         Catch exp As Exception
             ' Any failure is rethrown with the full text of the original exception as the message,
             ' and that exception is kept as the inner exception.
+            CloseFailedDocument()
             Throw New Exception(exp.ToString, exp)
         End Try
     End Sub
@@ -87,7 +88,7 @@ Partial Public Class NewDocument
         m_strName = (m_strPath & UniqueFileName() & ".doc")
 
         Try
-            If InstanceCount = 0 Then
+            If m_objWord Is Nothing Then
                 m_objWord = CreateObject("Word.Application", "")
                 m_objWord.visible = False
             End If
@@ -138,10 +139,10 @@ Partial Public Class NewDocument
 
             m_objDoc.SaveAs(m_strName)                     ' Save the Document
             m_isOpen = True                               ' Assign the Open Status
-            ' The counter is increased last, so only fully saved documents count toward reusing
-            ' the shared Word instance.
+            ' The counter is increased last, so only fully saved documents are counted.
             InstanceCount = InstanceCount + 1
         Catch exp As Exception
+            CloseFailedDocument()
             Throw New Exception(exp.ToString, exp)
         End Try
     End Sub
