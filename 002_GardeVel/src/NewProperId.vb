@@ -23,8 +23,8 @@ Partial Public Class NewDocument
 #Region "Private Functions"
     ''' <summary>
     ''' Takes a finished PostScript file, converts it to strPDFFile, waits for the output and
-    ''' deletes the input. Under On Error Resume Next every failure is swallowed and cleared at the
-    ''' end, so nothing from here reaches the caller's error handler.
+    ''' deletes the input. A conversion that raises an error or leaves no PDF is raised to the
+    ''' caller's error handler; other failures under On Error Resume Next are swallowed and cleared.
     ''' </summary>
     Private Sub BuildPDF(ByVal strTempFile As String, _
                             ByVal strPDFFile As String, _
@@ -71,6 +71,13 @@ Partial Public Class NewDocument
             objPDFMaker = Nothing
         End If
 
+        If Err.Number <> 0 OrElse (Not blnSpoolJobs AndAlso Not System.IO.File.Exists(strPDFFile)) Then
+            Dim strErrDesc As String = Err.Description
+            Kill(strTempFile)
+            On Error GoTo 0
+            Throw New System.InvalidOperationException("The PDF file was not created. " & strErrDesc)
+        End If
+
         'Acrobat's vendor fixed big bug but added a small one.
         'Does not seem to delete temp file when distilling nugget text file
         'might be others.  Bad.  Here is a patch.
@@ -83,7 +90,7 @@ Partial Public Class NewDocument
             ' strCheckFile.
             strCheckFile = CStr(System.IO.File.GetCreationTime(strPDFFile))
             'If the file is created then break
-            If strCheckFile <> "" Then Exit Do
+            If System.IO.File.Exists(strPDFFile) Then Exit Do
             ' Polls once per second until the check above exits the loop.
             System.Threading.Thread.Sleep(1000) 'wait 1 second
         Loop
@@ -157,9 +164,12 @@ Partial Public Class NewDocument
 ' Every error in this method lands here, including errors raised by the Word calls.
 Err_CreatePDFfromWord:
 
+        Dim intErrNumber As Integer = Err.Number
+        Dim strErrDescription As String = Err.Description
+        If Len(strSavePrinter) <> 0 Then m_objWord.ActivePrinter = strSavePrinter
         ' Raises the error again with the same number and description, but names "PDF Maker .NET"
         ' as the source so callers can tell where it came from.
-        Err.Raise(Err.Number, "PDF Maker .NET", Err.Description)
+        Err.Raise(intErrNumber, "PDF Maker .NET", strErrDescription)
 
     End Sub
 
@@ -172,7 +182,7 @@ Err_CreatePDFfromWord:
     End Sub
 
     ''' <summary>
-    ''' Blocks the caller until a creation time can be read for strTempFile. It polls once per
+    ''' Blocks the caller until strTempFile exists. It polls once per
     ''' second and pumps window messages between tries, and it returns only once that check
     ''' succeeds.
     ''' </summary>
@@ -192,7 +202,7 @@ Err_CreatePDFfromWord:
             ' tries again.
             strCheckFile = CStr(System.IO.File.GetCreationTime(strTempFile))
             'If we got here then it exists
-            If strCheckFile <> "" Then
+            If System.IO.File.Exists(strTempFile) Then
                 ' Clears any error swallowed during earlier failed polls before returning.
                 Err.Clear()
                 Exit Do
@@ -223,7 +233,7 @@ Err_CreatePDFfromWord:
             ' 0.25 gives Int(25000000 + 1) = 25000001.
             intRndNum = Int((100000000 * Rnd()) + 1)
             'Check to see if its been used
-            If Dir(CStr(intRndNum)) Then
+            If Dir(m_strPath & CStr(intRndNum) & ".ps") <> "" Then
                 ' Under Resume Next, an error raised while evaluating the check also ends the
                 ' search.
                 If Err.Number Then
