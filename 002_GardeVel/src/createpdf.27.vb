@@ -172,17 +172,18 @@ Partial Public NotInheritable Class CreatePDF
         objAcroExchApp = CreateObject("AcroExch.App")
         objAcroPDDoc = CreateObject("AcroExch.PDDoc")
         intCount = objAcroPDDoc.Open(strPDFFile)
+        blnDocOpen = (intCount <> 0)
 
-        ' Val("6.0") is 6, so version 6 and later pass the file name as the view title. For
-        ' example, "C:\out\report.pdf" gives "report.pdf". Older versions pass an empty string.
-        If Val(Me.AcrobatVersion()) > 5 Then ' Acrobat 6.0 and above
-            strPDF = Mid$(strPDFFile, InStrRev(strPDFFile, "\") + 1)
-            objAcroAVDoc = objAcroPDDoc.OpenAVDoc(strPDF)
-        Else
-            objAcroAVDoc = objAcroPDDoc.OpenAVDoc("")   ' Acrobat 5.05
+        If blnDocOpen Then
+            ' Val("6.0") is 6, so version 6 and later pass the file name as the view title. For
+            ' example, "C:\out\report.pdf" gives "report.pdf". Older versions pass an empty string.
+            If Val(Me.AcrobatVersion()) > 5 Then ' Acrobat 6.0 and above
+                strPDF = Mid$(strPDFFile, InStrRev(strPDFFile, "\") + 1)
+                objAcroAVDoc = objAcroPDDoc.OpenAVDoc(strPDF)
+            Else
+                objAcroAVDoc = objAcroPDDoc.OpenAVDoc("")   ' Acrobat 5.05
+            End If
         End If
-
-        blnDocOpen = True
 
         If blnDocOpen Then
 
@@ -279,15 +280,16 @@ ErrorHandler:
         objAcroExchApp = CreateObject("AcroExch.App")
         objAcroPDDoc = CreateObject("AcroExch.PDDoc")
         intCount = objAcroPDDoc.Open(strPDFFile)
+        blnDocOpen = (intCount <> 0)
 
-        If Val(Me.AcrobatVersion()) > 5 Then ' Acrobat 6.0 and above
-            strPDF = Mid$(strPDFFile, InStrRev(strPDFFile, "\") + 1)
-            objAcroAVDoc = objAcroPDDoc.OpenAVDoc(strPDF)
-        Else
-            objAcroAVDoc = objAcroPDDoc.OpenAVDoc("")   ' Acrobat 5.05
+        If blnDocOpen Then
+            If Val(Me.AcrobatVersion()) > 5 Then ' Acrobat 6.0 and above
+                strPDF = Mid$(strPDFFile, InStrRev(strPDFFile, "\") + 1)
+                objAcroAVDoc = objAcroPDDoc.OpenAVDoc(strPDF)
+            Else
+                objAcroAVDoc = objAcroPDDoc.OpenAVDoc("")   ' Acrobat 5.05
+            End If
         End If
-
-        blnDocOpen = True
 
         If blnDocOpen Then
 
