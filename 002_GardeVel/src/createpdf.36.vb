@@ -52,6 +52,7 @@ Partial Public NotInheritable Class CreatePDF
             bolOpen = True
         Else
             lngResult = fAcroPDDoc.Open(strPDFFile)
+            If lngResult <> 0 Then
             If Val(AcrobatVersion()) > 5 Then
                 strFileName = Mid(strPDFFile, InStrRev(strPDFFile, "\") + 1)
                 fAcroAVDoc = fAcroPDDoc.OpenAVDoc(strFileName)
@@ -59,6 +60,7 @@ Partial Public NotInheritable Class CreatePDF
                 fAcroAVDoc = fAcroPDDoc.OpenAVDoc("")
             End If
             bolOpen = True
+            End If
         End If
 
         If bolOpen Then
@@ -139,6 +141,8 @@ Partial Public NotInheritable Class CreatePDF
 
         Exit Sub
     ErrHandler:
+        Dim lngErrNumber As Integer = Err.Number
+        Dim strErrDescription As String = Err.Description
         On Error Resume Next
         If Not fAcroAVDoc Is Nothing Then
             fAcroAVDoc.Close(True)
@@ -153,7 +157,8 @@ Partial Public NotInheritable Class CreatePDF
             Marshal.ReleaseComObject(fAcroApp)
             fAcroApp = Nothing
         End If
-        Err.Raise(Err.Number, Reflection.Assembly.GetExecutingAssembly.GetName.Name, Err.Description)
+        On Error GoTo 0
+        Err.Raise(lngErrNumber, Reflection.Assembly.GetExecutingAssembly.GetName.Name, strErrDescription)
     End Sub
 
 End Class
