@@ -146,8 +146,8 @@ EH:
     End Sub
 
     ''' <summary>
-    ''' Raises StartCreatingPS, then polls once a second until the creation time of strTempFile
-    ''' reads as a non-empty string, and then raises DoneCreatingPS. DoEvents keeps a UI thread
+    ''' Raises StartCreatingPS, then polls once a second until strTempFile exists,
+    ''' and then raises DoneCreatingPS. DoEvents keeps a UI thread
     ''' pumping messages between polls, and Resume Next ignores all errors.
     ''' </summary>
     Private Sub WaitForFileCreation(ByVal strTempFile As String)
@@ -162,7 +162,7 @@ EH:
             'Loop until file is created
             Application.DoEvents()
             strCreationDate = File.GetCreationTime(strTempFile)
-            If strCreationDate <> "" Then
+            If File.Exists(strTempFile) Then
                 'document is fully created
                 RaiseEvent DoneCreatingPS(strTempFile)
                 Err.Clear()
@@ -223,7 +223,7 @@ EH:
             'Loop until file is created
             Application.DoEvents()
             strCreationDate = File.GetCreationTime(strPDFFile)
-            If strCreationDate <> "" Then
+            If File.Exists(strPDFFile) Then
                 'document is fully created
                 Exit Do
             End If
