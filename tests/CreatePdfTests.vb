@@ -432,6 +432,18 @@ Public Class OutlineTests
         End Using
     End Function
 
+    ' A match that follows another at once is found too, for highlights and underlines alike.
+    <Fact>
+    Public Sub AdjacentMatchesAreAllMarked()
+        Dim pdf = LinesPdf("adjacent", "red fox red fox")
+        Dim oDoc = Maker().OpenDocument(pdf)
+        Assert.Equal(2, oDoc.FindAndHighlightText("red fox", 0, 0, False, Nothing, "", "", False, False, False, "", False, "", False, False, False))
+        Assert.Equal(2, oDoc.FindAndUnderlineText("red fox", 0, 0, False, Nothing, "", "", False, False, False, "", False, "", False, False, False))
+        oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
+        oDoc.CloseDoc()
+        Assert.Equal(8, Annotations(pdf).Count)
+    End Sub
+
     ' As Form1's SetBookmarkColor and SetBookmarkStyle buttons.
     <Fact>
     Public Sub BookmarkColourAndStyleAreWrittenToTheOutline()
