@@ -70,12 +70,7 @@ Partial Public NotInheritable Class CreatePDF
             objWordApp.ActivePrinter = strCurrentPrinter
             objWordApp.DisplayAlerts = -1
         Catch Ex As Exception
-            If objWordApp IsNot Nothing AndAlso strCurrentPrinter IsNot Nothing Then
-                Try
-                    objWordApp.ActivePrinter = strCurrentPrinter
-                Catch
-                End Try
-            End If
+            RestoreWordPrinter(objWordApp, strCurrentPrinter)
             ' Ex.ToString puts the original type and stack trace in the message, and Ex stays
             ' as InnerException.
             Throw New System.Exception(Ex.ToString, Ex)
@@ -134,12 +129,7 @@ Partial Public NotInheritable Class CreatePDF
             objWordApp.ActivePrinter = strCurrentPrinter
             objWordApp.DisplayAlerts = -1
         Catch Ex As Exception
-            If objWordApp IsNot Nothing AndAlso strCurrentPrinter IsNot Nothing Then
-                Try
-                    objWordApp.ActivePrinter = strCurrentPrinter
-                Catch
-                End Try
-            End If
+            RestoreWordPrinter(objWordApp, strCurrentPrinter)
             Throw New System.Exception(Ex.ToString, Ex)
         Finally
             If objMiscFile IsNot Nothing Then
@@ -192,12 +182,7 @@ Partial Public NotInheritable Class CreatePDF
             objWordApp.ActivePrinter = strCurrentPrinter
             objWordApp.DisplayAlerts = -1
         Catch Ex As Exception
-            If objWordApp IsNot Nothing AndAlso strCurrentPrinter IsNot Nothing Then
-                Try
-                    objWordApp.ActivePrinter = strCurrentPrinter
-                Catch
-                End Try
-            End If
+            RestoreWordPrinter(objWordApp, strCurrentPrinter)
             Throw New System.Exception(Ex.ToString, Ex)
         Finally
             If objMiscFile IsNot Nothing Then
@@ -351,4 +336,15 @@ CPDF_Error:
     End Sub
 #End Region
 
+    ''' <summary>
+    ''' Puts Word's saved printer back after a failed step; a failure here is ignored so the
+    ''' original error is the one reported.
+    ''' </summary>
+    Private Shared Sub RestoreWordPrinter(ByVal objWordApp As Object, ByVal strPrinter As String)
+        If objWordApp Is Nothing OrElse strPrinter Is Nothing Then Exit Sub
+        Try
+            objWordApp.ActivePrinter = strPrinter
+        Catch
+        End Try
+    End Sub
 End Class

@@ -125,12 +125,7 @@ Partial Public NotInheritable Class CreatePDF
             ' does not keep running.
             If Not appWordpIdentity Is Nothing Then
                 ' Puts back the printer saved before the switch when a later step failed.
-                If Not OrigPrinterName Is Nothing Then
-                    Try
-                        appWordpIdentity.ActivePrinter = OrigPrinterName
-                    Catch
-                    End Try
-                End If
+                RestoreWordPrinter(appWordpIdentity, OrigPrinterName)
                 'Close the host application
                 appWordpIdentity.Quit()
                 Marshal.ReleaseComObject(appWordpIdentity)
@@ -220,12 +215,7 @@ Partial Public NotInheritable Class CreatePDF
 
             If Not appWordpIdentity Is Nothing Then
                 ' Puts back the printer saved before the switch when a later step failed.
-                If Not OrigPrinterName Is Nothing Then
-                    Try
-                        appWordpIdentity.ActivePrinter = OrigPrinterName
-                    Catch
-                    End Try
-                End If
+                RestoreWordPrinter(appWordpIdentity, OrigPrinterName)
                 'Close the host application
                 appWordpIdentity.Quit()
                 Marshal.ReleaseComObject(appWordpIdentity)
@@ -324,12 +314,7 @@ Partial Public NotInheritable Class CreatePDF
 
             If Not appWordpIdentity Is Nothing Then
                 ' Puts back the printer saved before the switch when a later step failed.
-                If Not OrigPrinterName Is Nothing Then
-                    Try
-                        appWordpIdentity.ActivePrinter = OrigPrinterName
-                    Catch
-                    End Try
-                End If
+                RestoreWordPrinter(appWordpIdentity, OrigPrinterName)
                 'Close the host application
                 appWordpIdentity.Quit()
                 Marshal.ReleaseComObject(appWordpIdentity)
@@ -423,12 +408,7 @@ Partial Public NotInheritable Class CreatePDF
             ' the COM reference.
             If Not appWordpIdentity Is Nothing Then
                 ' Puts back the printer saved before the switch when a later step failed.
-                If Not OrigPrinterName Is Nothing Then
-                    Try
-                        appWordpIdentity.ActivePrinter = OrigPrinterName
-                    Catch
-                    End Try
-                End If
+                RestoreWordPrinter(appWordpIdentity, OrigPrinterName)
                 'Close the host application
                 appWordpIdentity.Quit()
                 Marshal.ReleaseComObject(appWordpIdentity)
