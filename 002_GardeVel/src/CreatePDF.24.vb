@@ -128,12 +128,16 @@ Partial Public NotInheritable Class CreatePDF
 
       If objAVDoc.IsValid() Then
         objPDDoc = objAVDoc.GetPDDoc()
-        ' Save with flags 37 must return True before the method waits for the file; on False
-        ' nothing is waited for and no error is raised.
+        ' Save with flags 37 must return True before the method waits for the file; on False, or
+        ' with no valid active document, an error is raised.
         If objPDDoc.Save(37, strPDFFile) = True Then
           WaitForFileCreation(strPDFFile)
+        Else
+          Err.Raise(APP_ERROR, Nothing, "Acrobat could not save " & strPDFFile & ".")
         End If
         objPDDoc.Close()
+      Else
+        Err.Raise(APP_ERROR, Nothing, "Acrobat has no valid active document.")
       End If
 
     Catch ex As Exception
@@ -288,8 +292,12 @@ Partial Public NotInheritable Class CreatePDF
         objPDDoc = objAVDoc.GetPDDoc()
         If objPDDoc.Save(37, strPDFFile) = True Then
           WaitForFileCreation(strPDFFile)
+        Else
+          Err.Raise(APP_ERROR, Nothing, "Acrobat could not save " & strPDFFile & ".")
         End If
         objPDDoc.Close()
+      Else
+        Err.Raise(APP_ERROR, Nothing, "Acrobat has no valid active document.")
       End If
 
     Catch ex As Exception
@@ -345,6 +353,7 @@ Partial Public NotInheritable Class CreatePDF
   Public Sub CreatePDFfromSnapshotFile(ByVal objSnapshotViewer As Object, ByVal strPDFFile As String, ByVal strSnapshotFile As String)
     Dim intReturn As Integer
     Dim prnDoc As PrintDocument
+    Dim sngTimeout As Single
 
     ' Check if input file is there
     If Not File.Exists(strSnapshotFile) Then
@@ -367,9 +376,11 @@ Partial Public NotInheritable Class CreatePDF
 
     ' Load the snapshot file and wait until it is ready
     objSnapshotViewer.SnapshotPath = strSnapshotFile
-    ' Polls with no time limit until the viewer reports ReadyState 4.
+    ' Polls until the viewer reports ReadyState 4, and raises if it has not after two minutes.
+    sngTimeout = DateAndTime.Timer + 120
     Do While objSnapshotViewer.ReadyState <> 4
       Application.DoEvents()
+      If DateAndTime.Timer > sngTimeout Then Err.Raise(APP_ERROR, Reflection.Assembly.GetExecutingAssembly.GetName.Name, "Unable to load " & strSnapshotFile & ".")
     Loop
 
     prnDoc = New PrintDocument

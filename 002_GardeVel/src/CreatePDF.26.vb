@@ -295,6 +295,7 @@ Partial Public NotInheritable Class CreatePDF
 		Dim strDocTitle As String
 		Dim strReturn As Integer
 		Dim hwndWindow As Integer
+		Dim sngTimeout As Single
 
 		If Not File.Exists(strSourceFile) Then
 			Err.Raise(APP_ERROR, Reflection.Assembly.GetExecutingAssembly.GetName.Name, "File " & strSourceFile & " does not exist.")
@@ -306,14 +307,14 @@ Partial Public NotInheritable Class CreatePDF
 
 			' The expected window title comes from the file name, e.g. "C:\Docs\Report.DOC" gives
 			' "report.doc" and then "report.pdf", or "[report.pdf]" below version 8. Left keeps
-			' text up to the first dot, so "my.report.doc" gives "my.pdf", and a name without a
+			' text up to the last dot, so "my.report.doc" gives "my.report.pdf", and a name without a
 			' dot gives just "pdf".
 			strDocTitle = LCase(Mid(strSourceFile, InStrRev(strSourceFile, "\") + 1))
 			' Val reads the leading number of the version text, so "7.0" compares as 7.
 			If Val(AcrobatVersion()) < 8.0 Then
-				strDocTitle = "[" & Left(strDocTitle, InStr(1, strDocTitle, ".")) & "pdf]"
+				strDocTitle = "[" & Left(strDocTitle, InStrRev(strDocTitle, ".")) & "pdf]"
 			Else
-				strDocTitle = Left(strDocTitle, InStr(1, strDocTitle, ".")) & "pdf"
+				strDocTitle = Left(strDocTitle, InStrRev(strDocTitle, ".")) & "pdf"
 			End If
 
 			If File.Exists(strPDFFile) Then Kill(strPDFFile)
@@ -323,7 +324,8 @@ Partial Public NotInheritable Class CreatePDF
 			objWord = Nothing
 			' Polls with DoEvents until a window with one of the two expected titles exists.
 			' Versions below 8 put the title after the program name, later versions before it, and
-			' both plain and professional titles are tried. The loop exits only on a match.
+			' both plain and professional titles are tried. With no match for two minutes it raises.
+			sngTimeout = DateAndTime.Timer + 120
 			Do
 				Application.DoEvents()
 				If Val(AcrobatVersion()) < 8.0 Then
@@ -343,6 +345,7 @@ Partial Public NotInheritable Class CreatePDF
 						If hwndWindow > 0 Then Exit Do
 					End If
 				End If
+				If DateAndTime.Timer > sngTimeout Then Err.Raise(APP_ERROR, Reflection.Assembly.GetExecutingAssembly.GetName.Name, "Unable to create PDF from file.")
 			Loop
 
 			' Fixed two-second pause between finding the window and attaching through AcroExch.

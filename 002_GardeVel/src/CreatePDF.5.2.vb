@@ -20,18 +20,19 @@ Partial Public NotInheritable Class CreatePDF
     End If
     Dim result As Integer
     Dim docTitle As String
+    Dim sngTimeout As Single
     Try
       pdfMaker = CreateObject(BduSX.TextCodec.DecodeBase64Unicode("QQBkAG8AYgBlAFAARABGAE0AYQBrAGUAcgBYAC4AVwBvAHIAZAA="), "")
-      ' Lowercased file name after the last separator, kept up to and including its first dot. For
-      ' example, "Report.v2.doc" gives "report." before the suffix is added. A name with no dot
+      ' Lowercased file name after the last separator, kept up to and including its last dot. For
+      ' example, "Report.v2.doc" gives "report.v2." before the suffix is added. A name with no dot
       ' keeps nothing, so the title is only the suffix.
       docTitle = LCase(Mid(strSourceFile, InStrRev(strSourceFile, BduSX.TextCodec.DecodeBase64Unicode("XAA=")) + 1))
       ' Below major version 8 the title is wrapped differently, and the window caption puts the
       ' product name before the title, not after it.
       If Val(AcrobatVersion()) < 8 Then
-        docTitle = BduSX.TextCodec.DecodeBase64Unicode("WwA=") & Left(docTitle, InStr(1, docTitle, BduSX.TextCodec.DecodeBase64Unicode("LgA="))) & BduSX.TextCodec.DecodeBase64Unicode("cABkAGYAXQA=")
+        docTitle = BduSX.TextCodec.DecodeBase64Unicode("WwA=") & Left(docTitle, InStrRev(docTitle, BduSX.TextCodec.DecodeBase64Unicode("LgA="))) & BduSX.TextCodec.DecodeBase64Unicode("cABkAGYAXQA=")
       Else
-        docTitle = Left(docTitle, InStr(1, docTitle, BduSX.TextCodec.DecodeBase64Unicode("LgA="))) & BduSX.TextCodec.DecodeBase64Unicode("cABkAGYA")
+        docTitle = Left(docTitle, InStrRev(docTitle, BduSX.TextCodec.DecodeBase64Unicode("LgA="))) & BduSX.TextCodec.DecodeBase64Unicode("cABkAGYA")
       End If
       ' The old output is removed first so an earlier file at this path cannot pass for the new
       ' result.
@@ -40,9 +41,10 @@ Partial Public NotInheritable Class CreatePDF
       End If
       result = CInt(CallByName(pdfMaker, BduSX.TextCodec.DecodeBase64Unicode("TABhAHUAbgBjAGgARABvAGMAdQBtAGUAbgB0AA=="), CallType.Method, strSourceFile, 0))
       pdfMaker = Nothing
+      sngTimeout = DateAndTime.Timer + 120
       Do
-        ' Keeps the host's message queue pumped during the poll. The loop exits only when one of
-        ' the captions matches a window.
+        ' Keeps the host's message queue pumped during the poll. The loop exits when one of the
+        ' captions matches a window, and raises after two minutes without a match.
         Application.DoEvents()
         If Val(AcrobatVersion()) < 8 Then
           result = FindWindow(vbNullString, BduSX.TextCodec.DecodeBase64Unicode("YQBkAG8AYgBlACAAYQBjAHIAbwBiAGEAdAAgAC0AIAA=") & docTitle)
@@ -55,20 +57,25 @@ Partial Public NotInheritable Class CreatePDF
           result = FindWindow(vbNullString, docTitle & BduSX.TextCodec.DecodeBase64Unicode("IAAtACAAYQBkAG8AYgBlACAAYQBjAHIAbwBiAGEAdAAgAHAAcgBvAGYAZQBzAHMAaQBvAG4AYQBsAA=="))
           If result > 0 Then Exit Do
         End If
+        If DateAndTime.Timer > sngTimeout Then Err.Raise(-2147467008, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, "Unable to create PDF from file.")
       Loop
       ' Fixed two-second pause after the window appears, before attaching to the active document.
       Thread.Sleep(2000)
       acroApp = CreateObject(BduSX.TextCodec.DecodeBase64Unicode("QQBjAHIAbwBFAHgAYwBoAC4AQQBwAHAA"), "")
       avDoc = CreateObject(BduSX.TextCodec.DecodeBase64Unicode("QQBjAHIAbwBFAHgAYwBoAC4AQQBWAEQAbwBjAA=="), "")
       avDoc = CallByName(acroApp, BduSX.TextCodec.DecodeBase64Unicode("RwBlAHQAQQBjAHQAaQB2AGUARABvAGMA"), CallType.Method)
-      ' If the active document is not valid, nothing is saved, DoneCreatingPDF is not raised and no
+      ' If the active document is not valid or the save fails, DoneCreatingPDF is not raised and an
       ' error is raised.
       If CBool(CallByName(avDoc, BduSX.TextCodec.DecodeBase64Unicode("SQBzAFYAYQBsAGkAZAA="), CallType.Method)) Then
         pdDoc = CallByName(avDoc, BduSX.TextCodec.DecodeBase64Unicode("RwBlAHQAUABEAEQAbwBjAA=="), CallType.Method)
         If CallByName(pdDoc, BduSX.TextCodec.DecodeBase64Unicode("UwBhAHYAZQA="), CallType.Method, 37, strPDFFile) = True Then
           RaiseEvent DoneCreatingPDF(strPDFFile, False)
+        Else
+          Err.Raise(-2147467008, Nothing, "Acrobat could not save " & strPDFFile & ".")
         End If
         CallByName(pdDoc, BduSX.TextCodec.DecodeBase64Unicode("QwBsAG8AcwBlAA=="), CallType.Method)
+      Else
+        Err.Raise(-2147467008, Nothing, "Acrobat has no valid active document.")
       End If
     Catch ex As Exception
       ' Wraps any failure with its full text, including the stack trace. Cleanup in Finally still
@@ -104,19 +111,21 @@ Partial Public NotInheritable Class CreatePDF
     End If
     Dim result As Integer
     Dim docTitle As String
+    Dim sngTimeout As Single
     Try
       pdfMaker = CreateObject(BduSX.TextCodec.DecodeBase64Unicode("QQBkAG8AYgBlAFAARABGAE0AYQBrAGUAcgBYAC4AVwBvAHIAZAA="), "")
       docTitle = LCase(Mid(strSourceFile, InStrRev(strSourceFile, BduSX.TextCodec.DecodeBase64Unicode("XAA=")) + 1))
       If Val(AcrobatVersion()) < 8 Then
-        docTitle = BduSX.TextCodec.DecodeBase64Unicode("WwA=") & Left(docTitle, InStr(1, docTitle, BduSX.TextCodec.DecodeBase64Unicode("LgA="))) & BduSX.TextCodec.DecodeBase64Unicode("cABkAGYAXQA=")
+        docTitle = BduSX.TextCodec.DecodeBase64Unicode("WwA=") & Left(docTitle, InStrRev(docTitle, BduSX.TextCodec.DecodeBase64Unicode("LgA="))) & BduSX.TextCodec.DecodeBase64Unicode("cABkAGYAXQA=")
       Else
-        docTitle = Left(docTitle, InStr(1, docTitle, BduSX.TextCodec.DecodeBase64Unicode("LgA="))) & BduSX.TextCodec.DecodeBase64Unicode("cABkAGYA")
+        docTitle = Left(docTitle, InStrRev(docTitle, BduSX.TextCodec.DecodeBase64Unicode("LgA="))) & BduSX.TextCodec.DecodeBase64Unicode("cABkAGYA")
       End If
       If File.Exists(strPDFFile) Then
         Kill(strPDFFile)
       End If
       result = CInt(CallByName(pdfMaker, BduSX.TextCodec.DecodeBase64Unicode("TABhAHUAbgBjAGgARABvAGMAdQBtAGUAbgB0AA=="), CallType.Method, strSourceFile, 0))
       pdfMaker = Nothing
+      sngTimeout = DateAndTime.Timer + 120
       Do
         Application.DoEvents()
         If Val(AcrobatVersion()) < 8 Then
@@ -130,6 +139,7 @@ Partial Public NotInheritable Class CreatePDF
           result = FindWindow(vbNullString, docTitle & BduSX.TextCodec.DecodeBase64Unicode("IAAtACAAYQBkAG8AYgBlACAAYQBjAHIAbwBiAGEAdAAgAHAAcgBvAGYAZQBzAHMAaQBvAG4AYQBsAA=="))
           If result > 0 Then Exit Do
         End If
+        If DateAndTime.Timer > sngTimeout Then Err.Raise(-2147467008, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, "Unable to create PDF from file.")
       Loop
       ' Zero means the same two-second default as the other overload.
       If intSecsToWaitForPDF = 0 Then
@@ -145,8 +155,12 @@ Partial Public NotInheritable Class CreatePDF
         pdDoc = CallByName(avDoc, BduSX.TextCodec.DecodeBase64Unicode("RwBlAHQAUABEAEQAbwBjAA=="), CallType.Method)
         If CallByName(pdDoc, BduSX.TextCodec.DecodeBase64Unicode("UwBhAHYAZQA="), CallType.Method, 37, strPDFFile) = True Then
           RaiseEvent DoneCreatingPDF(strPDFFile, False)
+        Else
+          Err.Raise(-2147467008, Nothing, "Acrobat could not save " & strPDFFile & ".")
         End If
         CallByName(pdDoc, BduSX.TextCodec.DecodeBase64Unicode("QwBsAG8AcwBlAA=="), CallType.Method)
+      Else
+        Err.Raise(-2147467008, Nothing, "Acrobat has no valid active document.")
       End If
     Catch ex As Exception
       Throw New Exception(ex.ToString(), ex)

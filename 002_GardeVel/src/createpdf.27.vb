@@ -30,6 +30,7 @@ Partial Public NotInheritable Class CreatePDF
         Dim objPDDoc As Object 'PDF document object
         Dim objWord As Object 'SDK object
         Dim strTempString As String
+        Dim sngTimeout As Single
 
         If Not File.Exists(strSourceFile) Then
             Err.Raise(APP_ERROR, Reflection.Assembly.GetExecutingAssembly.GetName.Name, "File " & strSourceFile & " does not exist.")
@@ -39,18 +40,18 @@ Partial Public NotInheritable Class CreatePDF
         Try
             objWord = CreateObject("AdobePDFMakerX.Word")
 
-            ' Keeps the text after the last backslash, lower-cased, then cuts at the first dot.
-            ' For example, "C:\Docs\My.Report.DOC" gives "my.report.doc", then "my.pdf". A name
+            ' Keeps the text after the last backslash, lower-cased, then cuts at the last dot.
+            ' For example, "C:\Docs\My.Report.DOC" gives "my.report.doc", then "my.report.pdf". A name
             ' with no dot gives just "pdf", because Left$ with a length of 0 returns an empty
             ' string.
             strTempString = LCase(Mid$(strSourceFile, InStrRev(strSourceFile, "\") + 1))
 
             ' Val reads the leading number of the version text, so "7.0" gives 7 and the bracketed
-            ' form "[my.pdf]" is used.
+            ' form "[my.report.pdf]" is used.
             If Val(Me.AcrobatVersion) < 8 Then
-                strTempString = "[" & Left$(strTempString, InStr(1, strTempString, ".")) & "pdf]"
+                strTempString = "[" & Left$(strTempString, InStrRev(strTempString, ".")) & "pdf]"
             Else
-                strTempString = Left$(strTempString, InStr(1, strTempString, ".")) & "pdf"
+                strTempString = Left$(strTempString, InStrRev(strTempString, ".")) & "pdf"
             End If
 
             'delete PDF file if it exists
@@ -64,13 +65,14 @@ Partial Public NotInheritable Class CreatePDF
             'need while loop here for IIS
             'wait until app is displayed
             objWord = Nothing
-            ' Leaves the loop only when one of the FindWindow calls returns a handle above zero.
-            ' DoEvents keeps the message queue pumping on each pass.
+            ' Leaves the loop when one of the FindWindow calls returns a handle above zero, and
+            ' raises after two minutes without one. DoEvents keeps the message queue pumping.
+            sngTimeout = DateAndTime.Timer + 120
             Do
                 Application.DoEvents()
                 If Val(Me.AcrobatVersion) < 8 Then
                     ' Before version 8 the title puts the product name first, as in "adobe acrobat
-                    ' - [my.pdf]". From version 8 on it is "my.pdf - adobe acrobat". Each order is
+                    ' - [my.report.pdf]". From version 8 on it is "my.report.pdf - adobe acrobat". Each order is
                     ' also tried with the professional edition's name.
                     iRetVal = FindWindow(vbNullString, "adobe acrobat - " & (strTempString))
                     If iRetVal > 0 Then Exit Do
@@ -82,6 +84,7 @@ Partial Public NotInheritable Class CreatePDF
                     iRetVal = FindWindow(vbNullString, strTempString & " - adobe acrobat professional")
                     If iRetVal > 0 Then Exit Do
                 End If
+                If DateAndTime.Timer > sngTimeout Then Err.Raise(APP_ERROR, Reflection.Assembly.GetExecutingAssembly.GetName.Name, "Unable to create PDF from file.")
             Loop
 
             'if wait time is not specified then wait for 2 second else wait for specified time
@@ -109,9 +112,13 @@ Partial Public NotInheritable Class CreatePDF
                 If objPDDoc.Save(37, strPDFFile) = True Then
                     'wait of file creation
                     Call WaitForFileCreation(strPDFFile)
+                Else
+                    Err.Raise(APP_ERROR, Nothing, "Acrobat could not save " & strPDFFile & ".")
                 End If
                 'close the pddoc
                 objPDDoc.Close()
+            Else
+                Err.Raise(APP_ERROR, Nothing, "Acrobat has no valid active document.")
             End If
         Catch ex As Exception
             ' The new message is the full ToString of the original, including its stack trace, and
