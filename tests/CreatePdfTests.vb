@@ -163,6 +163,19 @@ Public Class MergeTests
         End Using
     End Sub
 
+    ' Pages from a start page run to the source's last page, whatever the target's length.
+    <Fact>
+    Public Sub InsertedPagesFromAStartPageRunToTheSourcesEnd()
+        Dim pdf = PagesPdf("target", 1)
+        Dim oDoc = Maker().OpenDocument(pdf)
+        oDoc.InsertPages(PagesPdf("source", 3), 0, 2)
+        oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
+        oDoc.CloseDoc()
+        Assert.Equal("target page 1|source page 2|source page 3", String.Join("|", PdfText(pdf).Split(CChar(vbLf))))
+        File.WriteAllText(OutFile("notapdf.pdf"), "plain text")
+        Assert.Null(Maker().OpenDocument(OutFile("notapdf.pdf")))
+    End Sub
+
 End Class
 
 Public Class PageTests
@@ -178,6 +191,16 @@ Public Class PageTests
         Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
             Assert.Equal(New Integer() {90, 90, 0, 180}, doc.GetPages().Select(Function(p) p.Rotation.Value).ToArray())
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub WordCountsPerPageArePassedBack()
+        Dim oDoc = Maker().OpenDocument(PagesPdf("words", 2))
+        Dim varPages As Object = Nothing, aryPage As Array = Nothing
+        Assert.Equal(6, oDoc.GetPagesWordCount(varPages))
+        Assert.Equal(3, oDoc.GetPagesWordCount(aryPage, 2))
+        oDoc.CloseDoc()
+        Assert.Equal("3 3|3", String.Join(" ", CType(varPages, Object())) & "|" & String.Join(" ", CType(aryPage, Object())))
     End Sub
 
     ' As Form1's "Save File As Type" button: HTML holds each page's lines; a picture type is refused.
@@ -658,6 +681,18 @@ Public Class ViewerFieldTests
         Assert.Contains("/Q 2", raw)
     End Sub
 
+    ' As the Calculated Fields Demo's button, whose highlight mode is read back by its name.
+    <Fact>
+    Public Sub ButtonHighlightIsReadAsItsMode()
+        Dim oDoc = Maker().OpenDocument(PagesPdf("button", 1))
+        oDoc.CreateButtonField("Button1", 1, New Object() {50, 600, 150, 550}, "Calculate", GardeVel.FieldBorderType.pdoFieldBorderSolid, 50, 50, True, GardeVel.FieldDisplayType.pdoFieldDisplayVisible, Nothing, GardeVel.FieldLineWidthType.pdoFieldLineWidthMedium, False, Nothing, "", Nothing, GardeVel.FontType.pdoHelvetica, 20, "Button Field", GardeVel.FieldTriggerType.pdoMouseUp, "this.calculateNow();", GardeVel.RotationType.pdo__0)
+        Dim field = oDoc.GetField("Button1")
+        Assert.Equal("invert", field.Highlight)
+        field.Highlight = "push"
+        Assert.Equal("push", field.Highlight)
+        oDoc.CloseDoc()
+    End Sub
+
     ' As the List and Combo Box Demos: items replace the list, and export values are kept with their names.
     <Fact>
     Public Sub ListItemsAreSetReplacedAndCountedWithTheirExportValues()
@@ -758,6 +793,7 @@ Public Class ViewerFieldTests
         Assert.Matches("/F 192\b", raw)
         oDoc = Maker().OpenDocument(pdf)
         Dim props = oDoc.GetFreeTextAnnotProperties("Comment3", 1)
+        Assert.ThrowsAny(Of Exception)(Sub() oDoc.GetFreeTextAnnotProperties("Missing", 1))
         oDoc.CloseDoc()
         Assert.Equal("G 1|G 0|Times-Roman|8|5|90|True|True", String.Join(" ", CType(props.FillColor, Object())) & "|" & String.Join(" ", CType(props.StrokeColor, Object())) & "|" &
                      props.TextFont & "|" & props.TextSize & "|" & props.Width & "|" & props.Rotate & "|" & props.Locked & "|" & props.Read_Only)
@@ -902,6 +938,9 @@ Public Class ViewerWindowTests
     Public Sub AnyFileBecomesPdfThroughTheViewersWindow()
         Dim pdf = OutFile("new.pdf")
         Maker().CreatePDFFromFile(Samples & "\debug.doc", pdf)
+        Assert.Contains("Debug document", PdfText(pdf))
+        File.Copy(Path.Combine(Samples, "debug.doc"), OutFile("debug.v2.doc"), True)
+        Maker().CreatePDFFromFile(Path.GetDirectoryName(pdf) & "\debug.v2.doc", pdf)
         Assert.Contains("Debug document", PdfText(pdf))
     End Sub
 

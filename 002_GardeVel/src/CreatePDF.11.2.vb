@@ -67,7 +67,7 @@ Partial Public NotInheritable Class CreatePDF
 
                 If Val(AcrobatVersion()) < 6 Then
                     reg = Registry.CurrentUser.OpenSubKey(BduSX.TextCodec.DecodeBase64Unicode("UwBvAGYAdAB3AGEAcgBlAFwAXABBAGQAbwBiAGUAXABcAEEAYwByAG8AYgBhAHQAIABQAEQARgBXAHIAaQB0AGUAcgA="), True)
-                    reg.SetValue(BduSX.TextCodec.DecodeBase64Unicode("UABEAEYARgBpAGwAZQBuAGEAbQBlAA=="), strPDFFile) 'passing the File Name
+                    reg.SetValue(BduSX.TextCodec.DecodeBase64Unicode("UABEAEYARgBpAGwAZQBuAGEAbQBlAA=="), varTempPDF) 'passing the File Name
                     reg.Close()
                     reg = Nothing
                 End If

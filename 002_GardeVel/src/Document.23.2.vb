@@ -67,15 +67,15 @@ Partial Public Class Document
             If lngStartPage = 0 Then
                 CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("SQBuAHMAZQByAHQAUABhAGcAZQBzAA=="), CallType.Method, CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("TgB1AG0AUABhAGcAZQBzAA=="), CallType.Get) - 1, strSourcePDF)
             Else
-                ' lngStartPage is 1-based. The end index passed is this document's page count
-                ' minus 1.
-                CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("SQBuAHMAZQByAHQAUABhAGcAZQBzAA=="), CallType.Method, CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("TgB1AG0AUABhAGcAZQBzAA=="), CallType.Get) - 1, strSourcePDF, lngStartPage - 1, CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("TgB1AG0AUABhAGcAZQBzAA=="), CallType.Get) - 1)
+                ' lngStartPage is 1-based. No end page is passed, so the range runs to the source's
+                ' last page.
+                CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("SQBuAHMAZQByAHQAUABhAGcAZQBzAA=="), CallType.Method, CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("TgB1AG0AUABhAGcAZQBzAA=="), CallType.Get) - 1, strSourcePDF, lngStartPage - 1)
             End If
         Else
             If lngStartPage = 0 Then
                 CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("SQBuAHMAZQByAHQAUABhAGcAZQBzAA=="), CallType.Method, IIf(lngInsertAfterPage > 0, lngInsertAfterPage - 1, lngInsertAfterPage), strSourcePDF)
             Else
-                CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("SQBuAHMAZQByAHQAUABhAGcAZQBzAA=="), CallType.Method, IIf(lngInsertAfterPage > 0, lngInsertAfterPage - 1, lngInsertAfterPage), strSourcePDF, lngStartPage - 1, CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("TgB1AG0AUABhAGcAZQBzAA=="), CallType.Get) - 1)
+                CallByName(jso, BduSX.TextCodec.DecodeBase64Unicode("SQBuAHMAZQByAHQAUABhAGcAZQBzAA=="), CallType.Method, IIf(lngInsertAfterPage > 0, lngInsertAfterPage - 1, lngInsertAfterPage), strSourcePDF, lngStartPage - 1)
             End If
         End If
     End Sub

@@ -34,7 +34,10 @@ Partial Public Class Document
         If Err.Number <> 0 Then
             jso = Nothing
             GetFreeTextAnnotProperties = Nothing         'declared value as initialized in the type
-            Err.Raise(Err.Number, Assembly.GetExecutingAssembly().GetName().Name, Err.Description)
+            Dim lngErrNumber As Integer = Err.Number
+            Dim strErrDescription As String = Err.Description
+            On Error GoTo 0
+            Err.Raise(lngErrNumber, Assembly.GetExecutingAssembly().GetName().Name, strErrDescription)
             Exit Function
         End If
 
@@ -91,7 +94,7 @@ HandleErr:
         Err.Raise(Err.Number, Assembly.GetExecutingAssembly().GetName().Name, Err.Description)
 
     End Function
-    Public Function GetPagesWordCount(ByVal varPages As Object) As Integer
+    Public Function GetPagesWordCount(ByRef varPages As Object) As Integer
         On Error GoTo HandleErr
 
         Dim aryPages() As Object
@@ -120,7 +123,7 @@ HandleErr:
         GetPagesWordCount = -1
         Err.Raise(Err.Number, Assembly.GetExecutingAssembly().GetName().Name, Err.Description)
     End Function
-    Public Function GetPagesWordCount(ByVal varPages As Array, ByVal lngPage As Integer) As Integer
+    Public Function GetPagesWordCount(ByRef varPages As Array, ByVal lngPage As Integer) As Integer
         On Error GoTo HandleErr
 
         Dim aryPages() As Object

@@ -36,8 +36,8 @@ Partial Public Class Document
 
         Dim objPDF As Object
 
-        ' Any failing statement is skipped, so a missing COM class or a failed Open leaves all
-        ' fields unset instead of throwing.
+        ' Any failing statement is skipped; a missing COM class or a failed Open leaves all fields
+        ' unset, and an error is then raised so that OpenDocument returns Nothing.
         On Error Resume Next
 
         objPDF = CreateObject("AcroExch.PDDoc")
@@ -52,6 +52,8 @@ Partial Public Class Document
             m_strPDF = strPDF
 
         End If
+        On Error GoTo 0
+        If m_objDoc Is Nothing Then Err.Raise(&H80004100, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, "Unable to open " & strPDF & ".")
 
     End Sub
     Friend Sub New(ByVal SourceStream As System.IO.Stream, ByVal strPath As String)
@@ -94,6 +96,8 @@ Partial Public Class Document
             m_strPDF = m_strTPath
 
         End If
+        On Error GoTo 0
+        If m_objDoc Is Nothing Then Err.Raise(&H80004100, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, "Unable to open the PDF stream.")
 
     End Sub
 

@@ -576,11 +576,11 @@ errGetChildFields:
         End Set
     End Property
 
-    Public Property Highlight() As Boolean
+    Public Property Highlight() As String
         Get
             Highlight = m_objField.Highlight
         End Get
-        Set(ByVal Value As Boolean)
+        Set(ByVal Value As String)
             m_objField.Highlight = Value
         End Set
     End Property
