@@ -114,10 +114,10 @@ Partial Friend Class Form1
             ' CreateTextField. The keystroke script set at creation turns the field red while
             ' typing, and this blur script turns it back to white.
             myDoc.GetField("Field1").SetFieldAction(FieldTriggerType.pdoOnBlur, "var txtField = event.target; txtField.fillColor = color.white; txtField.textColor = color.black;")
-            ' event.change holds the inserted text and must be exactly one digit, so a multi-digit
-            ' paste is refused too. The check runs only while willCommit is false, which is during
+            ' event.change holds the inserted text and must be one digit, or empty for a deletion, so
+            ' a multi-digit paste is refused. The check runs only while willCommit is false, which is during
             ' typing and not on commit.
-            myDoc.GetField("Field1").SetFieldAction(FieldTriggerType.pdoKeystroke, "var re = /^\d$/;if (event.willCommit == false) { if (re.test(event.change) == false) { app.beep(); event.rc = false; } }")
+            myDoc.GetField("Field1").SetFieldAction(FieldTriggerType.pdoKeystroke, "var re = /^\d?$/;if (event.willCommit == false) { if (re.test(event.change) == false) { app.beep(); event.rc = false; } }")
 
             'Locate TextBox2
             myFCoordinates = myDoc.GetTextCoordinates("TextBox2")
@@ -130,7 +130,7 @@ Partial Friend Class Form1
             'Create textfield
             myDoc.CreateTextField("Field2", 1, MyArray, 0, FieldBorderType.pdoFieldBorderSolid, 10, False, 1, CStr(3), FieldDisplayType.pdoFieldDisplayNoPrint, True, False, Nothing, FieldLineWidthType.pdoFieldLineWidthThick, False, False, False, False, Nothing, "", Nothing, FontType.pdoCourier, 24, "Enter number", Nothing, FieldTriggerType.pdoKeystroke, "var txtField = event.target; txtField.fillColor = color.red; txtField.textColor = color.white;", 0)
             myDoc.GetField("Field2").SetFieldAction(FieldTriggerType.pdoOnBlur, "var txtField = event.target; txtField.fillColor = color.white; txtField.textColor = color.black;")
-            myDoc.GetField("Field2").SetFieldAction(FieldTriggerType.pdoKeystroke, "var re = /^\d$/;if (event.willCommit == false) { if (re.test(event.change) == false) { app.beep(); event.rc = false; } }")
+            myDoc.GetField("Field2").SetFieldAction(FieldTriggerType.pdoKeystroke, "var re = /^\d?$/;if (event.willCommit == false) { if (re.test(event.change) == false) { app.beep(); event.rc = false; } }")
 
             'Locate TextBox3
             myFCoordinates = myDoc.GetTextCoordinates("TextBox3")

@@ -165,6 +165,8 @@ Partial Friend Class Form1
                 '--close the PDF
                 oDoc.CloseDoc()
 
+                oPDFmaker.GarbageCollect()
+
                 '--open the text file for review
 
                 System.Diagnostics.Process.Start(AppPath & "\fields.txt")

@@ -383,7 +383,7 @@ Partial Friend Class Form1
             rect(2) = 370
             rect(3) = 715
             ' Field1 and Field2 each get a keystroke script. While typing (willCommit false),
-            ' /^\d$/ accepts a change only if it is exactly one digit; anything else beeps and is
+            ' /^\d?$/ accepts a change only if it is one digit or empty (a deletion); anything else beeps and is
             ' rejected. The names Field1 and Field2 must match those read by Field3's calculate
             ' script.
             doc1.CreateTextField("Field1", 1, rect, 0, 1, 10, 0, 0, "2", 2, True, False, Nothing, 2, False, False, _
@@ -395,7 +395,7 @@ Partial Friend Class Form1
 
             'Non Calc Now only accepts numbers (it tests and warns when non numbers entered)
             doc1.GetField("Field1").SetFieldAction(6, _
-                            "var re = /^\d$/;if (event.willCommit == false) { if (re.test(event.change) == false) { app.beep(); event.rc = false; } }")
+                            "var re = /^\d?$/;if (event.willCommit == false) { if (re.test(event.change) == false) { app.beep(); event.rc = false; } }")
 
             'Create the second text field for adding or subtracting
             rect(1) = rect(1) - 70 : rect(3) = rect(3) - 70
@@ -408,7 +408,7 @@ Partial Friend Class Form1
 
             'Non Calc Now only accepts numbers (it tests and warns when non numbers entered)
             doc1.GetField("Field2").SetFieldAction(6, _
-                            "var re = /^\d$/;if (event.willCommit == false) { if (re.test(event.change) == false) { app.beep(); event.rc = false; } }")
+                            "var re = /^\d?$/;if (event.willCommit == false) { if (re.test(event.change) == false) { app.beep(); event.rc = false; } }")
 
             'Create the third text field for the results
             rect(1) = rect(1) - 70 : rect(3) = rect(3) - 70
