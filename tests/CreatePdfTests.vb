@@ -467,6 +467,32 @@ Public Class OutlineTests
         Assert.Equal(8, Annotations(pdf).Count)
     End Sub
 
+    ' Each overload has its own climb; here a level is two spaces, or two numbers, wide.
+    <Fact>
+    Public Sub ShallowerBookmarkReturnsToItsParentHoweverWideALevelIs()
+        Dim indented(,) As Object = {{"A", 1}, {"  A.1", 1}, {"    A.1.1", 1}, {"  A.2", 1}, {"B", 1}}
+        Dim numbered(,) As Object = {{"A", 1, 1}, {"A.1", 3, 1}, {"A.1.1", 5, 1}, {"A.2", 3, 1}, {"B", 1, 1}}
+        Dim scripted = CType(indented.Clone(), Object(,))
+        For i = 0 To UBound(scripted)
+            scripted(i, 1) = "this.pageNum = 0;"
+        Next
+        For Each create In New Func(Of GardeVel.Document, Integer)() {
+                Function(d) d.CreateBookmarksFromArray(numbered), Function(d) d.CreateBookmarksFromArray(numbered, True),
+                Function(d) d.CreateBookmarksFromArray2(indented), Function(d) d.CreateBookmarksFromArray2(indented, True),
+                Function(d) d.CreateBookmarksFromArray3(scripted), Function(d) d.CreateBookmarksFromArray3(scripted, True)}
+            Dim pdf = PagesPdf("wide", 1)
+            Dim oDoc = Maker().OpenDocument(pdf)
+            Assert.Equal(5, create(oDoc))
+            oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
+            oDoc.CloseDoc()
+            Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
+                Dim marks As UglyToad.PdfPig.Outline.Bookmarks = Nothing
+                Assert.True(doc.TryGetBookmarks(marks))
+                Assert.Equal("A>1[A.1>1[A.1.1>1],A.2>1],B>1", BookmarkTests.Tree(marks.Roots))
+            End Using
+        Next
+    End Sub
+
     ' As Form1's SetBookmarkColor and SetBookmarkStyle buttons.
     <Fact>
     Public Sub BookmarkColourAndStyleAreWrittenToTheOutline()
@@ -792,8 +818,8 @@ Public Class ViewerFieldTests
         Assert.Matches("/BS\s*<</W 5>>", raw)
         Assert.Matches("/F 192\b", raw)
         oDoc = Maker().OpenDocument(pdf)
-        Dim props = oDoc.GetFreeTextAnnotProperties("Comment3", 1)
         Assert.ThrowsAny(Of Exception)(Sub() oDoc.GetFreeTextAnnotProperties("Missing", 1))
+        Dim props = oDoc.GetFreeTextAnnotProperties("Comment3", 1)
         oDoc.CloseDoc()
         Assert.Equal("G 1|G 0|Times-Roman|8|5|90|True|True", String.Join(" ", CType(props.FillColor, Object())) & "|" & String.Join(" ", CType(props.StrokeColor, Object())) & "|" &
                      props.TextFont & "|" & props.TextSize & "|" & props.Width & "|" & props.Rotate & "|" & props.Locked & "|" & props.Read_Only)
@@ -809,6 +835,7 @@ Public Class ViewerFieldTests
         oDoc.CloseDoc()
         Dim before = Text.RegularExpressions.Regex.Match(PdfSource(pdf), "/Rect\s*\[[^\]]*\]").Value
         oDoc = Maker().OpenDocument(pdf)
+        Assert.ThrowsAny(Of Exception)(Sub() oDoc.GetTextAnnotProperties("Missing", 1))
         Dim props = oDoc.GetTextAnnotProperties("Comment1", 1)
         props.contents = "Edited"
         oDoc.SetTextAnnotProperties("Comment1", 1, props)
@@ -880,13 +907,14 @@ Public Class NewDocumentTests
         nd.Print("is text.")
         nd.NewLine()
         nd.AddPageBreak()
-        Dim data(,) As Object = {{"Employee", "Age"}, {"John Stevens", 28}}
+        Dim data(,) As Object = {{"Employee", "Age"}, {"John Stevens", 28}, {"Susan Smith", DBNull.Value}}
         nd.TwoDArrayToTable(data, GardeVel.NewDocument.TableType.pdoTableFormatGrid1, False, "Arial", 12, 0, 0, 0, True, True, True, True, True, False, False, False, True)
         nd.Save(pdf)
         nd.Close()
+        Assert.ThrowsAny(Of Exception)(Sub() nd.TwoDArrayToTable(data, GardeVel.NewDocument.TableType.pdoTableFormatGrid1, False, "Arial", 12, 0, 0, 0, True, True, True, True, True, False, False, False, True))
         Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
             Dim pages = doc.GetPages().Select(Function(p) String.Join(" ", p.GetWords().Select(Function(w) w.Text))).ToArray()
-            Assert.Equal(New String() {"Page 1 Print Example This is text.", "Page 2 Employee Age John Stevens 28"}, pages)
+            Assert.Equal(New String() {"Page 1 Print Example This is text.", "Page 2 Employee Age John Stevens 28 Susan Smith"}, pages)
         End Using
     End Sub
 
@@ -939,9 +967,11 @@ Public Class ViewerWindowTests
         Dim pdf = OutFile("new.pdf")
         Maker().CreatePDFFromFile(Samples & "\debug.doc", pdf)
         Assert.Contains("Debug document", PdfText(pdf))
-        File.Copy(Path.Combine(Samples, "debug.doc"), OutFile("debug.v2.doc"), True)
-        Maker().CreatePDFFromFile(Path.GetDirectoryName(pdf) & "\debug.v2.doc", pdf)
-        Assert.Contains("Debug document", PdfText(pdf))
+        For Each name In {"debug.v2.doc", "debug"}
+            File.Copy(Path.Combine(Samples, "debug.doc"), OutFile(name), True)
+            Maker().CreatePDFFromFile(Path.GetDirectoryName(pdf) & "\" & name, pdf)
+            Assert.Contains("Debug document", PdfText(pdf))
+        Next
     End Sub
 
     <Fact>

@@ -161,7 +161,12 @@ Partial Friend Class Form1
 		intPageNumbers(1) = 1
 		intPageNumbers(2) = 2
 		
-		oPDFmaker.CreatePDFfromMultiAutoCAD(strResultPDFfile, strAutoCad, intPageNumbers)
+		' Only the G_ form, which goes through the distiller, takes the security flag.
+		If chkSecurity.Checked Then
+			oPDFmaker.G_CreatePDFfromMultiAutoCAD(strResultPDFfile, strAutoCad, intPageNumbers, True)
+		Else
+			oPDFmaker.CreatePDFfromMultiAutoCAD(strResultPDFfile, strAutoCad, intPageNumbers)
+		End If
 		
 		If Err.Number Then
 			Cursor.Current = Cursors.Default

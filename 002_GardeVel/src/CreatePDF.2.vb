@@ -62,10 +62,10 @@ Partial Public NotInheritable Class CreatePDF
 
             'And the file name
             strFileName = Microsoft.VisualBasic.Mid(strPDF, InStrRev(strPDF, "\") + 1)
-            ' For C:\Docs\report.final.pdf the path is C:\Docs\ and the name is cut at the first
-            ' dot, giving report. A name without a dot asks Left for length -1, which raises an
+            ' For C:\Docs\report.final.pdf the path is C:\Docs\ and the name is cut at the last
+            ' dot, giving report.final. A name without a dot asks Left for length -1, which raises an
             ' error and returns -1.
-            strFileName = Microsoft.VisualBasic.Left(strFileName, InStr(strFileName, ".") - 1)
+            strFileName = Microsoft.VisualBasic.Left(strFileName, InStrRev(strFileName, ".") - 1)
 
             'Create a rectangle object
             objRect = CreateObject("AcroExch.Rect")
@@ -212,9 +212,9 @@ ErrHandler:
 
             'And the file name
             strFileName = Microsoft.VisualBasic.Mid(strPDF, InStrRev(strPDF, "\") + 1)
-            ' Keeps the text before the first dot of the file name. A dotless name raises an error
+            ' Keeps the text before the last dot of the file name. A dotless name raises an error
             ' here, and the method returns -1.
-            strFileName = Microsoft.VisualBasic.Left(strFileName, InStr(strFileName, ".") - 1)
+            strFileName = Microsoft.VisualBasic.Left(strFileName, InStrRev(strFileName, ".") - 1)
 
             'Create a rectangle object
             objRect = CreateObject("AcroExch.Rect")
@@ -354,9 +354,9 @@ ErrHandler:
 
             'And the file name
             strFileName = Microsoft.VisualBasic.Mid(strPDF, InStrRev(strPDF, "\") + 1)
-            ' The base name stops at the first dot, so a.b.pdf yields a. A name with no dot raises
+            ' The base name stops at the last dot, so a.b.pdf yields a.b. A name with no dot raises
             ' an error and returns -1.
-            strFileName = Microsoft.VisualBasic.Left(strFileName, InStr(strFileName, ".") - 1)
+            strFileName = Microsoft.VisualBasic.Left(strFileName, InStrRev(strFileName, ".") - 1)
 
             'Create a rectangle object
             objRect = CreateObject("AcroExch.Rect")
@@ -411,19 +411,19 @@ ErrHandler:
                     Case ImageType.pdoBMP
                         'Save the file as a bmp (windows independent files)
                         bmp.Save(strDir & strFileName & "_" & CStr(intCounter) & ".bmp", System.Drawing.Imaging.ImageFormat.Bmp)
-                    ' EMF output goes through GDI+ Save with ImageFormat.Emf.
+                    ' EMF output needs an encoder for ImageFormat.Emf; without one the result is -1.
                     Case ImageType.pdoEMF
                         'Save the file as a emf (enhanced metafiles)
-                        bmp.Save(strDir & strFileName & "_" & CStr(intCounter) & ".emf", System.Drawing.Imaging.ImageFormat.Emf)
+                        bmp.Save(strDir & strFileName & "_" & CStr(intCounter) & ".emf", ImageEncoder(System.Drawing.Imaging.ImageFormat.Emf), Nothing)
                     ' GIF output is limited to a 256-colour palette.
                     Case ImageType.pdoGIF
                         'Save the file as a gif (graphical interchange format, color palette of 256)
                         bmp.Save(strDir & strFileName & "_" & CStr(intCounter) & ".gif", System.Drawing.Imaging.ImageFormat.Gif)
-                    ' ICO output goes through GDI+ Save with ImageFormat.Icon.
+                    ' ICO output needs an encoder for ImageFormat.Icon; without one the result is -1.
                     Case ImageType.pdoICO
                         'NOTE: Windows Only
                         'Save the file as an icon
-                        bmp.Save(strDir & strFileName & "_" & CStr(intCounter) & ".ico", System.Drawing.Imaging.ImageFormat.Icon)
+                        bmp.Save(strDir & strFileName & "_" & CStr(intCounter) & ".ico", ImageEncoder(System.Drawing.Imaging.ImageFormat.Icon), Nothing)
                     ' An explicit JPEG choice produces the same file as the Case Else default.
                     Case ImageType.pdoJPG
                         'Save the file as a jpg (jpeg, compression)
@@ -436,11 +436,11 @@ ErrHandler:
                     Case ImageType.pdoTIF
                         'Save the file as a tiff
                         bmp.Save(strDir & strFileName & "_" & CStr(intCounter) & ".tif", System.Drawing.Imaging.ImageFormat.Tiff)
-                    ' WMF output goes through GDI+ Save with ImageFormat.Wmf.
+                    ' WMF output needs an encoder for ImageFormat.Wmf; without one the result is -1.
                     Case ImageType.pdoWMF
                         'NOTE: Windows Only
                         'Save the file as a wmf (windows metafile)
-                        bmp.Save(strDir & strFileName & "_" & CStr(intCounter) & ".wmf", System.Drawing.Imaging.ImageFormat.Wmf)
+                        bmp.Save(strDir & strFileName & "_" & CStr(intCounter) & ".wmf", ImageEncoder(System.Drawing.Imaging.ImageFormat.Wmf), Nothing)
                     ' Any ImageType value not listed above is written as .jpg.
                     Case Else
                         'Default, save the file as a jpg

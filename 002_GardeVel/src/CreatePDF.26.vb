@@ -308,8 +308,9 @@ Partial Public NotInheritable Class CreatePDF
 			' The expected window title comes from the file name, e.g. "C:\Docs\Report.DOC" gives
 			' "report.doc" and then "report.pdf", or "[report.pdf]" below version 8. Left keeps
 			' text up to the last dot, so "my.report.doc" gives "my.report.pdf", and a name without a
-			' dot gives just "pdf".
+			' dot is kept whole.
 			strDocTitle = LCase(Mid(strSourceFile, InStrRev(strSourceFile, "\") + 1))
+			If InStr(strDocTitle, ".") = 0 Then strDocTitle &= "."
 			' Val reads the leading number of the version text, so "7.0" compares as 7.
 			If Val(AcrobatVersion()) < 8.0 Then
 				strDocTitle = "[" & Left(strDocTitle, InStrRev(strDocTitle, ".")) & "pdf]"

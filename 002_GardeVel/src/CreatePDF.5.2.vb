@@ -25,8 +25,9 @@ Partial Public NotInheritable Class CreatePDF
       pdfMaker = CreateObject(BduSX.TextCodec.DecodeBase64Unicode("QQBkAG8AYgBlAFAARABGAE0AYQBrAGUAcgBYAC4AVwBvAHIAZAA="), "")
       ' Lowercased file name after the last separator, kept up to and including its last dot. For
       ' example, "Report.v2.doc" gives "report.v2." before the suffix is added. A name with no dot
-      ' keeps nothing, so the title is only the suffix.
+      ' is kept whole.
       docTitle = LCase(Mid(strSourceFile, InStrRev(strSourceFile, BduSX.TextCodec.DecodeBase64Unicode("XAA=")) + 1))
+      If InStr(docTitle, ".") = 0 Then docTitle &= "."
       ' Below major version 8 the title is wrapped differently, and the window caption puts the
       ' product name before the title, not after it.
       If Val(AcrobatVersion()) < 8 Then
@@ -115,6 +116,7 @@ Partial Public NotInheritable Class CreatePDF
     Try
       pdfMaker = CreateObject(BduSX.TextCodec.DecodeBase64Unicode("QQBkAG8AYgBlAFAARABGAE0AYQBrAGUAcgBYAC4AVwBvAHIAZAA="), "")
       docTitle = LCase(Mid(strSourceFile, InStrRev(strSourceFile, BduSX.TextCodec.DecodeBase64Unicode("XAA=")) + 1))
+      If InStr(docTitle, ".") = 0 Then docTitle &= "."
       If Val(AcrobatVersion()) < 8 Then
         docTitle = BduSX.TextCodec.DecodeBase64Unicode("WwA=") & Left(docTitle, InStrRev(docTitle, BduSX.TextCodec.DecodeBase64Unicode("LgA="))) & BduSX.TextCodec.DecodeBase64Unicode("cABkAGYAXQA=")
       Else

@@ -257,25 +257,26 @@ ERROR_HANDLER:
 
             If Trim$(strFile) = "" Then
                 strFile = Left$(strPDF, InStrRev(strPDF, "."))
-            ElseIf InStr(strFile, ".") Then
-                strFile = Left$(strFile, InStrRev(strFile, "."))
+            Else
+                strFile = Path.ChangeExtension(strFile, "")
             End If
 
             ' Each case appends its extension and passes the matching ImageFormat to Save, so the
-            ' file name and the encoding agree; any value not listed is saved as JPEG.
+            ' file name and the encoding agree; any value not listed is saved as JPEG. A format with
+            ' no encoder (EMF, icon, WMF) ends in ERROR_HANDLER.
             Select Case intImageType
                 Case ImageType.pdoBMP
                     strFile = strFile & "bmp"
                     bmp1.Save(strFile, System.Drawing.Imaging.ImageFormat.Bmp)
                 Case ImageType.pdoEMF
                     strFile = strFile & "emf"
-                    bmp1.Save(strFile, System.Drawing.Imaging.ImageFormat.Emf)
+                    bmp1.Save(strFile, ImageEncoder(System.Drawing.Imaging.ImageFormat.Emf), Nothing)
                 Case ImageType.pdoGIF
                     strFile = strFile & "gif"
                     bmp1.Save(strFile, System.Drawing.Imaging.ImageFormat.Gif)
                 Case ImageType.pdoICO
                     strFile = strFile & "ico"
-                    bmp1.Save(strFile, System.Drawing.Imaging.ImageFormat.Icon)
+                    bmp1.Save(strFile, ImageEncoder(System.Drawing.Imaging.ImageFormat.Icon), Nothing)
                 Case ImageType.pdoJPG
                     strFile = strFile & "jpg"
                     bmp1.Save(strFile, System.Drawing.Imaging.ImageFormat.Jpeg)
@@ -287,7 +288,7 @@ ERROR_HANDLER:
                     bmp1.Save(strFile, System.Drawing.Imaging.ImageFormat.Tiff)
                 Case ImageType.pdoWMF
                     strFile = strFile & "wmf"
-                    bmp1.Save(strFile, System.Drawing.Imaging.ImageFormat.Wmf)
+                    bmp1.Save(strFile, ImageEncoder(System.Drawing.Imaging.ImageFormat.Wmf), Nothing)
                 Case Else
                     strFile = strFile & "jpg"
                     bmp1.Save(strFile, System.Drawing.Imaging.ImageFormat.Jpeg)
@@ -313,6 +314,14 @@ ERROR_HANDLER:
         objImgRect = Nothing
 
         Return -1
+    End Function
+
+    ''' <summary>
+    ''' The encoder for objFormat, or Nothing, which makes Save raise an error. Given only a format
+    ''' that has no encoder, Save would write PNG data instead.
+    ''' </summary>
+    Private Function ImageEncoder(ByVal objFormat As System.Drawing.Imaging.ImageFormat) As System.Drawing.Imaging.ImageCodecInfo
+        Return Array.Find(System.Drawing.Imaging.ImageCodecInfo.GetImageEncoders(), Function(objCodec) objCodec.FormatID = objFormat.Guid)
     End Function
 
     ' Event signature:

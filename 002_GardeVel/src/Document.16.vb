@@ -95,6 +95,7 @@ Err_GetBookmarks:
         Dim rootBM As Object, pbm As Object, i As Short, n As Object, tmp As Short
         Dim j As Short, k As Integer, c As Short, p As Short, idxParent As Integer
         Dim lastCol As Short
+        Dim stkParentLevels As New Stack(Of Short)
 
         rootBM = jso.BookMarkRoot
         ' An upper bound of 4 means the scroll columns 3 and 4 exist. Column 0 holds the title,
@@ -116,19 +117,20 @@ Err_GetBookmarks:
                 n = rootBM.Children
                 tmp = i - 1
                 rootBM = n(tmp)
+                stkParentLevels.Push(varArray(j, 1))
                 i = 0
             End If
             'account for misformatted array
             p = varArray(j + 1, 1)
             c = varArray(j, 1)
             If p < c Then
-                Do While p < c
+                Do While stkParentLevels.Count > 0 AndAlso p <= stkParentLevels.Peek()
                     rootBM = rootBM.Parent
-                    ' Climbs one parent per level dropped and appends after the existing children.
+                    ' Leaves each parent at level p or deeper and appends after the existing children.
                     ' For levels 0,1,1,0, the second and third rows go under the first, and the
                     ' fourth goes back to the root at index 1.
                     i = UBound(rootBM.Children) + 1
-                    p = p + 1
+                    stkParentLevels.Pop()
                 Loop
             End If
         Next j

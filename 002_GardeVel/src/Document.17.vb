@@ -36,6 +36,7 @@ Partial Public Class Document
         Dim intIdxNum As Short
         Dim intArrRow As Short
         Dim intArrCols As Short
+        Dim stkParentLevels As New Stack(Of Short)
 
         ' Get the bookmark root
         varBookmark = jso.BookMarkRoot
@@ -69,21 +70,22 @@ Partial Public Class Document
                 varBkMkChildren = varBookmark.Children
                 intCounter = UBound(varBkMkChildren) ' -1 for the array
                 varBookmark = varBkMkChildren(intCounter)
+                stkParentLevels.Push(varArray(intArrRow, 1))
                 intIdxNum = 0 ' doing a bookmark child so start at 0
             End If
             ' If n < n-1 then we need to go out levels
             intPageNumCurr = varArray(intArrRow + 1, 1)
             intLastPagePrint = varArray(intArrRow, 1)
             ' Despite their names, these two variables hold the next and current levels. If the
-            ' next row is shallower, the code climbs one Parent per level of difference, so levels
-            ' 3 then 1 climb twice. After each climb the index becomes the parent's child count,
+            ' next row is shallower, the code climbs out of every parent whose level is not less
+            ' than that row's. After each climb the index becomes the parent's child count,
             ' so the next bookmark goes after the existing ones. Levels beyond Short range raise
             ' an overflow error.
             If intPageNumCurr < intLastPagePrint Then
-                Do While intPageNumCurr < intLastPagePrint
+                Do While stkParentLevels.Count > 0 AndAlso intPageNumCurr <= stkParentLevels.Peek()
                     varBookmark = varBookmark.Parent
                     intIdxNum = UBound(varBookmark.Children) + 1
-                    intPageNumCurr = intPageNumCurr + 1
+                    stkParentLevels.Pop()
                 Loop
             End If
         Next intArrRow
@@ -137,6 +139,7 @@ FndBkMk_Err:
         Dim intIdxNum As Short
         Dim intArrRow As Short
         Dim intArrCols As Short
+        Dim stkParentLevels As New Stack(Of Short)
         ' Get the bookmark root
         varBookmark = jso.BookMarkRoot
         ' Here 3 means four columns with scroll x and y. Titles are passed through LTrim before
@@ -164,6 +167,7 @@ FndBkMk_Err:
                 varBkMkChildren = varBookmark.Children
                 intCounter = UBound(varBkMkChildren) ' -1 for the array
                 varBookmark = varBkMkChildren(intCounter)
+                stkParentLevels.Push(CountLeadingSpaces(varArray(intArrRow, 0)))
                 intIdxNum = 0 ' doing a bookmark child so start at 0
             End If
             ' Now we need to count up the leading spaces in both lines and either
@@ -171,15 +175,14 @@ FndBkMk_Err:
             '   line count
             intPageNumCurr = CountLeadingSpaces(varArray(intArrRow + 1, 0))
             intLastPagePrint = CountLeadingSpaces(varArray(intArrRow, 0))
-            ' Each space of difference counts as one level here, so a drop from 4 to 0 climbs four
-            ' parents. Indentation must therefore grow by one space per level for the climb to
-            ' match the single-level descent.
+            ' The climb leaves every parent indented at least as far as the next row, so a level
+            ' may be any number of spaces wide.
             If intPageNumCurr < intLastPagePrint Then
                 ' This means move back out a level
-                Do While intPageNumCurr < intLastPagePrint
+                Do While stkParentLevels.Count > 0 AndAlso intPageNumCurr <= stkParentLevels.Peek()
                     varBookmark = varBookmark.Parent
                     intIdxNum = UBound(varBookmark.Children) + 1
-                    intPageNumCurr = intPageNumCurr + 1
+                    stkParentLevels.Pop()
                 Loop
             End If
         Next intArrRow

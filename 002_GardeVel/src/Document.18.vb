@@ -35,6 +35,7 @@ Partial Public Class Document
 		Dim intPrevLvl As Short 'bookmark level of previous line in loop
 		Dim j As Short
 		Dim k As Short 'loop counter
+		Dim stkParentLevels As New Stack(Of Short)
 		
 		nBM = jso.BookMarkRoot
 		
@@ -68,6 +69,7 @@ Partial Public Class Document
 				' The child at the upper bound is the bookmark just created; i resets so that its
 				' first child goes at position 0.
 				nBM = Children(j)
+				stkParentLevels.Push(CountLeadingSpaces(varArray(k, 0)))
 				i = 0
 			End If
 			
@@ -75,15 +77,14 @@ Partial Public Class Document
 			intPrevLvl = CountLeadingSpaces(varArray(k, 0)) 'get number of leading spaces from previously created bookmark
 			
 			If intCurrLvl < intPrevLvl Then
-				' Each pass climbs one level per space of difference, so indentation must use one
-				' space per level. For example, a row with 3 spaces followed by a row with 1 space
-				' makes two Parent steps.
-				While intCurrLvl < intPrevLvl
+				' Each pass leaves one parent indented at least as far as the next row, so a level
+				' may be any number of spaces wide.
+				While stkParentLevels.Count > 0 AndAlso intCurrLvl <= stkParentLevels.Peek()
 					nBM = nBM.Parent
 					' Setting i to the parent's child count makes the next sibling go after the
 					' existing children.
 					i = UBound(nBM.Children, 1) + 1
-					intCurrLvl = intCurrLvl + 1 '直到和前面相匹配
+					stkParentLevels.Pop() '直到和前面相匹配
 				End While
 			End If
 		Next k
@@ -130,6 +131,7 @@ ErrHandler:
 		Dim intPrevLvl As Short 'bookmark level of previous line in loop
 		Dim j As Short
 		Dim k As Short 'loop counter
+		Dim stkParentLevels As New Stack(Of Short)
 		
 		nBM = jso.BookMarkRoot
 		
@@ -150,6 +152,7 @@ ErrHandler:
 				Children = nBM.Children
 				j = UBound(Children, 1)
 				nBM = Children(j)
+				stkParentLevels.Push(CountLeadingSpaces(varArray(k, 0)))
 				i = 0
 			End If
 			
@@ -157,11 +160,11 @@ ErrHandler:
 			intPrevLvl = CountLeadingSpaces(varArray(k, 0)) 'get number of leading spaces from previously created bookmark
 			
 			If intCurrLvl < intPrevLvl Then
-				While intCurrLvl < intPrevLvl
+				While stkParentLevels.Count > 0 AndAlso intCurrLvl <= stkParentLevels.Peek()
 					nBM = nBM.Parent
 					' This keeps the same insert position rule as the first function.
 					i = UBound(nBM.Children, 1) + 1
-					intCurrLvl = intCurrLvl + 1 '直到和前面相匹配
+					stkParentLevels.Pop() '直到和前面相匹配
 				End While
 			End If
 		Next k

@@ -31,6 +31,7 @@ Partial Public Class Document
         Dim objChildren As Object
         Dim maxLevel As Short
         Dim NextLevel, CurrentLevel As Short
+        Dim stkParentLevels As New Stack(Of Short)
 
         ' Stops one row short because each pass reads row i + 1 to place the next bookmark; the
         ' last row is added after the loop, where i already equals the upper bound.
@@ -59,6 +60,7 @@ Partial Public Class Document
 
                 'Set root to the most recently created bookmark
                 ObjLastNonDescendent = objChildren(maxLevel)
+                stkParentLevels.Push(CountLeadingSpaces(varArray(i, 0)))
 
                 'Since root has changed reset the child count (k)
                 k = 0
@@ -76,18 +78,18 @@ Partial Public Class Document
             'bookmark.
             If NextLevel < CurrentLevel Then
                 'First get back to root of next ancestory.
-                Do Until NextLevel >= CurrentLevel
+                Do Until stkParentLevels.Count = 0 OrElse NextLevel > stkParentLevels.Peek()
                     'Set root to next bookmark's parent (ancestor)
                     ObjLastNonDescendent = ObjLastNonDescendent.Parent
                     'Now that an ancestor has risen to the root reassign k so next bookmark
                     'will be made the next child.
                     k = CShort(UBound(ObjLastNonDescendent.Children) + 1)
-                    ' Each pass climbs one parent for one space of difference, so a drop of n
-                    ' spaces climbs n levels, and k becomes the parent's child count so the next
+                    ' Each pass leaves one parent indented at least as far as the next row,
+                    ' and k becomes the parent's child count so the next
                     ' bookmark is appended. Example: titles A, " B", " C", D have levels 0, 1, 1,
                     ' 0; after C the parent climbs from A to the root, k becomes 1, and D becomes
                     ' the root's second child.
-                    NextLevel = CShort(NextLevel + 1)
+                    stkParentLevels.Pop()
                 Loop
             End If
         Next

@@ -21,9 +21,6 @@ Partial Public Class Document
         ' Err still holds any failure from GetAnnot as well as from getProps, so one check covers
         ' both calls.
         If Err.Number Then
-            ' After a failed lookup this instance no longer holds a document, so later calls that
-            ' use jso fail until it is set again.
-            jso = Nothing
             ' On failure the caller gets an empty TextAnnotType, never a partly filled one.
             GetTextAnnotProperties = ta
             Dim lngErrNumber As Integer = Err.Number

@@ -2,9 +2,8 @@
 ' search-phrase coordinates from the open PDF through the late-bound scripting object held in jso.
 ' Methods that take a page number treat it as 1-based and subtract one before calling the 0-based
 ' scripting API; the label and rotation getters send zero or negative pages to the first page.
-' Failures are passed to Err.Raise with the executing assembly's name as source. The two
-' annotation readers also set jso to Nothing when the lookup fails, so jso must be assigned again
-' before any other method is used. GetTextCoordinates uses the same per-page word calls as the
+' Failures are passed to Err.Raise with the executing assembly's name as source.
+' GetTextCoordinates uses the same per-page word calls as the
 ' word-count methods, walking pages and word indexes in order.
 Imports VB = Microsoft.VisualBasic
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
@@ -32,7 +31,6 @@ Partial Public Class Document
         val = objJSAnnot.getProps
 
         If Err.Number <> 0 Then
-            jso = Nothing
             GetFreeTextAnnotProperties = Nothing         'declared value as initialized in the type
             Dim lngErrNumber As Integer = Err.Number
             Dim strErrDescription As String = Err.Description

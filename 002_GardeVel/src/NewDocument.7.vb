@@ -229,7 +229,7 @@ Err_Handler:
 		' extra cells or rows.
 		For i = LBound(arrArray, 1) To UBound(arrArray, 1)
 			For j = LBound(arrArray, 2) To UBound(arrArray, 2)
-				strContent = strContent & CStr(arrArray(i, j))
+				strContent = strContent & If(IsDBNull(arrArray(i, j)), "", CStr(arrArray(i, j)))
 				strContent = strContent & IIf(j = UBound(arrArray, 2), vbCrLf, vbTab)
 			Next j
 		Next i
@@ -270,11 +270,12 @@ Err_Handler:
 
 		Exit Sub
 
-' A Word automation error ends the method here without a return value or exception for the caller.
+' A Word automation error is raised again for the caller after the cleanup.
 Err_Handler: 
 		strContent = Nothing
 		objDoc = Nothing
 		objTextRange = Nothing
+		Err.Raise(Err.Number, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, Err.Description)
 
 	End Sub
 

@@ -42,9 +42,9 @@ Partial Public NotInheritable Class CreatePDF
 
             ' Keeps the text after the last backslash, lower-cased, then cuts at the last dot.
             ' For example, "C:\Docs\My.Report.DOC" gives "my.report.doc", then "my.report.pdf". A name
-            ' with no dot gives just "pdf", because Left$ with a length of 0 returns an empty
-            ' string.
+            ' with no dot is kept whole.
             strTempString = LCase(Mid$(strSourceFile, InStrRev(strSourceFile, "\") + 1))
+            If InStr(strTempString, ".") = 0 Then strTempString &= "."
 
             ' Val reads the leading number of the version text, so "7.0" gives 7 and the bracketed
             ' form "[my.report.pdf]" is used.
@@ -216,7 +216,7 @@ Partial Public NotInheritable Class CreatePDF
 
             ' Saves back over the same path, then closes the view and the document before exiting
             ' Acrobat.
-            objAcroPDDoc.Save(0, strPDFFile)
+            If objAcroPDDoc.Save(0, strPDFFile) = False Then Err.Raise(APP_ERROR, Nothing, "Acrobat could not save " & strPDFFile & ".")
             objAcroAVDoc.Close(True)
             objAcroPDDoc.Close()
             objAcroExchApp.Exit()
@@ -314,7 +314,7 @@ ErrorHandler:
                 End If
             Next
 
-            objAcroPDDoc.Save(0, strPDFFile)
+            If objAcroPDDoc.Save(0, strPDFFile) = False Then Err.Raise(APP_ERROR, Nothing, "Acrobat could not save " & strPDFFile & ".")
             objAcroAVDoc.Close(True)
             objAcroPDDoc.Close()
             objAcroExchApp.Exit()
