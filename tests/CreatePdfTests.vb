@@ -156,11 +156,7 @@ Public Class MergeTests
         oDoc = Maker().OpenDocument(pdf)
         Assert.Equal("Filled", oDoc.GetField("Name").Value)
         oDoc.CloseDoc()
-        Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
-            Dim marks As UglyToad.PdfPig.Outline.Bookmarks = Nothing
-            Assert.True(doc.TryGetBookmarks(marks))
-            Assert.Equal("A>2[A.1>3]", BookmarkTests.Tree(marks.Roots))
-        End Using
+        Assert.Equal("A>2[A.1>3]", BookmarkTests.Outline(pdf))
     End Sub
 
     ' Pages from a start page run to the source's last page, whatever the target's length.
@@ -417,8 +413,16 @@ End Class
 
 Public Class BookmarkTests
 
+    Friend Shared Function Outline(ByVal pdf As String) As String
+        Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
+            Dim marks As UglyToad.PdfPig.Outline.Bookmarks = Nothing
+            Assert.True(doc.TryGetBookmarks(marks))
+            Return Tree(marks.Roots)
+        End Using
+    End Function
+
     ' The tree of titles, each as "title>page", children in brackets.
-    Friend Shared Function Tree(ByVal nodes As IEnumerable(Of UglyToad.PdfPig.Outline.BookmarkNode)) As String
+    Private Shared Function Tree(ByVal nodes As IEnumerable(Of UglyToad.PdfPig.Outline.BookmarkNode)) As String
         Return String.Join(",", nodes.Select(Function(n) n.Title & ">" & CType(n, UglyToad.PdfPig.Outline.DocumentBookmarkNode).PageNumber & If(n.Children.Count > 0, "[" & Tree(n.Children) & "]", "")))
     End Function
 
@@ -430,11 +434,7 @@ Public Class BookmarkTests
         Assert.Equal(5, oDoc.CreateBookmarksFromArray(rows))
         oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
         oDoc.CloseDoc()
-        Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
-            Dim marks As UglyToad.PdfPig.Outline.Bookmarks = Nothing
-            Assert.True(doc.TryGetBookmarks(marks))
-            Assert.Equal("A>1[A.1>2[A.1.1>3]],B>4[B.1>5]", Tree(marks.Roots))
-        End Using
+        Assert.Equal("A>1[A.1>2[A.1.1>3]],B>4[B.1>5]", Outline(pdf))
     End Sub
 
 End Class
@@ -485,11 +485,7 @@ Public Class OutlineTests
             Assert.Equal(5, create(oDoc))
             oDoc.Save(GardeVel.SaveType.pdoSaveChangesOnly)
             oDoc.CloseDoc()
-            Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
-                Dim marks As UglyToad.PdfPig.Outline.Bookmarks = Nothing
-                Assert.True(doc.TryGetBookmarks(marks))
-                Assert.Equal("A>1[A.1>1[A.1.1>1],A.2>1],B>1", BookmarkTests.Tree(marks.Roots))
-            End Using
+            Assert.Equal("A>1[A.1>1[A.1.1>1],A.2>1],B>1", BookmarkTests.Outline(pdf))
         Next
     End Sub
 

@@ -77,10 +77,10 @@ cont:       If aa = True Then
             AcroDocBA = CallByName(PDFApp, BduSX.TextCodec.DecodeBase64Unicode("RwBlAHQAQQBjAHQAaQB2AGUARABvAGMA"), CallType.Get)
             If CBool(CallByName(AcroDocBA, BduSX.TextCodec.DecodeBase64Unicode("SQBzAFYAYQBsAGkAZAA="), CallType.Get)) Then
                 PDDoc = CallByName(AcroDocBA, BduSX.TextCodec.DecodeBase64Unicode("RwBlAHQAUABEAEQAbwBjAA=="), CallType.Get)
-                If CallByName(PDDoc, BduSX.TextCodec.DecodeBase64Unicode("UwBhAHYAZQA="), CallType.Method, 37, strPDFFile) = True Then PDFStamp(strPDFFile) Else Err.Raise(-2147467008, Nothing, "Acrobat could not save " & strPDFFile & ".")
+                If CallByName(PDDoc, BduSX.TextCodec.DecodeBase64Unicode("UwBhAHYAZQA="), CallType.Method, 37, strPDFFile) = True Then PDFStamp(strPDFFile) Else Err.Raise(APP_ERROR, Nothing, "Acrobat could not save " & strPDFFile & ".")
                 CallByName(PDDoc, BduSX.TextCodec.DecodeBase64Unicode("QwBsAG8AcwBlAA=="), CallType.Method)
             Else
-                Err.Raise(-2147467008, Nothing, "Acrobat has no valid active document.")
+                Err.Raise(APP_ERROR, Nothing, "Acrobat has no valid active document.")
             End If
 
             Exit Sub

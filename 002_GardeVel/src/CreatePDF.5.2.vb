@@ -58,7 +58,7 @@ Partial Public NotInheritable Class CreatePDF
           result = FindWindow(vbNullString, docTitle & BduSX.TextCodec.DecodeBase64Unicode("IAAtACAAYQBkAG8AYgBlACAAYQBjAHIAbwBiAGEAdAAgAHAAcgBvAGYAZQBzAHMAaQBvAG4AYQBsAA=="))
           If result > 0 Then Exit Do
         End If
-        If DateAndTime.Timer > sngTimeout Then Err.Raise(-2147467008, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, "Unable to create PDF from file.")
+        If DateAndTime.Timer > sngTimeout Then Err.Raise(APP_ERROR, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, "Unable to create PDF from file.")
       Loop
       ' Fixed two-second pause after the window appears, before attaching to the active document.
       Thread.Sleep(2000)
@@ -72,11 +72,11 @@ Partial Public NotInheritable Class CreatePDF
         If CallByName(pdDoc, BduSX.TextCodec.DecodeBase64Unicode("UwBhAHYAZQA="), CallType.Method, 37, strPDFFile) = True Then
           RaiseEvent DoneCreatingPDF(strPDFFile, False)
         Else
-          Err.Raise(-2147467008, Nothing, "Acrobat could not save " & strPDFFile & ".")
+          Err.Raise(APP_ERROR, Nothing, "Acrobat could not save " & strPDFFile & ".")
         End If
         CallByName(pdDoc, BduSX.TextCodec.DecodeBase64Unicode("QwBsAG8AcwBlAA=="), CallType.Method)
       Else
-        Err.Raise(-2147467008, Nothing, "Acrobat has no valid active document.")
+        Err.Raise(APP_ERROR, Nothing, "Acrobat has no valid active document.")
       End If
     Catch ex As Exception
       ' Wraps any failure with its full text, including the stack trace. Cleanup in Finally still
@@ -141,7 +141,7 @@ Partial Public NotInheritable Class CreatePDF
           result = FindWindow(vbNullString, docTitle & BduSX.TextCodec.DecodeBase64Unicode("IAAtACAAYQBkAG8AYgBlACAAYQBjAHIAbwBiAGEAdAAgAHAAcgBvAGYAZQBzAHMAaQBvAG4AYQBsAA=="))
           If result > 0 Then Exit Do
         End If
-        If DateAndTime.Timer > sngTimeout Then Err.Raise(-2147467008, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, "Unable to create PDF from file.")
+        If DateAndTime.Timer > sngTimeout Then Err.Raise(APP_ERROR, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, "Unable to create PDF from file.")
       Loop
       ' Zero means the same two-second default as the other overload.
       If intSecsToWaitForPDF = 0 Then
@@ -158,11 +158,11 @@ Partial Public NotInheritable Class CreatePDF
         If CallByName(pdDoc, BduSX.TextCodec.DecodeBase64Unicode("UwBhAHYAZQA="), CallType.Method, 37, strPDFFile) = True Then
           RaiseEvent DoneCreatingPDF(strPDFFile, False)
         Else
-          Err.Raise(-2147467008, Nothing, "Acrobat could not save " & strPDFFile & ".")
+          Err.Raise(APP_ERROR, Nothing, "Acrobat could not save " & strPDFFile & ".")
         End If
         CallByName(pdDoc, BduSX.TextCodec.DecodeBase64Unicode("QwBsAG8AcwBlAA=="), CallType.Method)
       Else
-        Err.Raise(-2147467008, Nothing, "Acrobat has no valid active document.")
+        Err.Raise(APP_ERROR, Nothing, "Acrobat has no valid active document.")
       End If
     Catch ex As Exception
       Throw New Exception(ex.ToString(), ex)
